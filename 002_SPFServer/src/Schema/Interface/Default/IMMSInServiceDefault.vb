@@ -1,0 +1,46 @@
+Imports SPF.Diagnostics
+Imports SPF.Server.Schema.Model
+Imports SPF.Server.Schema.Interface.Generated
+Imports SPF.Server.DataAccess
+Imports SPF.Server.QueryEngine
+Imports SPF.Server.Context
+Imports SPF.Server.Utilities
+
+Namespace Schema.Interface.Default
+    Public Class IMMSInServiceDefault
+        Inherits IMMSInServiceBase
+
+
+#Region "Constructor"
+        Public Sub New(ByVal pblnInstantiateRequiredItems As Boolean)
+            MyBase.New(pblnInstantiateRequiredItems)
+        End Sub
+#End Region
+        Protected mstrEndTimeValue As String = String.Empty
+        ''' <summary>
+        ''' Captures the end time only when this update set or changed it, for OnUpdated to act on
+        ''' after the base update has run.
+        ''' </summary>
+        Public Overrides Sub OnUpdate(ByVal e As Model.UpdateEventArgs)
+
+            If Me.Properties.Contains(MMSCommonUtilities.CMMSInServiceEndTime) Then
+                Select Case Me.Properties(MMSCommonUtilities.CMMSInServiceEndTime).CurrentValue.UpdateState
+                    Case PropertyValueUpdateStates.Updated, PropertyValueUpdateStates.Set
+                        mstrEndTimeValue = Me.Properties(MMSCommonUtilities.CMMSInServiceEndTime).ToDisplayValue()
+                End Select
+            End If
+
+            MyBase.OnUpdate(e)
+        End Sub
+
+        Public Overrides Sub OnUpdated(ByVal e As Model.SuppressibleEventArgs)
+            ' A service utilization record is closed only when an end time was captured. An empty
+            ' value skips it.
+            If Me.Properties.Contains(MMSCommonUtilities.CMMSInServiceEndTime) AndAlso Not String.IsNullOrEmpty(mstrEndTimeValue) Then
+                Dim objUtilizationRecord As New UtilizationRecord(Me, UtilizationRecordType.ServiceRecord)
+                objUtilizationRecord.OnEndRecord()
+            End If
+            MyBase.OnUpdated(e)
+        End Sub
+    End Class
+End Namespace

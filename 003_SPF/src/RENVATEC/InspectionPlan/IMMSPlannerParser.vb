@@ -1,0 +1,11 @@
+Imports RENVATEC.InspectionPlan
+
+Namespace RENVATEC.InspectionPlan
+Public Interface IMMSPlannerParser
+  ''' <summary>
+  ''' No path is passed, so the implementation must already know which file to read.
+  ''' </summary>
+  Function RENVATECPlannerReadFile() As RENVATECPlannerContainer
+
+End Interface
+End Namespace

@@ -1,0 +1,18 @@
+Imports SPF.Server.Schema.Interface.Generated
+Imports SPF.Server.Schema.Interface
+
+Namespace SPF.Server.Schema.Interface.Default
+
+    ''' <summary>
+    ''' Default layer over the generated base; adds no behaviour and only forwards construction.
+    ''' </summary>
+    Public Class IMMSAssemblyChildDefault
+        Inherits SPF.Server.Schema.Interface.Generated.IMMSAssemblyChildBase
+
+        Public Sub New(ByVal pblnInstantiateRequiredItems As Boolean)
+            MyBase.New(pblnInstantiateRequiredItems)
+        End Sub
+
+    End Class
+
+End Namespace
