@@ -5,7 +5,7 @@ Public Interface IMMSPlannerParser
   ''' <summary>
   ''' No path is passed, so the implementation must already know which file to read.
   ''' </summary>
-  Function RENVATECPlannerReadFile() As RENVATECPlannerContainer
+  Function MMSPlannerReadFile() As MMSPlannerContainer
 
 End Interface
 End Namespace

@@ -127,8 +127,8 @@ Public Class MMSPlannerXMLParser : Implements IMMSPlannerParser
 
          '   Capture the CAD File Information:
          objNode = pobjNode.SelectSingleNode("cadInfo")
-         result.CadInfo_id = MMSPlannerGetNodeAttribute(objNode, "name")
-         result.CadInfo_name = MMSPlannerGetNodeAttribute(objNode, "id")
+         result.CadInfo_id = MMSPlannerGetNodeAttribute(objNode, "id")
+         result.CadInfo_name = MMSPlannerGetNodeAttribute(objNode, "name")
          result.CadInfo_revision = MMSPlannerGetNodeAttribute(objNode, "rev")
 
          '   Capture Inspection Plan information:
@@ -438,7 +438,7 @@ Public Class MMSPlannerXMLParser : Implements IMMSPlannerParser
                Case "freeformscan".ToUpper()
                   '   Get Attributes:
                   '   Points/Vectors:
-                  objFeature.SCAN = MMSPlannerReadFeatureFreeformScan(objNode)
+                  objFeature.SCAN = MMSPlannerReadFeatureFreeformScan(objFeatureNode)
 
                Case "generic".ToUpper()
                   '   Get Attributes:
@@ -1135,7 +1135,7 @@ Public Class MMSPlannerXMLParser : Implements IMMSPlannerParser
          result.ARITY.DatumReference2 = MMSPlannerReadDimensionDatumReference(objNodeList.Item(1))
       End If
       If objNodeList.Count > 2 Then
-         result.ARITY.DatumReference2 = MMSPlannerReadDimensionDatumReference(objNodeList.Item(2))
+         result.ARITY.DatumReference3 = MMSPlannerReadDimensionDatumReference(objNodeList.Item(2))
       End If
       'DiameterSymbol
       objNode = pobjNode.SelectSingleNode("diameterSymbol")
