@@ -4,7 +4,7 @@ Imports SPF.Server.Schema.Interface.Generated
 Imports SPF.Server.Schema.Model
 Imports SPF.Server.Context
 Imports SPF.Diagnostics
-Imports IMMS = MMS
+Imports IMMS = RENVATEC
 
 Namespace SPF.Server.Utilities
     Public Class MMSInspectionPlanUtilities

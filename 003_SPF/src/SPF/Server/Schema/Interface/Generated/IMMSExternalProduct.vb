@@ -5,10 +5,10 @@ Namespace SPF.Server.Schema.Interface.Generated
 Public Interface IMMSExternalProduct
   Inherits IObject
 
-  Property RENVATECProductProductID() As String
+  Property MMSProductProductID() As String
   ''' <summary>
   ''' End of life is a plain Boolean, so no date is recorded with it.
   ''' </summary>
-  Property RENVATECProductEndOfLife() As Boolean
+  Property MMSProductEndOfLife() As Boolean
 End Interface
 End Namespace

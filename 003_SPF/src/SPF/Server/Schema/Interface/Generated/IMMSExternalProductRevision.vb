@@ -13,7 +13,7 @@ Public Interface IMMSExternalProductRevision
   ''' </summary>
   Sub HandleProductChanges(pobjImpactedItem As StructuredObject)
   Sub SendEmailNotificationForChange(pobjImpactedItem As StructuredObject)
-  Sub CreateRENVATECNotificationForChange(pobjImpactedItem As StructuredObject)
+  Sub CreateMMSNotificationForChange(pobjImpactedItem As StructuredObject)
   Function GetFeature() As IObjectDictionary
   Function GetFeature(pblnCacheOnly As Boolean) As IObjectDictionary
 

@@ -9,20 +9,20 @@ Public Interface IMMSInspectionPlan
 		Inherits IObject
 
 #Region "Property Accessors"
-    Property RENVATECPlannerRevision() As String
-    Property RENVATECPlannerUnits() As String
-    Property RENVATECPlannerPlanCreator() As String
+    Property MMSPlannerRevision() As String
+    Property MMSPlannerUnits() As String
+    Property MMSPlannerPlanCreator() As String
     ''' <summary>
     ''' Date and time values are typed as String, so this contract fixes no format; callers must
     ''' parse and compare them themselves.
     ''' </summary>
-    Property RENVATECPlannerPlanRevisedDateTime() As String
-    Property RENVATECPlannerPlanDocNotes() As String
-    Property RENVATECPlannerWorkinstructions() As String
-    Property RENVATECPlannerReportNotes() As String
-    Property RENVATECPlannerCreationDateTime() As String
-    Property RENVATECPlannerDocumentationNotes() As String
-    Property RENVATECPlannerComments() As String
+    Property MMSPlannerPlanRevisedDateTime() As String
+    Property MMSPlannerPlanDocNotes() As String
+    Property MMSPlannerWorkinstructions() As String
+    Property MMSPlannerReportNotes() As String
+    Property MMSPlannerCreationDateTime() As String
+    Property MMSPlannerDocumentationNotes() As String
+    Property MMSPlannerComments() As String
 #End Region
 
 #Region "Method Accessors"

@@ -1,0 +1,652 @@
+Imports SPF.Server.Schema.Model.PropertyTypes
+Imports SPF.Server.Schema.Collections
+Imports SPF.Server.Schema.Model
+
+Namespace Schema.Interface.Generated
+
+''' <summary>
+''' Base for the IMMSProgram interface. The program is End 2 of its batch program, execute,
+''' linked-in, factory and machine relationships. IObject members go on to the next layer.
+''' </summary>
+Public MustInherit Class IMMSProgramBase
+    Inherits InterfaceBase
+    Implements IMMSProgram
+
+    Protected Sub New(ByVal pblnInstantiateRequiredItems As Boolean)
+        MyBase.New("IMMSProgram", pblnInstantiateRequiredItems)
+    End Sub
+
+    Public Overridable Property MMSProgramID As String Implements IMMSProgram.MMSProgramID
+        Get
+            Dim objProperty As IProperty = Properties("MMSProgramID", False)
+            If objProperty Is Nothing Then
+                Return Nothing
+            Else
+                Return CType(objProperty.Value, String)
+            End If
+        End Get
+        Set(Value As String)
+            Properties("MMSProgramID").Value = Value
+        End Set
+    End Property
+
+    Public Overridable Property MMSProgramVersion As String Implements IMMSProgram.MMSProgramVersion
+        Get
+            Dim objProperty As IProperty = Properties("MMSProgramVersion", False)
+            If objProperty Is Nothing Then
+                Return Nothing
+            Else
+                Return CType(objProperty.Value, String)
+            End If
+        End Get
+        Set(Value As String)
+            Properties("MMSProgramVersion").Value = Value
+        End Set
+    End Property
+
+    Public Overridable Property MMSProgramPublishTime As DateTimeType Implements IMMSProgram.MMSProgramPublishTime
+        Get
+            Dim objProperty As IProperty = Properties("MMSProgramPublishTime", False)
+            If objProperty Is Nothing Then
+                Return Nothing
+            Else
+                Return CType(objProperty.Value, DateTimeType)
+            End If
+        End Get
+        Set(Value As DateTimeType)
+            Properties("MMSProgramPublishTime").Value = Value
+        End Set
+    End Property
+
+    Public Overridable Property MMSProgramStop As Boolean Implements IMMSProgram.MMSProgramStop
+        Get
+            Dim objProperty As IProperty = Properties("MMSProgramStop", False)
+            If objProperty Is Nothing Then
+                Return Nothing
+            Else
+                Return CType(objProperty.Value, Boolean)
+            End If
+        End Get
+        Set(Value As Boolean)
+            Properties("MMSProgramStop").Value = Value
+        End Set
+    End Property
+
+    Public Overridable Property MMSProgramManHour As Double Implements IMMSProgram.MMSProgramManHour
+        Get
+            Dim objProperty As IProperty = Properties("MMSProgramManHour", False)
+            If objProperty Is Nothing Then
+                Return Nothing
+            Else
+                Return CType(objProperty.Value, Double)
+            End If
+        End Get
+        Set(Value As Double)
+            Properties("MMSProgramManHour").Value = Value
+        End Set
+    End Property
+
+    Public Overridable Property MMSProgramReportPath As String Implements IMMSProgram.MMSProgramReportPath
+        Get
+            Dim objProperty As IProperty = Properties("MMSProgramReportPath", False)
+            If objProperty Is Nothing Then
+                Return Nothing
+            Else
+                Return CType(objProperty.Value, String)
+            End If
+        End Get
+        Set(Value As String)
+            Properties("MMSProgramReportPath").Value = Value
+        End Set
+    End Property
+
+    Public Overridable Property MMSProgramNote As String Implements IMMSProgram.MMSProgramNote
+        Get
+            Dim objProperty As IProperty = Properties("MMSProgramNote", False)
+            If objProperty Is Nothing Then
+                Return Nothing
+            Else
+                Return CType(objProperty.Value, String)
+            End If
+        End Get
+        Set(Value As String)
+            Properties("MMSProgramNote").Value = Value
+        End Set
+    End Property
+
+    Public Overridable Property MMSProgramMONo As String Implements IMMSProgram.MMSProgramMONo
+        Get
+            Dim objProperty As IProperty = Properties("MMSProgramMONo", False)
+            If objProperty Is Nothing Then
+                Return Nothing
+            Else
+                Return CType(objProperty.Value, String)
+            End If
+        End Get
+        Set(Value As String)
+            Properties("MMSProgramMONo").Value = Value
+        End Set
+    End Property
+
+    Public Overridable Property MMSProgramMOName As String Implements IMMSProgram.MMSProgramMOName
+        Get
+            Dim objProperty As IProperty = Properties("MMSProgramMOName", False)
+            If objProperty Is Nothing Then
+                Return Nothing
+            Else
+                Return CType(objProperty.Value, String)
+            End If
+        End Get
+        Set(Value As String)
+            Properties("MMSProgramMOName").Value = Value
+        End Set
+    End Property
+
+    Public Overridable Property MMSProgramMORemark As String Implements IMMSProgram.MMSProgramMORemark
+        Get
+            Dim objProperty As IProperty = Properties("MMSProgramMORemark", False)
+            If objProperty Is Nothing Then
+                Return Nothing
+            Else
+                Return CType(objProperty.Value, String)
+            End If
+        End Get
+        Set(Value As String)
+            Properties("MMSProgramMORemark").Value = Value
+        End Set
+    End Property
+
+    Public Overridable Property MMSProgramShowIDInfo As Boolean Implements IMMSProgram.MMSProgramShowIDInfo
+        Get
+            Dim objProperty As IProperty = Properties("MMSProgramShowIDInfo", False)
+            If objProperty Is Nothing Then
+                Return Nothing
+            Else
+                Return CType(objProperty.Value, Boolean)
+            End If
+        End Get
+        Set(Value As Boolean)
+            Properties("MMSProgramShowIDInfo").Value = Value
+        End Set
+    End Property
+
+    Public Overridable Property MMSProgramDocName As String Implements IMMSProgram.MMSProgramDocName
+        Get
+            Dim objProperty As IProperty = Properties("MMSProgramDocName", False)
+            If objProperty Is Nothing Then
+                Return Nothing
+            Else
+                Return CType(objProperty.Value, String)
+            End If
+        End Get
+        Set(Value As String)
+            Properties("MMSProgramDocName").Value = Value
+        End Set
+    End Property
+
+    Public Overridable Property MMSProgramIsDeleted As Boolean Implements IMMSProgram.MMSProgramIsDeleted
+        Get
+            Dim objProperty As IProperty = Properties("MMSProgramIsDeleted", False)
+            If objProperty Is Nothing Then
+                Return Nothing
+            Else
+                Return CType(objProperty.Value, Boolean)
+            End If
+        End Get
+        Set(Value As Boolean)
+            Properties("MMSProgramIsDeleted").Value = Value
+        End Set
+    End Property
+
+    Public Overridable Property MMSProgramPowerState As String Implements IMMSProgram.MMSProgramPowerState
+        Get
+            Dim objProperty As IProperty = Properties("MMSProgramPowerState", False)
+            If objProperty Is Nothing Then
+                Return Nothing
+            Else
+                Return CType(objProperty.Value, String)
+            End If
+        End Get
+        Set(Value As String)
+            Properties("MMSProgramPowerState").Value = Value
+        End Set
+    End Property
+
+    Public Overridable Property MMSProgramPictureFile As String Implements IMMSProgram.MMSProgramPictureFile
+        Get
+            Dim objProperty As IProperty = Properties("MMSProgramPictureFile", False)
+            If objProperty Is Nothing Then
+                Return Nothing
+            Else
+                Return CType(objProperty.Value, String)
+            End If
+        End Get
+        Set(Value As String)
+            Properties("MMSProgramPictureFile").Value = Value
+        End Set
+    End Property
+
+    'Batch programs at End 1 of MMSBatchProgramComposition
+    Public Function GetBatchProgram() As IObjectDictionary Implements IMMSProgram.GetBatchProgram
+        Return GetBatchProgram(False)
+    End Function
+
+    Public Overridable Function GetBatchProgram(ByVal pblnCacheOnly As Boolean) As IObjectDictionary Implements IMMSProgram.GetBatchProgram
+        Return GetEnd2Relationships.GetRels("MMSBatchProgramComposition", pblnCacheOnly).GetEnd1s()
+    End Function
+
+    'Execute records at End 1 of MMSExecuteProgram
+    Public Function GetExecuteRecord() As IObjectDictionary Implements IMMSProgram.GetExecuteRecord
+        Return GetExecuteRecord(False)
+    End Function
+
+    Public Overridable Function GetExecuteRecord(ByVal pblnCacheOnly As Boolean) As IObjectDictionary Implements IMMSProgram.GetExecuteRecord
+        Return GetEnd2Relationships.GetRels("MMSExecuteProgram", pblnCacheOnly).GetEnd1s()
+    End Function
+
+    'Linked-in records at End 1 of MMSLinkedInProgram
+    Public Function GetLinkedIn() As IObjectDictionary Implements IMMSProgram.GetLinkedIn
+        Return GetLinkedIn(False)
+    End Function
+
+    Public Overridable Function GetLinkedIn(ByVal pblnCacheOnly As Boolean) As IObjectDictionary Implements IMMSProgram.GetLinkedIn
+        Return GetEnd2Relationships.GetRels("MMSLinkedInProgram", pblnCacheOnly).GetEnd1s()
+    End Function
+
+    'Factories at End 1 of MMSFactoryPrograms
+    Public Function GetFactory() As IObjectDictionary Implements IMMSProgram.GetFactory
+        Return GetFactory(False)
+    End Function
+
+    Public Overridable Function GetFactory(ByVal pblnCacheOnly As Boolean) As IObjectDictionary Implements IMMSProgram.GetFactory
+        Return GetEnd2Relationships.GetRels("MMSFactoryPrograms", pblnCacheOnly).GetEnd1s()
+    End Function
+
+    'Machines at End 1 of MMSMachinePrograms
+    Public Function GetMachine() As IObjectDictionary Implements IMMSProgram.GetMachine
+        Return GetMachine(False)
+    End Function
+
+    Public Overridable Function GetMachine(ByVal pblnCacheOnly As Boolean) As IObjectDictionary Implements IMMSProgram.GetMachine
+        Return GetEnd2Relationships.GetRels("MMSMachinePrograms", pblnCacheOnly).GetEnd1s()
+    End Function
+
+    'Scheduler tasks at End 2 of MMSProgramSchedulerTask
+    Public Function GetSchedulertask() As IObjectDictionary Implements IMMSProgram.GetSchedulertask
+        Return GetSchedulertask(False)
+    End Function
+
+    Public Overridable Function GetSchedulertask(ByVal pblnCacheOnly As Boolean) As IObjectDictionary Implements IMMSProgram.GetSchedulertask
+        Return GetEnd1Relationships.GetRels("MMSProgramSchedulerTask", pblnCacheOnly).GetEnd2s()
+    End Function
+
+#Region "IObject Methods"
+
+    ''' <summary>
+    ''' Each member passes the call on to the next IObject layer, MyNext("IObject").
+    ''' </summary>
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub Commit()
+        DirectCast(MyNext("IObject"), IObject).Commit()
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function Validate() As Boolean
+        Return DirectCast(MyNext("IObject"), IObject).Validate()
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnValidate(ByVal e As ValidateEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnValidate(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub Delete()
+        DirectCast(MyNext("IObject"), IObject).Delete()
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnDeleting(ByVal e As CancelEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnDeleting(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnDeleted(ByVal e As SuppressibleEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnDeleted(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnDelete(ByVal e As SuppressibleEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnDelete(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub Delete(ByVal pblnSuppressEvents As Boolean)
+        DirectCast(MyNext("IObject"), IObject).Delete(pblnSuppressEvents)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub Terminate()
+        DirectCast(MyNext("IObject"), IObject).Terminate()
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnTerminated(ByVal e As SuppressibleEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnTerminated(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnTerminate(ByVal e As SuppressibleEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnTerminate(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnTerminating(ByVal e As CancelEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnTerminating(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub Terminate(ByVal pblnSuppressEvents As Boolean)
+        DirectCast(MyNext("IObject"), IObject).Terminate(pblnSuppressEvents)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub DoDelete()
+        DirectCast(MyNext("IObject"), IObject).DoDelete()
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub BeginUpdate()
+        DirectCast(MyNext("IObject"), IObject).BeginUpdate()
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnUpdated(ByVal e As SuppressibleEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnUpdated(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnUpdating(ByVal e As CancelEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnUpdating(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnUpdatingValidation(ByVal e As CancelEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnUpdatingValidation(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnUpdate(ByVal e As UpdateEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnUpdate(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnCreated(ByVal e As SuppressibleEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnCreated(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function GetMethodsForConfig(ByVal e As GetMethodsArgs) As IObjectDictionary
+        Return DirectCast(MyNext("IObject"), IObject).GetMethodsForConfig(e)
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnGetMethodsForConfig(ByVal e As GetMethodsArgs)
+        DirectCast(MyNext("IObject"), IObject).OnGetMethodsForConfig(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub RollBack()
+        DirectCast(MyNext("IObject"), IObject).RollBack()
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function GetEdgeDefsForRealizedInterfacesForRole(ByVal pobjConfig As ISPFConfigurationItem) As IObjectDictionary
+        Return DirectCast(MyNext("IObject"), IObject).GetEdgeDefsForRealizedInterfacesForRole(pobjConfig)
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function GetEdgeDefsForRealizedInterfaces() As IObjectDictionary
+        Return DirectCast(MyNext("IObject"), IObject).GetEdgeDefsForRealizedInterfaces()
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function GetEdgeDefsForRealizedInterfaces(ByVal pblnForRole As Boolean, ByVal pobjConfig As ISPFConfigurationItem) As IObjectDictionary
+        Return DirectCast(MyNext("IObject"), IObject).GetEdgeDefsForRealizedInterfaces(pblnForRole, pobjConfig)
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnCreatingValidation(ByVal e As CancelEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnCreatingValidation(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnCreating(ByVal e As CancelEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnCreating(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function Copy(ByVal pobjObjectGraph As IObjectDictionary) As IObject
+        Return DirectCast(MyNext("IObject"), IObject).Copy(pobjObjectGraph)
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub FinishUpdate()
+        DirectCast(MyNext("IObject"), IObject).FinishUpdate()
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function Copy() As IObject
+        Return DirectCast(MyNext("IObject"), IObject).Copy()
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnCopying(ByVal e As CancelEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnCopying(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnCopied(ByVal e As CopyEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnCopied(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnCopy(ByVal e As CopyEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnCopy(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub BeginUpdate(ByVal pblnValidateClaim As Boolean)
+        DirectCast(MyNext("IObject"), IObject).BeginUpdate(pblnValidateClaim)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub BeginUpdate(ByVal pblnValidateClaim As Boolean, ByVal pblnSuppressEvents As Boolean)
+        DirectCast(MyNext("IObject"), IObject).BeginUpdate(pblnValidateClaim, pblnSuppressEvents)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function IsInterfaceToBeCopied(ByVal pstrInterfaceDefUID As String) As Boolean
+        Return DirectCast(MyNext("IObject"), IObject).IsInterfaceToBeCopied(pstrInterfaceDefUID)
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnCreate(ByVal e As CreateEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnCreate(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function GetRels(ByVal pstrEdgeDefUID As String) As IRelDictionary
+        Return DirectCast(MyNext("IObject"), IObject).GetRels(pstrEdgeDefUID)
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function IsPropertyToBeCopied(ByVal pstrPropertyDefUID As String) As Boolean
+        Return DirectCast(MyNext("IObject"), IObject).IsPropertyToBeCopied(pstrPropertyDefUID)
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub SetValueOnCopy(ByVal pobjNewProperty As IProperty, ByVal pobjProperty As IProperty)
+        DirectCast(MyNext("IObject"), IObject).SetValueOnCopy(pobjNewProperty, pobjProperty)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub SetUIDOnCopy(ByVal pobjNewObject As IObject, ByVal pobjObject As IObject)
+        DirectCast(MyNext("IObject"), IObject).SetUIDOnCopy(pobjNewObject, pobjObject)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function GetRelDefsForDragDrop(ByVal pobjSourceObject As IObject, ByVal pobjUserAccessGroups As IObjectDictionary, ByRef pobjGRDDArgs As GetRelDefsForDragDropArgs) As StructuredObjectCollection
+        Return DirectCast(MyNext("IObject"), IObject).GetRelDefsForDragDrop(pobjSourceObject, pobjUserAccessGroups, pobjGRDDArgs)
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnRelationshipRemoved(ByVal e As RelEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnRelationshipRemoved(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnRelationshipRemoving(ByVal e As RelEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnRelationshipRemoving(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnRelationshipAdded(ByVal e As RelEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnRelationshipAdded(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function GetMethodsForRHMConsideration(ByVal pobjValidRoles As IObjectDictionary, ByVal e As GetMethodsArgs) As IObjectDictionary
+        Return DirectCast(MyNext("IObject"), IObject).GetMethodsForRHMConsideration(pobjValidRoles, e)
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function IsDeletedObj() As Boolean
+        Return DirectCast(MyNext("IObject"), IObject).IsDeletedObj()
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function IsTerminated() As Boolean
+        Return DirectCast(MyNext("IObject"), IObject).IsTerminated()
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnRelationshipAdd(ByVal e As RelEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnRelationshipAdd(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnRelationshipAdding(ByVal e As RelEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnRelationshipAdding(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function GetEdgeCount(ByVal pstrDefUID As String) As Integer
+        Return DirectCast(MyNext("IObject"), IObject).GetEdgeCount(pstrDefUID)
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function Copy(ByVal pobjContainer As IContainer) As IObject
+        Return DirectCast(MyNext("IObject"), IObject).Copy(pobjContainer)
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function Copy(ByVal pobjObjectGraph As IObjectDictionary, ByVal pobjContainer As IContainer, ByVal pblnSuppressEvents As Boolean) As IObject
+        Return DirectCast(MyNext("IObject"), IObject).Copy(pobjObjectGraph, pobjContainer, pblnSuppressEvents)
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub OnRelationshipUpdating(ByVal e As RelEventArgs)
+        DirectCast(MyNext("IObject"), IObject).OnRelationshipUpdating(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function GetIconName() As String
+        Return DirectCast(MyNext("IObject"), IObject).GetIconName()
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function OnGetIconNamePrefix() As String
+        Return DirectCast(MyNext("IObject"), IObject).OnGetIconNamePrefix()
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function OnGetIconNameSuffix() As String
+        Return DirectCast(MyNext("IObject"), IObject).OnGetIconNameSuffix()
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function ResolveConflicts(ByVal pobjChanges As CompareObjectsResult) As IObject
+        Return DirectCast(MyNext("IObject"), IObject).ResolveConflicts(pobjChanges)
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function GetConfig() As ISPFConfigurationItem
+        Return DirectCast(MyNext("IObject"), IObject).GetConfig()
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function GetDomain() As ISPFDomain
+        Return DirectCast(MyNext("IObject"), IObject).GetDomain()
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function GetEquivalentUIDinParentConfig() As String
+        Return DirectCast(MyNext("IObject"), IObject).GetEquivalentUIDInParentConfig()
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub CompareObjectToParentConfig(ByVal pobjRefObj As IObject, ByVal pobjHighObj As IObject, ByRef phshprocessedObjects As System.Collections.Hashtable, ByRef pobjResult As CompareObjectsResult, ByVal pobjMode As APIs.ConfigManagement.CompareObjsToHigherConfig.Mode)
+        DirectCast(MyNext("IObject"), IObject).CompareObjectToParentConfig(pobjRefObj, pobjHighObj, phshprocessedObjects, pobjResult, pobjMode)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function GetMostSpecializedViewDefs() As IObjectDictionary
+        Return DirectCast(MyNext("IObject"), IObject).GetMostSpecializedViewDefs()
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function GetIncludesObjects() As IObjectDictionary
+        Return DirectCast(MyNext("IObject"), IObject).GetIncludesObjects()
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Sub UniqueKeyValidation(ByRef e As CancelEventArgs)
+        DirectCast(MyNext("IObject"), IObject).UniqueKeyValidation(e)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function IsUniqueKeyUniqueInConfig() As Boolean
+        Return DirectCast(MyNext("IObject"), IObject).IsUniqueKeyUniqueInConfig()
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function IsUniqueKeyUnique() As Boolean
+        Return DirectCast(MyNext("IObject"), IObject).IsUniqueKeyUnique()
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function IsUniqueChecksOnOBIDandUpdateState(ByVal parrOBIDs As System.Collections.ArrayList) As Boolean
+        Return DirectCast(MyNext("IObject"), IObject).IsUniqueChecksOnOBIDAndUpdateState(parrOBIDs)
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function IsObjectBeingClaimedOrPreviouslyClaimed(ByRef e As ValidateForClaimEventArgs) As Boolean
+        Return DirectCast(MyNext("IObject"), IObject).IsObjectBeingClaimedOrPreviouslyClaimed(e)
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function ChangeClassDefinition(ByVal pstrTargetClassDefName As String, ByVal pstrDomainUID As String, ByVal pstrRemovedInterfaceUIDs As IEnumerable(Of String), ByVal pstrRemovedPropertyUIDs As IEnumerable(Of String), ByVal pcolRelUidsToExclude As IEnumerable(Of String)) As IObject
+        Return DirectCast(MyNext("IObject"), IObject).ChangeClassDefinition(pstrTargetClassDefName, pstrDomainUID, pstrRemovedInterfaceUIDs, pstrRemovedPropertyUIDs, pcolRelUidsToExclude)
+    End Function
+
+    <System.Diagnostics.DebuggerStepThroughAttribute()> _
+    Public Overrides Function ChangeClassDefinition(ByVal pstrTargetClassDefName As String, ByVal pstrDomainUID As String, ByVal pcolRelUidsToExclude As IEnumerable(Of String)) As IObject
+        Return DirectCast(MyNext("IObject"), IObject).ChangeClassDefinition(pstrTargetClassDefName, pstrDomainUID, pcolRelUidsToExclude)
+    End Function
+
+#End Region
+
+End Class
+
+End Namespace
