@@ -77,7 +77,12 @@ Public Class frmHelp
         TopicText = pstrTopicText
         Size = New Drawing.Size(520, 360)
         StartPosition = FormStartPosition.CenterParent
+        Dim lobjClose As New Button With {.Text = "Close", .DialogResult = DialogResult.Cancel, .Dock = DockStyle.Bottom}
         Controls.Add(New TextBox With {.Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Vertical, .Dock = DockStyle.Fill, .Text = pstrTopicText})
+        Controls.Add(lobjClose)
+        AcceptButton = lobjClose
+        CancelButton = lobjClose
+        ActiveControl = lobjClose
     End Sub
 
     Public Shadows Function ShowDialog() As DialogResult

@@ -2,29 +2,38 @@ Imports SPFServerManager
 
 ''' <summary>
 ''' Each job of the snap-in, run as the console stand-in's start runs it (modStart.Start loads the
-''' snap-in; selecting its node and clicking a tool strip item are SelectNode and RunCommand), on two
-''' sites laid out in a temp folder. Dialogs are answered through modHelp.DialogAnswer.
+''' snap-in; clicking its node and a tool strip item are SelectNode and RunCommand), on two sites laid
+''' out in a temp folder. Dialogs are answered through modHelp.DialogAnswer.
 ''' </summary>
 Public Class SnapInJobTests
     Implements IDisposable
 
     Private ReadOnly mobjLayout As New SiteLayout
     Private ReadOnly mcolMessages As New List(Of String)
-    Private ReadOnly mobjConsole As frmConsole
+    Private mobjConsole As frmConsole
 
     Public Sub New()
         DialogAnswer = Function(pobjDialog)
                            If TypeOf pobjDialog Is String Then mcolMessages.Add(CStr(pobjDialog))
                            Return DialogResult.OK
                        End Function
-        mobjConsole = modStart.Start(mobjLayout.Settings())
-        mobjConsole.Show()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         DialogAnswer = Nothing
-        mobjConsole.Dispose()
+        mobjConsole?.Dispose()
         mobjLayout.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' The start with the layout's settings, then a click on the snap-in's node.
+    ''' </summary>
+    Private Sub StartConsole(Optional ByVal pstrActiveSite As String = "PlantA")
+        Dim lcolSettings = mobjLayout.Settings()
+        lcolSettings("ActiveSite") = pstrActiveSite
+        mobjConsole = modStart.Start(lcolSettings)
+        mobjConsole.Show()
+        mobjConsole.SelectNode(mobjConsole.SnapInNode)
     End Sub
 
     Private Function ListRows() As Dictionary(Of String, String)
@@ -37,7 +46,7 @@ Public Class SnapInJobTests
 
     <Fact>
     Public Sub ListDisplay_ShowsTheKeys_WritesTheMissingOnesAndMakesTheViewDirectory()
-        mobjConsole.SelectNode(mobjConsole.SnapInNode)
+        StartConsole()
 
         Dim lcolRows = ListRows()
         Assert.Equal({"MMSViewDirHostIP", "CLMLicenseURL", "MMSViewDir"}, lcolRows.Keys.ToArray())
@@ -55,10 +64,29 @@ Public Class SnapInJobTests
     End Sub
 
     <Fact>
+    Public Sub ListDisplay_AnExistingViewDirectoryWinsForEverySite()
+        Dim strExisting As String = Path.Combine(mobjLayout.Root, "ExistingViewDir")
+        Dim lobjIIS As XmlDocument = SiteLayout.Load(mobjLayout.IISConfig)
+        Dim lobjDirectory As XmlElement = lobjIIS.CreateElement("virtualDirectory")
+        lobjDirectory.SetAttribute("path", "/MMSViewDir")
+        lobjDirectory.SetAttribute("physicalPath", strExisting)
+        lobjIIS.SelectSingleNode("//application[@path='/']").AppendChild(lobjDirectory)
+        lobjIIS.Save(mobjLayout.IISConfig)
+
+        StartConsole()
+
+        Assert.False(Directory.Exists(mobjLayout.ViewDir))
+        For Each strSite As String In mobjLayout.Sites
+            Assert.Equal(strExisting, SiteLayout.AppSetting(mobjLayout.AppServerConfig(strSite), "MMSViewDir"))
+            Assert.Equal(strExisting, SiteLayout.AppSetting(mobjLayout.FileServiceWebConfig(strSite), "MMSViewDir"))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub EditProperties_SavingMMSViewDir_MovesTheViewDirectoryForEverySite()
         Dim strNewViewDir As String = Path.Combine(mobjLayout.Root, "NewViewDir")
         Dim strCategory As String = Nothing
-        mobjConsole.SelectNode(mobjConsole.SnapInNode)
+        StartConsole()
         mobjConsole.ListView.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "MMSViewDir").Selected = True
         DialogAnswer = Function(pobjDialog)
                            Dim lobjProperty As SvrMgrProperty = CType(CType(pobjDialog, frmPropGrid).PropertiesCollection("MMSViewDir"), SvrMgrProperty)
@@ -81,11 +109,11 @@ Public Class SnapInJobTests
     <Fact>
     Public Sub NodeHelp_ShowsTheMMSTopicOfTheHelpFile()
         Dim strTopic As String = Nothing
+        StartConsole()
         DialogAnswer = Function(pobjDialog)
                            strTopic = CType(pobjDialog, frmHelp).TopicText
                            Return DialogResult.OK
                        End Function
-        mobjConsole.SelectNode(mobjConsole.SnapInNode)
 
         mobjConsole.RunCommand("NodeHelp")
 
@@ -94,7 +122,7 @@ Public Class SnapInJobTests
 
     <Fact>
     Public Sub Upgrade_AddsMMSToEverySite()
-        mobjConsole.SelectNode(mobjConsole.SnapInNode)
+        StartConsole()
 
         mobjConsole.RunCommand("UpgradeMMS")
 
@@ -123,14 +151,40 @@ Public Class SnapInJobTests
     End Sub
 
     <Fact>
+    Public Sub Upgrade_RunTwice_AddsNothingTwice()
+        StartConsole()
+
+        mobjConsole.RunCommand("UpgradeMMS")
+        mobjConsole.RunCommand("UpgradeMMS")
+
+        Assert.Empty(mcolMessages)
+        Assert.Equal(2, SiteLayout.Load(mobjLayout.SitePath("PlantA", "Settings.xml")).SelectNodes("configuration/server/modules/module").Count)
+        Assert.Equal(2, SiteLayout.Load(mobjLayout.SitePath("PlantAConfigSvc", "SPFSharedSettings", "SpecializationValues.xml")).SelectNodes("SpecializationValues/SpecializationValue").Count)
+        Assert.Equal(1, SiteLayout.Load(mobjLayout.ServerManagerXML).SelectNodes("/configuration/MimeTypes/add[@key='.mms']").Count)
+        Assert.Equal(1, SiteLayout.Load(mobjLayout.IISConfig).SelectNodes("/configuration/location[@path='Default Web Site/PlantA']//mimeMap[@fileExtension='.mms']").Count)
+    End Sub
+
+    <Fact>
     Public Sub Upgrade_WithoutMMSServerManagerSettings_SaysSoAndChangesNoSite()
         File.Delete(mobjLayout.MMSServerManagerSettings)
-        mobjConsole.SelectNode(mobjConsole.SnapInNode)
+        StartConsole()
 
         mobjConsole.RunCommand("UpgradeMMS")
 
         Dim strMessage As String = Assert.Single(mcolMessages)
         Assert.Contains("Can't find MMSServerManagerSettings.xml file in folder " & Path.GetDirectoryName(mobjLayout.MMSServerManagerSettings) & ".", strMessage)
+        Assert.False(File.Exists(mobjLayout.SitePath("PlantA", "Bin", "MMSServerModule.dll")))
+    End Sub
+
+    <Fact>
+    Public Sub Upgrade_WithoutTheActiveSite_SaysSoAndChangesNothing()
+        StartConsole("PlantC")
+
+        mobjConsole.RunCommand("UpgradeMMS")
+
+        Assert.Empty(mobjConsole.ListView.Items)
+        Assert.Contains("No active SPF site has found.", Assert.Single(mcolMessages))
+        Assert.Null(SiteLayout.AppSetting(mobjLayout.AppServerConfig("PlantA"), "MMSViewDir"))
         Assert.False(File.Exists(mobjLayout.SitePath("PlantA", "Bin", "MMSServerModule.dll")))
     End Sub
 
