@@ -1,3 +1,4 @@
+Imports SPF.Server.Utilities
 Imports SPF.Server.Schema.Collections
 Imports SPF.Common.Constants
 Imports SPF.Diagnostics

@@ -2,7 +2,7 @@ Imports SPF.Server.DataAccess
 Imports SPF.Server.Components.Core.APIs
 Imports SPF.Server.Components.Core.Schema
 Imports SPF.Server.Components.Core.Serialization
-Imports SPF.Server.Components.Core.Schema.Interface.Generated
+Imports SPF.Server.Schema.Interface.Generated
 Imports SPF.Server.Context
 Imports SPF.Server.Utilities
 Imports SPF.Server.Schema.Model

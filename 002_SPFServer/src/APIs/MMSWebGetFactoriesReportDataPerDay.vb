@@ -4,7 +4,7 @@ Imports SPF.Server.Components.Core.BusinessObject
 Imports SPF.Server.Components.Core.Schema
 Imports SPF.Server.Components.Core.Serialization
 Imports SPF.Server.Components.Core.Schema.Collections
-Imports SPF.Server.Components.Core.Schema.Interface.Generated
+Imports SPF.Server.Schema.Interface.Generated
 Imports SPF.Server.Context
 Imports SPF.Server.Schema.Collections
 Imports SPF.Server.Utilities

@@ -72,7 +72,7 @@ Public Class RunProgramDownloadTask
         Catch ex As Exception
             ' Every failure surfaces as SPFException 1329, with the original exception kept as the
             ' inner exception.
-            Throw New SPF.SPFException(1329, "There was an error validating the objects", ex)
+            Throw New SPF.Server.SPFException(1329, "There was an error validating the objects", ex)
         Finally
             SPFRequestContext.Instance.IgnoreConfiguration = pbOldIgnoreConfig
         End Try

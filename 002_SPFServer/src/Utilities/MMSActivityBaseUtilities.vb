@@ -113,8 +113,8 @@ Namespace Utilities
             objSPFSQL.AppendLine("AND TERMINATIONDATE = '9999/12/31-23:59:59:999' ")
             Dim objDataTable As System.Data.DataTable = OnExecuteDataTable(objSPFSQL)
             Dim strMachineName As String = String.Empty
-            If Not TypeOf objDataTable(0)(0) Is System.DBNull Then
-                strMachineName = objDataTable(0)(0).ToString
+            If Not TypeOf objDataTable.Rows(0)(0) Is System.DBNull Then
+                strMachineName = objDataTable.Rows(0)(0).ToString
             End If
 
             If String.IsNullOrEmpty(strMachineName) Then
@@ -417,7 +417,7 @@ Namespace Utilities
             Dim objLoginMachines1 As IObjectDictionary
             If objLoginRecords.Count > 0 Then
                 objLoginMachines1 = CType(CType(objLoginRecords, IObjectDictionary).GetEnd1Relationships().GetRels("MMSLoginRecordMachine"), 
-                    IRelationshipDictionary).GetEnd2s()
+                    IRelDictionary).GetEnd2s()
                 Dim objEnumerator As IObjectEnumerator
                 objEnumerator = CType(objLoginRecords, IObjectDictionary).GetEnumerator()
                 Do While objEnumerator.MoveNext

@@ -477,7 +477,7 @@ Public Class MMSMachineStatusUtilities
             Dim strServiceURL As String = MMSCommonUtilities.GetMMSServiceURL()
 
             Tracing.Info(TracingTypes.MMSSpecific, "Request XML for GetMachineLastPulse: " & lxmlDocRequest.FirstChild.OuterXml)
-            Dim lwsMMSService As New Global.MMSWebService(strServiceURL & "MMSWebService.asmx", 600000, Nothing)
+            Dim lwsMMSService As New MMSWebService(strServiceURL & "MMSWebService.asmx", 600000, Nothing)
             Dim lxmlAllMachinesStatus As XmlElement = CType(lwsMMSService.MachinesStatus(lxmlDocRequest.FirstChild), XmlElement)
             Dim lxmlDoc As XmlDocument = lxmlAllMachinesStatus.OwnerDocument
             Tracing.Info(TracingTypes.MMSSpecific, "Reply XML for GetMachineLastPulse: " & lxmlAllMachinesStatus.OuterXml)

@@ -127,7 +127,7 @@ Public Class UtilizationRecord
 
                 ' Get & Set Machine Utilization
                 SPFRequestContext.Instance.Transaction.Begin()
-                If meUtilizationType = UtilizationType.Nothing OrElse meUtilizationType = UtilizationType.MachineAndUser Then
+                If meUtilizationType = UtilizationType.MachineOnly OrElse meUtilizationType = UtilizationType.MachineAndUser Then
                     If GetMachines IsNot Nothing AndAlso GetMachines.Count > 0 Then
                         ' GetMachines has just filled mobjMachines, so the enumerator walks the
                         ' same collection.

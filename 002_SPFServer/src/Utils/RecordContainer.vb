@@ -1,7 +1,7 @@
 Imports System.Runtime.Caching
 Imports SPF.Server.Schema.Interface.Generated
 Imports SPF.Server.Utilities
-Namespace Utils
+Namespace Utilities
 ''' <summary>
 ''' Holds the records for one cache key, tied to the session ID it was created with.
 ''' </summary>

@@ -2,7 +2,7 @@ Imports System.Runtime.Caching
 Imports SPF.Server.Schema.Interface.Generated
 Imports SPF.Server.Utilities
 Imports SPF.Server.Context
-Namespace Utils
+Namespace Utilities
 Public Class UtilizationCache
 
     Private Shared mobjSyncLock As New Object

@@ -137,7 +137,7 @@ Namespace Schema.Interface.Generated
 			' folder is End2 and its parent is End1, while GetSubfolders reads the same definition
 			' with this folder as End1. Swapping the ends would return children instead of the
 			' parent.
-			Dim objRel As SPF.Server.Schema.Model.IRel = Me.GetEnd2Relationships.GetRel("MMSFolderSubFolder", pblnCacheOnly)
+			Dim objRel As SPF.Server.Schema.Interface.Generated.IRel = Me.GetEnd2Relationships.GetRel("MMSFolderSubFolder", pblnCacheOnly)
 			If objRel IsNot Nothing Then
 				' The End1 object is taken through its IMMSFolder interface before the cast, so
 				' the caller gets the folder interface rather than the raw end object.
@@ -327,7 +327,7 @@ Namespace Schema.Interface.Generated
 
 		''' <summary>This method is overridden to delegate it's implementation to the next inherited dynamic class.</summary>
 		<DebuggerStepThrough()> _
-		Public Overrides Function GetEdgeDefsForRealizedInterfacesForRole(ByVal pobjConfig As SPF.Server.Schema.Interface.ISPFConfigurationItem) As SPF.Server.Schema.Collections.IObjectDictionary
+		Public Overrides Function GetEdgeDefsForRealizedInterfacesForRole(ByVal pobjConfig As SPF.Server.Schema.Interface.Generated.ISPFConfigurationItem) As SPF.Server.Schema.Collections.IObjectDictionary
 			' The configuration item is passed through as given, including Nothing, and any
 			' handling of it belongs to the next layer.
 			Return DirectCast(MyNext("IObject"), IObject).GetEdgeDefsForRealizedInterfacesForRole(pobjConfig)
@@ -341,7 +341,7 @@ Namespace Schema.Interface.Generated
 
 		''' <summary>This method is overridden to delegate it's implementation to the next inherited dynamic class.</summary>
 		<DebuggerStepThrough()> _
-		Public Overrides Function GetEdgeDefsForRealizedInterfaces(ByVal pblnForRole As Boolean, ByVal pobjConfig As SPF.Server.Schema.Interface.ISPFConfigurationItem) As SPF.Server.Schema.Collections.IObjectDictionary
+		Public Overrides Function GetEdgeDefsForRealizedInterfaces(ByVal pblnForRole As Boolean, ByVal pobjConfig As SPF.Server.Schema.Interface.Generated.ISPFConfigurationItem) As SPF.Server.Schema.Collections.IObjectDictionary
 			Return DirectCast(MyNext("IObject"), IObject).GetEdgeDefsForRealizedInterfaces(pblnForRole, pobjConfig)
 		End Function
 
@@ -359,7 +359,7 @@ Namespace Schema.Interface.Generated
 
 		''' <summary>This method is overridden to delegate it's implementation to the next inherited dynamic class.</summary>
 		<DebuggerStepThrough()> _
-		Public Overrides Function Copy(ByVal pobjObjectGraph As SPF.Server.Schema.Collections.IObjectDictionary) As SPF.Server.Schema.Model.IObject
+		Public Overrides Function Copy(ByVal pobjObjectGraph As SPF.Server.Schema.Collections.IObjectDictionary) As SPF.Server.Schema.Interface.Generated.IObject
 			' The four Copy overloads are independent forwards. None of them calls another Copy
 			' overload in this class.
 			Return DirectCast(MyNext("IObject"), IObject).Copy(pobjObjectGraph)
@@ -373,7 +373,7 @@ Namespace Schema.Interface.Generated
 
 		''' <summary>This method is overridden to delegate it's implementation to the next inherited dynamic class.</summary>
 		<DebuggerStepThrough()> _
-		Public Overrides Function Copy() As SPF.Server.Schema.Model.IObject
+		Public Overrides Function Copy() As SPF.Server.Schema.Interface.Generated.IObject
 			Return DirectCast(MyNext("IObject"), IObject).Copy()
 		End Function
 
@@ -441,13 +441,13 @@ Namespace Schema.Interface.Generated
 
 		''' <summary>This method is overridden to delegate it's implementation to the next inherited dynamic class.</summary>
 		<DebuggerStepThrough()> _
-		Public Overrides Sub SetUIDOnCopy(ByVal pobjNewObject As SPF.Server.Schema.Model.IObject, ByVal pobjObject As SPF.Server.Schema.Model.IObject)
+		Public Overrides Sub SetUIDOnCopy(ByVal pobjNewObject As SPF.Server.Schema.Interface.Generated.IObject, ByVal pobjObject As SPF.Server.Schema.Interface.Generated.IObject)
 			DirectCast(MyNext("IObject"), IObject).SetUIDOnCopy(pobjNewObject, pobjObject)
 		End Sub
 
 		''' <summary>This method is overridden to delegate it's implementation to the next inherited dynamic class.</summary>
 		<DebuggerStepThrough()> _
-		Public Overrides Function GetRelDefsForDragDrop(ByVal pobjSourceObject As SPF.Server.Schema.Model.IObject, ByVal pobjUserAccessGroups As SPF.Server.Schema.Collections.IObjectDictionary, ByRef pobjGRDDArgs As SPF.Server.Schema.Model.GetRelDefsForDragDropArgs) As SPF.Server.Schema.Model.StructuredObjectCollection
+		Public Overrides Function GetRelDefsForDragDrop(ByVal pobjSourceObject As SPF.Server.Schema.Interface.Generated.IObject, ByVal pobjUserAccessGroups As SPF.Server.Schema.Collections.IObjectDictionary, ByRef pobjGRDDArgs As SPF.Server.Schema.Model.GetRelDefsForDragDropArgs) As SPF.Server.Schema.Model.StructuredObjectCollection
 			' pobjGRDDArgs keeps ByRef to match the overridden signature, and it is handed on as
 			' received.
 			Return DirectCast(MyNext("IObject"), IObject).GetRelDefsForDragDrop(pobjSourceObject, pobjUserAccessGroups, pobjGRDDArgs)
@@ -509,13 +509,13 @@ Namespace Schema.Interface.Generated
 
 		''' <summary>This method is overridden to delegate it's implementation to the next inherited dynamic class.</summary>
 		<DebuggerStepThrough()> _
-		Public Overrides Function Copy(ByVal pobjContainer As SPF.Server.Schema.Collections.IContainer) As SPF.Server.Schema.Model.IObject
+		Public Overrides Function Copy(ByVal pobjContainer As SPF.Server.Schema.Collections.IContainer) As SPF.Server.Schema.Interface.Generated.IObject
 			Return DirectCast(MyNext("IObject"), IObject).Copy(pobjContainer)
 		End Function
 
 		''' <summary>This method is overridden to delegate it's implementation to the next inherited dynamic class.</summary>
 		<DebuggerStepThrough()> _
-		Public Overrides Function Copy(ByVal pobjObjectGraph As SPF.Server.Schema.Collections.IObjectDictionary, ByVal pobjContainer As SPF.Server.Schema.Collections.IContainer, ByVal pblnSuppressEvents As Boolean) As SPF.Server.Schema.Model.IObject
+		Public Overrides Function Copy(ByVal pobjObjectGraph As SPF.Server.Schema.Collections.IObjectDictionary, ByVal pobjContainer As SPF.Server.Schema.Collections.IContainer, ByVal pblnSuppressEvents As Boolean) As SPF.Server.Schema.Interface.Generated.IObject
 			' pblnSuppressEvents is passed on unchanged, and this layer raises no events of its
 			' own during a copy.
 			Return DirectCast(MyNext("IObject"), IObject).Copy(pobjObjectGraph, pobjContainer, pblnSuppressEvents)
@@ -547,19 +547,19 @@ Namespace Schema.Interface.Generated
 
 		''' <summary>This method is overridden to delegate it's implementation to the next inherited dynamic class.</summary>
 		<DebuggerStepThrough()> _
-		Public Overrides Function ResolveConflicts(ByVal pobjChanges As SPF.Server.Schema.Model.CompareObjectsResult) As SPF.Server.Schema.Model.IObject
+		Public Overrides Function ResolveConflicts(ByVal pobjChanges As SPF.Server.Schema.Model.CompareObjectsResult) As SPF.Server.Schema.Interface.Generated.IObject
 			Return DirectCast(MyNext("IObject"), IObject).ResolveConflicts(pobjChanges)
 		End Function
 
 		''' <summary>This method is overridden to delegate it's implementation to the next inherited dynamic class.</summary>
 		<DebuggerStepThrough()> _
-		Public Overrides Function GetConfig() As SPF.Server.Schema.Interface.ISPFConfigurationItem
+		Public Overrides Function GetConfig() As SPF.Server.Schema.Interface.Generated.ISPFConfigurationItem
 			Return DirectCast(MyNext("IObject"), IObject).GetConfig()
 		End Function
 
 		''' <summary>This method is overridden to delegate it's implementation to the next inherited dynamic class.</summary>
 		<DebuggerStepThrough()> _
-		Public Overrides Function GetDomain() As SPF.Server.Schema.Interface.ISPFDomain
+		Public Overrides Function GetDomain() As SPF.Server.Schema.Interface.Generated.ISPFDomain
 			Return DirectCast(MyNext("IObject"), IObject).GetDomain()
 		End Function
 
@@ -573,7 +573,7 @@ Namespace Schema.Interface.Generated
 
 		''' <summary>This method is overridden to delegate it's implementation to the next inherited dynamic class.</summary>
 		<DebuggerStepThrough()> _
-		Public Overrides Sub CompareObjectToParentConfig(ByVal pobjRefObj As SPF.Server.Schema.Model.IObject, ByVal pobjHighObj As SPF.Server.Schema.Model.IObject, ByRef phshprocessedObjects As System.Collections.Hashtable, ByRef pobjResult As SPF.Server.Schema.Model.CompareObjectsResult, ByVal pobjMode As SPF.Server.APIs.ConfigManagement.CompareObjsToHigherConfig.Mode)
+		Public Overrides Sub CompareObjectToParentConfig(ByVal pobjRefObj As SPF.Server.Schema.Interface.Generated.IObject, ByVal pobjHighObj As SPF.Server.Schema.Interface.Generated.IObject, ByRef phshprocessedObjects As System.Collections.Hashtable, ByRef pobjResult As SPF.Server.Schema.Model.CompareObjectsResult, ByVal pobjMode As SPF.Server.APIs.ConfigManagement.CompareObjsToHigherConfig.Mode)
 			' Both ByRef parameters must keep ByRef to match the overridden signature. This layer
 			' passes them on without reading or changing them.
 			DirectCast(MyNext("IObject"), IObject).CompareObjectToParentConfig(pobjRefObj, pobjHighObj, phshprocessedObjects, pobjResult, pobjMode)
@@ -629,13 +629,13 @@ Namespace Schema.Interface.Generated
 
 		''' <summary>This method is overridden to delegate it's implementation to the next inherited dynamic class.</summary>
 		<DebuggerStepThrough()> _
-		Public Overrides Function ChangeClassDefinition(ByVal pstrTargetClassDefName As String, ByVal pstrDomainUID As String, ByVal pstrRemovedInterfaceUIDs As System.Collections.Generic.IEnumerable(Of String), ByVal pstrRemovedPropertyUIDs As System.Collections.Generic.IEnumerable(Of String), ByVal pcolRelUidsToExclude As System.Collections.Generic.IEnumerable(Of String)) As SPF.Server.Schema.Model.IObject
+		Public Overrides Function ChangeClassDefinition(ByVal pstrTargetClassDefName As String, ByVal pstrDomainUID As String, ByVal pstrRemovedInterfaceUIDs As System.Collections.Generic.IEnumerable(Of String), ByVal pstrRemovedPropertyUIDs As System.Collections.Generic.IEnumerable(Of String), ByVal pcolRelUidsToExclude As System.Collections.Generic.IEnumerable(Of String)) As SPF.Server.Schema.Interface.Generated.IObject
 			Return DirectCast(MyNext("IObject"), IObject).ChangeClassDefinition(pstrTargetClassDefName, pstrDomainUID, pstrRemovedInterfaceUIDs, pstrRemovedPropertyUIDs, pcolRelUidsToExclude)
 		End Function
 
 		''' <summary>This method is overridden to delegate it's implementation to the next inherited dynamic class.</summary>
 		<DebuggerStepThrough()> _
-		Public Overrides Function ChangeClassDefinition(ByVal pstrTargetClassDefName As String, ByVal pstrDomainUID As String, ByVal pcolRelUidsToExclude As System.Collections.Generic.IEnumerable(Of String)) As SPF.Server.Schema.Model.IObject
+		Public Overrides Function ChangeClassDefinition(ByVal pstrTargetClassDefName As String, ByVal pstrDomainUID As String, ByVal pcolRelUidsToExclude As System.Collections.Generic.IEnumerable(Of String)) As SPF.Server.Schema.Interface.Generated.IObject
 			' The shorter ChangeClassDefinition does not call the longer one here. Both go
 			' straight to the next layer, which decides how the omitted removal lists are treated.
 			Return DirectCast(MyNext("IObject"), IObject).ChangeClassDefinition(pstrTargetClassDefName, pstrDomainUID, pcolRelUidsToExclude)

@@ -52,7 +52,7 @@ Namespace Schema.Interface.Generated
         ''' DebuggerStepThrough makes the debugger step over these one-line forwarders, so stepping
         ''' into a call lands in the next layer instead of here.
         ''' </summary>
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub Commit()
             ' Every override in this class follows this pattern. It fetches the "IObject" layer
             ' through MyNext, casts it, and calls the same member with the same arguments. If
@@ -63,34 +63,34 @@ Namespace Schema.Interface.Generated
             CType(MyNext("IObject"), IObject).Commit()
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function Validate() As Boolean
             ' The result comes only from the next layer. This class adds no check on MMSOrgID, so
             ' an empty or missing identifier passes or fails exactly as the next layer decides.
             Return CType(MyNext("IObject"), IObject).Validate
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnValidate(ByVal e As SPF.Server.Schema.Model.ValidateEventArgs)
             CType(MyNext("IObject"), IObject).OnValidate(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub Delete()
             CType(MyNext("IObject"), IObject).Delete()
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnDeleting(ByVal e As SPF.Server.Schema.Model.CancelEventArgs)
             CType(MyNext("IObject"), IObject).OnDeleting(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnDeleted(ByVal e As SPF.Server.Schema.Model.SuppressibleEventArgs)
             CType(MyNext("IObject"), IObject).OnDeleted(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnDelete(ByVal e As SPF.Server.Schema.Model.SuppressibleEventArgs)
             CType(MyNext("IObject"), IObject).OnDelete(e)
         End Sub
@@ -101,179 +101,179 @@ Namespace Schema.Interface.Generated
         ''' overriding one overload here leaves the other unchanged. The same holds for the
         ''' Terminate, BeginUpdate and Copy overloads.
         ''' </summary>
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub Delete(ByVal pblnSuppressEvents As Boolean)
             CType(MyNext("IObject"), IObject).Delete(pblnSuppressEvents)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub Terminate()
             CType(MyNext("IObject"), IObject).Terminate()
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnTerminated(ByVal e As SPF.Server.Schema.Model.SuppressibleEventArgs)
             CType(MyNext("IObject"), IObject).OnTerminated(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnTerminate(ByVal e As SPF.Server.Schema.Model.SuppressibleEventArgs)
             CType(MyNext("IObject"), IObject).OnTerminate(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnTerminating(ByVal e As SPF.Server.Schema.Model.CancelEventArgs)
             CType(MyNext("IObject"), IObject).OnTerminating(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub Terminate(ByVal pblnSuppressEvents As Boolean)
             CType(MyNext("IObject"), IObject).Terminate(pblnSuppressEvents)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub DoDelete()
             CType(MyNext("IObject"), IObject).DoDelete()
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub BeginUpdate()
             CType(MyNext("IObject"), IObject).BeginUpdate()
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnUpdated(ByVal e As SPF.Server.Schema.Model.SuppressibleEventArgs)
             CType(MyNext("IObject"), IObject).OnUpdated(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnUpdating(ByVal e As SPF.Server.Schema.Model.CancelEventArgs)
             CType(MyNext("IObject"), IObject).OnUpdating(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnUpdatingValidation(ByVal e As SPF.Server.Schema.Model.CancelEventArgs)
             CType(MyNext("IObject"), IObject).OnUpdatingValidation(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnUpdate(ByVal e As SPF.Server.Schema.Model.UpdateEventArgs)
             CType(MyNext("IObject"), IObject).OnUpdate(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnCreated(ByVal e As SPF.Server.Schema.Model.SuppressibleEventArgs)
             CType(MyNext("IObject"), IObject).OnCreated(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function GetMethodsForConfig(ByVal e As SPF.Server.Schema.Model.GetMethodsArgs) As SPF.Server.Schema.Collections.IObjectDictionary
             Return CType(MyNext("IObject"), IObject).GetMethodsForConfig(e)
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnGetMethodsForConfig(ByVal e As SPF.Server.Schema.Model.GetMethodsArgs)
             CType(MyNext("IObject"), IObject).OnGetMethodsForConfig(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub RollBack()
             CType(MyNext("IObject"), IObject).RollBack()
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
-        Public Overrides Function GetEdgeDefsForRealizedInterfacesForRole(ByVal pobjConfig As SPF.Server.Schema.Model.ISPFConfigurationItem) As SPF.Server.Schema.Collections.IObjectDictionary
+        <DebuggerStepThrough()>
+        Public Overrides Function GetEdgeDefsForRealizedInterfacesForRole(ByVal pobjConfig As SPF.Server.Schema.Interface.Generated.ISPFConfigurationItem) As SPF.Server.Schema.Collections.IObjectDictionary
             Return CType(MyNext("IObject"), IObject).GetEdgeDefsForRealizedInterfacesForRole(pobjConfig)
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function GetEdgeDefsForRealizedInterfaces() As SPF.Server.Schema.Collections.IObjectDictionary
             Return CType(MyNext("IObject"), IObject).GetEdgeDefsForRealizedInterfaces()
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
-        Public Overrides Function GetEdgeDefsForRealizedInterfaces(ByVal pblnForRole As Boolean, ByVal pobjConfig As SPF.Server.Schema.Model.ISPFConfigurationItem) As SPF.Server.Schema.Collections.IObjectDictionary
+        <DebuggerStepThrough()>
+        Public Overrides Function GetEdgeDefsForRealizedInterfaces(ByVal pblnForRole As Boolean, ByVal pobjConfig As SPF.Server.Schema.Interface.Generated.ISPFConfigurationItem) As SPF.Server.Schema.Collections.IObjectDictionary
             Return CType(MyNext("IObject"), IObject).GetEdgeDefsForRealizedInterfaces(pblnForRole, pobjConfig)
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnCreatingValidation(ByVal e As SPF.Server.Schema.Model.CancelEventArgs)
             CType(MyNext("IObject"), IObject).OnCreatingValidation(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnCreating(ByVal e As SPF.Server.Schema.Model.CancelEventArgs)
             CType(MyNext("IObject"), IObject).OnCreating(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function Copy(ByVal pobjObjectGraph As SPF.Server.Schema.Collections.IObjectDictionary) As IObject
             Return CType(MyNext("IObject"), IObject).Copy(pobjObjectGraph)
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub FinishUpdate()
             CType(MyNext("IObject"), IObject).FinishUpdate()
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function Copy() As IObject
             Return CType(MyNext("IObject"), IObject).Copy()
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnCopying(ByVal e As SPF.Server.Schema.Model.CancelEventArgs)
             CType(MyNext("IObject"), IObject).OnCopying(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnCopied(ByVal e As SPF.Server.Schema.Model.CopyEventArgs)
             CType(MyNext("IObject"), IObject).OnCopied(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnCopy(ByVal e As SPF.Server.Schema.Model.CopyEventArgs)
             CType(MyNext("IObject"), IObject).OnCopy(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub BeginUpdate(ByVal pblnValidateClaim As Boolean)
             CType(MyNext("IObject"), IObject).BeginUpdate(pblnValidateClaim)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub BeginUpdate(ByVal pblnValidateClaim As Boolean, ByVal pblnSuppressEvents As Boolean)
             CType(MyNext("IObject"), IObject).BeginUpdate(pblnValidateClaim, pblnSuppressEvents)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function IsInterfaceToBeCopied(ByVal pstrInterfaceDefUID As String) As Boolean
             Return CType(MyNext("IObject"), IObject).IsInterfaceToBeCopied(pstrInterfaceDefUID)
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnCreate(ByVal e As SPF.Server.Schema.Model.CreateEventArgs)
             CType(MyNext("IObject"), IObject).OnCreate(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function GetRels(ByVal pstrEdgeDefUID As String) As SPF.Server.Schema.Collections.IRelDictionary
             Return CType(MyNext("IObject"), IObject).GetRels(pstrEdgeDefUID)
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function IsPropertyToBeCopied(ByVal pstrPropertyDefUID As String) As Boolean
             ' The next layer alone decides whether MMSOrgID is carried onto a copy. This class has
             ' no copy rule for its own property.
             Return CType(MyNext("IObject"), IObject).IsPropertyToBeCopied(pstrPropertyDefUID)
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub SetValueOnCopy(ByVal pobjNewProperty As SPF.Server.Schema.Model.IProperty, ByVal pobjProperty As SPF.Server.Schema.Model.IProperty)
             CType(MyNext("IObject"), IObject).SetValueOnCopy(pobjNewProperty, pobjProperty)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub SetUIDOnCopy(ByVal pobjNewObject As IObject, ByVal pobjObject As IObject)
             CType(MyNext("IObject"), IObject).SetUIDOnCopy(pobjNewObject, pobjObject)
         End Sub
@@ -282,104 +282,104 @@ Namespace Schema.Interface.Generated
         ''' pobjGRDDArgs is ByRef here and is passed on ByRef. If the next layer assigns a new
         ''' argument object, the caller receives that new object.
         ''' </summary>
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function GetRelDefsForDragDrop(ByVal pobjSourceObject As IObject, ByVal pobjUserAccessGroups As SPF.Server.Schema.Collections.IObjectDictionary, ByRef pobjGRDDArgs As SPF.Server.Schema.Model.GetRelDefsForDragDropArgs) As SPF.Server.Schema.Model.StructuredObjectCollection
             Return CType(MyNext("IObject"), IObject).GetRelDefsForDragDrop(pobjSourceObject, pobjUserAccessGroups, pobjGRDDArgs)
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnRelationshipRemoved(ByVal e As SPF.Server.Schema.Model.RelEventArgs)
             CType(MyNext("IObject"), IObject).OnRelationshipRemoved(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnRelationshipRemoving(ByVal e As SPF.Server.Schema.Model.RelEventArgs)
             CType(MyNext("IObject"), IObject).OnRelationshipRemoving(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnRelationshipAdded(ByVal e As SPF.Server.Schema.Model.RelEventArgs)
             CType(MyNext("IObject"), IObject).OnRelationshipAdded(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function GetMethodsForRHMConsideration(ByVal pobjValidRoles As SPF.Server.Schema.Collections.IObjectDictionary, ByVal e As SPF.Server.Schema.Model.GetMethodsArgs) As SPF.Server.Schema.Collections.IObjectDictionary
             Return CType(MyNext("IObject"), IObject).GetMethodsForRHMConsideration(pobjValidRoles, e)
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function IsDeletedObj() As Boolean
             ' Deleted and terminated state are read only through the next layer. This class keeps
             ' no flag of its own that could disagree with it.
             Return CType(MyNext("IObject"), IObject).IsDeletedObj()
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function IsTerminated() As Boolean
             Return CType(MyNext("IObject"), IObject).IsTerminated()
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnRelationshipAdd(ByVal e As SPF.Server.Schema.Model.RelEventArgs)
             CType(MyNext("IObject"), IObject).OnRelationshipAdd(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnRelationshipAdding(ByVal e As SPF.Server.Schema.Model.RelEventArgs)
             CType(MyNext("IObject"), IObject).OnRelationshipAdding(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function GetEdgeCount(ByVal pstrDefUID As String) As Integer
             Return CType(MyNext("IObject"), IObject).GetEdgeCount(pstrDefUID)
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function Copy(ByVal pobjContainer As SPF.Server.Schema.Collections.IContainer) As IObject
             Return CType(MyNext("IObject"), IObject).Copy(pobjContainer)
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function Copy(ByVal pobjObjectGraph As SPF.Server.Schema.Collections.IObjectDictionary, ByVal pobjContainer As SPF.Server.Schema.Collections.IContainer, ByVal pblnSuppressEvents As Boolean) As IObject
             Return CType(MyNext("IObject"), IObject).Copy(pobjObjectGraph, pobjContainer, pblnSuppressEvents)
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub OnRelationshipUpdating(ByVal e As SPF.Server.Schema.Model.RelEventArgs)
             CType(MyNext("IObject"), IObject).OnRelationshipUpdating(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function GetIconName() As String
             Return CType(MyNext("IObject"), IObject).GetIconName()
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function OnGetIconNamePrefix() As String
             Return CType(MyNext("IObject"), IObject).OnGetIconNamePrefix()
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function OnGetIconNameSuffix() As String
             Return CType(MyNext("IObject"), IObject).OnGetIconNameSuffix()
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function ResolveConflicts(ByVal pobjChanges As SPF.Server.Schema.Model.CompareObjectsResult) As IObject
             Return CType(MyNext("IObject"), IObject).ResolveConflicts(pobjChanges)
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
-        Public Overrides Function GetConfig() As SPF.Server.Schema.Model.ISPFConfigurationItem
+        <DebuggerStepThrough()>
+        Public Overrides Function GetConfig() As SPF.Server.Schema.Interface.Generated.ISPFConfigurationItem
             Return CType(MyNext("IObject"), IObject).GetConfig()
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
-        Public Overrides Function GetDomain() As SPF.Server.Schema.Model.ISPFDomain
+        <DebuggerStepThrough()>
+        Public Overrides Function GetDomain() As SPF.Server.Schema.Interface.Generated.ISPFDomain
             Return CType(MyNext("IObject"), IObject).GetDomain()
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function GetEquivalentUIDinParentConfig() As String
             ' This override spells the name with a lower-case "in", and the call uses "In". Visual
             ' Basic names are case-insensitive, so both refer to the same member, and the call
@@ -392,17 +392,17 @@ Namespace Schema.Interface.Generated
         ''' The hashtable and the result are both passed on ByRef. Whatever the next layer assigns
         ''' to either one reaches the caller, not only changes made inside the existing objects.
         ''' </summary>
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub CompareObjectToParentConfig(ByVal pobjRefObj As IObject, ByVal pobjHighObj As IObject, ByRef phshprocessedObjects As System.Collections.Hashtable, ByRef pobjResult As SPF.Server.Schema.Model.CompareObjectsResult, ByVal pobjMode As SPF.Server.APIs.ConfigManagement.CompareObjsToHigherConfig.Mode)
             CType(MyNext("IObject"), IObject).CompareObjectToParentConfig(pobjRefObj, pobjHighObj, phshprocessedObjects, pobjResult, pobjMode)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function GetMostSpecializedViewDefs() As SPF.Server.Schema.Collections.IObjectDictionary
             Return CType(MyNext("IObject"), IObject).GetMostSpecializedViewDefs()
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function GetIncludesObjects() As SPF.Server.Schema.Collections.IObjectDictionary
             Return CType(MyNext("IObject"), IObject).GetIncludesObjects()
         End Function
@@ -411,22 +411,22 @@ Namespace Schema.Interface.Generated
         ''' e is ByRef all the way to the next layer. A replacement argument assigned there reaches
         ''' the caller, so its Cancel state must be read from e after the call.
         ''' </summary>
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Sub UniqueKeyValidation(ByRef e As SPF.Server.Schema.Model.CancelEventArgs)
             CType(MyNext("IObject"), IObject).UniqueKeyValidation(e)
         End Sub
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function IsUniqueKeyUniqueInConfig() As Boolean
             Return CType(MyNext("IObject"), IObject).IsUniqueKeyUniqueInConfig()
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function IsUniqueKeyUnique() As Boolean
             Return CType(MyNext("IObject"), IObject).IsUniqueKeyUnique()
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function IsUniqueChecksOnOBIDandUpdateState(ByVal parrOBIDs As System.Collections.ArrayList) As Boolean
             ' The override and the call differ only in the case of "and", so this forwards to the
             ' same member on the next layer and not to a separate method.
@@ -437,17 +437,17 @@ Namespace Schema.Interface.Generated
         ''' e is ByRef, so an argument object replaced by the next layer reaches the caller along
         ''' with the Boolean result.
         ''' </summary>
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function IsObjectBeingClaimedOrPreviouslyClaimed(ByRef e As SPF.Server.Schema.Model.ValidateForClaimEventArgs) As Boolean
             Return CType(MyNext("IObject"), IObject).IsObjectBeingClaimedOrPreviouslyClaimed(e)
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function ChangeClassDefinition(ByVal pstrTargetClassDefName As String, ByVal pstrDomainUID As String, ByVal pstrRemovedInterfaceUIDs As System.Collections.Generic.IEnumerable(Of String), ByVal pstrRemovedPropertyUIDs As System.Collections.Generic.IEnumerable(Of String), ByVal pcolRelUidsToExclude As System.Collections.Generic.IEnumerable(Of String)) As IObject
             Return CType(MyNext("IObject"), IObject).ChangeClassDefinition(pstrTargetClassDefName, pstrDomainUID, pstrRemovedInterfaceUIDs, pstrRemovedPropertyUIDs, pcolRelUidsToExclude)
         End Function
 
-        <Diagnostics.DebuggerStepThrough()>
+        <DebuggerStepThrough()>
         Public Overrides Function ChangeClassDefinition(ByVal pstrTargetClassDefName As String, ByVal pstrDomainUID As String, ByVal pcolRelUidsToExclude As System.Collections.Generic.IEnumerable(Of String)) As IObject
             Return CType(MyNext("IObject"), IObject).ChangeClassDefinition(pstrTargetClassDefName, pstrDomainUID, pcolRelUidsToExclude)
         End Function

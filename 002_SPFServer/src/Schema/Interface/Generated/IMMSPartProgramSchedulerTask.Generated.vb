@@ -29,7 +29,7 @@ Namespace Schema.Interface.Generated
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property SPFSchTskDoNotProcessSubTasksOnFailure() As Boolean Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskDoNotProcessSubTasksOnFailure
+    Public Property SPFSchTskDoNotProcessSubTasksOnFailure() As Boolean Implements ISPFSchedulerTask.SPFSchTskDoNotProcessSubTasksOnFailure
 
       Get
 
@@ -71,7 +71,7 @@ Namespace Schema.Interface.Generated
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property SPFSchTskContextCreateConfig() As Schema.Model.PropertyTypes.ObjectsType Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskContextCreateConfig
+    Public Property SPFSchTskContextCreateConfig() As Schema.Model.PropertyTypes.ObjectsType Implements ISPFSchedulerTask.SPFSchTskContextCreateConfig
 
       Get
 
@@ -104,7 +104,7 @@ Namespace Schema.Interface.Generated
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property SPFSchTskContextEffectivityDate() As Schema.Model.PropertyTypes.DateTimeType Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskContextEffectivityDate
+    Public Property SPFSchTskContextEffectivityDate() As Schema.Model.PropertyTypes.DateTimeType Implements ISPFSchedulerTask.SPFSchTskContextEffectivityDate
 
       Get
 
@@ -147,7 +147,7 @@ Namespace Schema.Interface.Generated
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property SPFSchTskContextIncludeHigherConfig() As Boolean Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskContextIncludeHigherConfig
+    Public Property SPFSchTskContextIncludeHigherConfig() As Boolean Implements ISPFSchedulerTask.SPFSchTskContextIncludeHigherConfig
 
       Get
 
@@ -180,7 +180,7 @@ Namespace Schema.Interface.Generated
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property SPFSchTskContextQueryConfig() As Schema.Model.PropertyTypes.ObjectsType Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskContextQueryConfig
+    Public Property SPFSchTskContextQueryConfig() As Schema.Model.PropertyTypes.ObjectsType Implements ISPFSchedulerTask.SPFSchTskContextQueryConfig
 
       Get
 
@@ -212,7 +212,7 @@ Namespace Schema.Interface.Generated
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property SPFSchTskContextRoles() As Schema.Model.PropertyTypes.ObjectsType Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskContextRoles
+    Public Property SPFSchTskContextRoles() As Schema.Model.PropertyTypes.ObjectsType Implements ISPFSchedulerTask.SPFSchTskContextRoles
 
       Get
 
@@ -244,7 +244,7 @@ Namespace Schema.Interface.Generated
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property SPFSchTskContextUser() As String Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskContextUser
+    Public Property SPFSchTskContextUser() As String Implements ISPFSchedulerTask.SPFSchTskContextUser
 
       Get
 
@@ -275,7 +275,7 @@ Namespace Schema.Interface.Generated
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property SPFSchTskEnabled() As Boolean Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskEnabled
+    Public Property SPFSchTskEnabled() As Boolean Implements ISPFSchedulerTask.SPFSchTskEnabled
 
       Get
 
@@ -306,7 +306,7 @@ Namespace Schema.Interface.Generated
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property SPFSchTskFailureMsg() As String Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskFailureMsg
+    Public Property SPFSchTskFailureMsg() As String Implements ISPFSchedulerTask.SPFSchTskFailureMsg
 
       Get
 
@@ -341,7 +341,7 @@ Namespace Schema.Interface.Generated
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property SPFSchTskFrequency() As Integer Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskFrequency
+    Public Property SPFSchTskFrequency() As Integer Implements ISPFSchedulerTask.SPFSchTskFrequency
 
       Get
 
@@ -370,7 +370,7 @@ Namespace Schema.Interface.Generated
     ''' <summary>
     ''' Delegated to ISPFSchedulerTask like the other scheduler settings.
     ''' </summary>
-    Public Property SPFSchTskInterval() As Integer Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskInterval
+    Public Property SPFSchTskInterval() As Integer Implements ISPFSchedulerTask.SPFSchTskInterval
 
       Get
 
@@ -401,7 +401,7 @@ Namespace Schema.Interface.Generated
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property SPFSchTskRetryCount() As Integer Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskRetryCount
+    Public Property SPFSchTskRetryCount() As Integer Implements ISPFSchedulerTask.SPFSchTskRetryCount
 
       Get
 
@@ -433,7 +433,7 @@ Namespace Schema.Interface.Generated
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property SPFSchTskRetryLimit() As Integer Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskRetryLimit
+    Public Property SPFSchTskRetryLimit() As Integer Implements ISPFSchedulerTask.SPFSchTskRetryLimit
 
       Get
 
@@ -464,7 +464,7 @@ Namespace Schema.Interface.Generated
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property SPFSchTskStartDate() As Schema.Model.PropertyTypes.DateTimeType Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskStartDate
+    Public Property SPFSchTskStartDate() As Schema.Model.PropertyTypes.DateTimeType Implements ISPFSchedulerTask.SPFSchTskStartDate
 
       Get
 
@@ -493,7 +493,7 @@ Namespace Schema.Interface.Generated
     ''' Delegated to ISPFSchedulerTask. It is set independently of SPFSchTskStartDate, and nothing
     ''' here orders the two dates.
     ''' </summary>
-    Public Property SPFSchTskEndDate() As Schema.Model.PropertyTypes.DateTimeType Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskEndDate
+    Public Property SPFSchTskEndDate() As Schema.Model.PropertyTypes.DateTimeType Implements ISPFSchedulerTask.SPFSchTskEndDate
 
       Get
 
@@ -521,7 +521,7 @@ Namespace Schema.Interface.Generated
     ''' <summary>
     ''' The status is a free string here, and no set of allowed values is enforced by this class.
     ''' </summary>
-    Public Property SPFSchTskStatus() As String Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskStatus
+    Public Property SPFSchTskStatus() As String Implements ISPFSchedulerTask.SPFSchTskStatus
 
       Get
 
@@ -550,7 +550,7 @@ Namespace Schema.Interface.Generated
     ''' Delegated to ISPFSchedulerTask, with the same read fallback and write requirement as the
     ''' other settings.
     ''' </summary>
-    Public Property SPFSchTskSubmitter() As String Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskSubmitter
+    Public Property SPFSchTskSubmitter() As String Implements ISPFSchedulerTask.SPFSchTskSubmitter
 
       Get
 
@@ -581,7 +581,7 @@ Namespace Schema.Interface.Generated
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property SPFSchTskTag() As String Implements Schema.Interface.ISPFSchedulerTask.SPFSchTskTag
+    Public Property SPFSchTskTag() As String Implements ISPFSchedulerTask.SPFSchTskTag
 
       Get
 

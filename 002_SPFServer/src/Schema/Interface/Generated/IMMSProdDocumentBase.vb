@@ -36,93 +36,93 @@ Namespace Schema.Interface.Generated
 
 
         ' Property.Get
-        Public Overridable Property RENVATECProdDocType() As String Implements IMMSProdDocument.RENVATECProdDocType
+        Public Overridable Property MMSProdDocType() As String Implements IMMSProdDocument.MMSProdDocType
             Get
                 ' get property object: this ensures instantiation on first usage
-                Return CType(Properties("RENVATECProdDocType", False)?.Value, String)
+                Return CType(Properties("MMSProdDocType", False)?.Value, String)
             End Get
 
             Set(ByVal Value As String)
                 ' get property object: this ensures instantiation on first usage
-                Properties("RENVATECProdDocType").Value = Value
+                Properties("MMSProdDocType").Value = Value
             End Set
         End Property
 
         ' Property.Get
-        Public Overridable Property RENVATECProdDocRevision() As String Implements IMMSProdDocument.RENVATECProdDocRevision
+        Public Overridable Property MMSProdDocRevision() As String Implements IMMSProdDocument.MMSProdDocRevision
             Get
                 ' get property object: this ensures instantiation on first usage
-                Return CType(Properties("RENVATECProdDocRevision", False)?.Value, String)
+                Return CType(Properties("MMSProdDocRevision", False)?.Value, String)
             End Get
 
             Set(ByVal Value As String)
                 ' get property object: this ensures instantiation on first usage
-                Properties("RENVATECProdDocRevision").Value = Value
+                Properties("MMSProdDocRevision").Value = Value
             End Set
         End Property
 
         ' Property.Get
-        Public Overridable Property RENVATECProdDocVersion() As String Implements IMMSProdDocument.RENVATECProdDocVersion
+        Public Overridable Property MMSProdDocVersion() As String Implements IMMSProdDocument.MMSProdDocVersion
             Get
                 ' get property object: this ensures instantiation on first usage
-                Return CType(Properties("RENVATECProdDocVersion", False)?.Value, String)
+                Return CType(Properties("MMSProdDocVersion", False)?.Value, String)
             End Get
 
             Set(ByVal Value As String)
                 ' get property object: this ensures instantiation on first usage
-                Properties("RENVATECProdDocVersion").Value = Value
+                Properties("MMSProdDocVersion").Value = Value
             End Set
         End Property
 
         ' Property.Get
-        Public Overridable Property RENVATECProdDocSupersededDate() As DateTimeType Implements IMMSProdDocument.RENVATECProdDocSupersededDate
+        Public Overridable Property MMSProdDocSupersededDate() As DateTimeType Implements IMMSProdDocument.MMSProdDocSupersededDate
             Get
                 ' get property object: this ensures instantiation on first usage
-                Return CType(Properties("RENVATECProdDocSupersededDate", False)?.Value, DateTimeType)
+                Return CType(Properties("MMSProdDocSupersededDate", False)?.Value, DateTimeType)
             End Get
 
             Set(ByVal Value As DateTimeType)
                 ' get property object: this ensures instantiation on first usage
-                Properties("RENVATECProdDocSupersededDate").Value = Value
+                Properties("MMSProdDocSupersededDate").Value = Value
             End Set
         End Property
 
         ' Property.Get
-        Public Overridable Property RENVATECProdDocCheckoutUser() As String Implements IMMSProdDocument.RENVATECProdDocCheckoutUser
+        Public Overridable Property MMSProdDocCheckoutUser() As String Implements IMMSProdDocument.MMSProdDocCheckoutUser
             Get
                 ' get property object: this ensures instantiation on first usage
-                Return CType(Properties("RENVATECProdDocCheckoutUser", False)?.Value, String)
+                Return CType(Properties("MMSProdDocCheckoutUser", False)?.Value, String)
             End Get
 
             Set(ByVal Value As String)
                 ' get property object: this ensures instantiation on first usage
-                Properties("RENVATECProdDocCheckoutUser").Value = Value
+                Properties("MMSProdDocCheckoutUser").Value = Value
             End Set
         End Property
 
         ' Property.Get
-        Public Overridable Property RENVATECProdDocCheckoutDate() As DateTimeType Implements IMMSProdDocument.RENVATECProdDocCheckoutDate
+        Public Overridable Property MMSProdDocCheckoutDate() As DateTimeType Implements IMMSProdDocument.MMSProdDocCheckoutDate
             Get
                 ' get property object: this ensures instantiation on first usage
-                Return CType(Properties("RENVATECProdDocCheckoutDate", False)?.Value, DateTimeType)
+                Return CType(Properties("MMSProdDocCheckoutDate", False)?.Value, DateTimeType)
             End Get
 
             Set(ByVal Value As DateTimeType)
                 ' get property object: this ensures instantiation on first usage
-                Properties("RENVATECProdDocCheckoutDate").Value = Value
+                Properties("MMSProdDocCheckoutDate").Value = Value
             End Set
         End Property
 
         ' Property.Get
-        Public Overridable Property RENVATECProdDocRevisionUID() As String Implements IMMSProdDocument.RENVATECProdDocRevisionUID
+        Public Overridable Property MMSProdDocRevisionUID() As String Implements IMMSProdDocument.MMSProdDocRevisionUID
             Get
                 ' get property object: this ensures instantiation on first usage
-                Return CType(Properties("RENVATECProdDocRevisionUID", False)?.Value, String)
+                Return CType(Properties("MMSProdDocRevisionUID", False)?.Value, String)
             End Get
 
             Set(ByVal Value As String)
                 ' get property object: this ensures instantiation on first usage
-                Properties("RENVATECProdDocRevisionUID").Value = Value
+                Properties("MMSProdDocRevisionUID").Value = Value
             End Set
         End Property
 
@@ -157,7 +157,7 @@ Namespace Schema.Interface.Generated
             ' The document is End2 of RENVATECProductDocument and the product is End1. GetRel
             ' yields one relationship, matching the "One Endpoint" contract above, and
             ' pblnCacheOnly is passed through to that lookup unchanged.
-            Dim objRel As IRel = GetEnd2Relationships().GetRel("RENVATECProductDocument", pblnCacheOnly)
+            Dim objRel As IRel = GetEnd2Relationships().GetRel("MMSProductDocument", pblnCacheOnly)
             If Not objRel Is Nothing Then
                 ' The End1 object is returned through its IObject interface, so callers needing
                 ' product-specific members must convert it again.
@@ -192,7 +192,7 @@ Namespace Schema.Interface.Generated
             ' relationship where the document is End2. A document filed in several folders
             ' therefore yields several entries, and there is no single-result or Nothing branch
             ' here.
-            Return GetEnd2Relationships().GetRels("RENVATECFolderProdDocument", pblnCacheOnly).GetEnd1s()
+            Return GetEnd2Relationships().GetRels("MMSFolderProdDocument", pblnCacheOnly).GetEnd1s()
         End Function
 
 #End Region

@@ -30,7 +30,7 @@ Namespace Schema.Interface.Generated
 
 #Region "Property Wrapper Methods"
 
-		Public Overridable Property MMSReportType() As String Implements SPF.Server.Schema.IMMSReport.MMSReportType
+		Public Overridable Property MMSReportType() As String Implements IMMSReport.MMSReportType
 			Get
 				' The lookup passes False as its second argument. The setter below uses the
 				' one-argument lookup, so reading and writing go through different overloads.
@@ -45,7 +45,7 @@ Namespace Schema.Interface.Generated
 			End Set
 		End Property
 
-		Public Overridable Property MMSReportTypeID() As String Implements SPF.Server.Schema.IMMSReport.MMSReportTypeID
+		Public Overridable Property MMSReportTypeID() As String Implements IMMSReport.MMSReportTypeID
 			Get
 				Dim lprop As IProperty = Me.Properties.Item("MMSReportTypeID", False)
 				If lprop Is Nothing Then Return Nothing
@@ -56,7 +56,7 @@ Namespace Schema.Interface.Generated
 			End Set
 		End Property
 
-		Public Overridable Property MMSReportRemark() As String Implements SPF.Server.Schema.IMMSReport.MMSReportRemark
+		Public Overridable Property MMSReportRemark() As String Implements IMMSReport.MMSReportRemark
 			Get
 				Dim lprop As IProperty = Me.Properties.Item("MMSReportRemark", False)
 				If lprop Is Nothing Then Return Nothing
@@ -67,7 +67,7 @@ Namespace Schema.Interface.Generated
 			End Set
 		End Property
 
-		Public Overridable Property MMSExecuteRecordPartID() As String Implements SPF.Server.Schema.IMMSReport.MMSExecuteRecordPartID
+		Public Overridable Property MMSExecuteRecordPartID() As String Implements IMMSReport.MMSExecuteRecordPartID
 			Get
 				Dim lprop As IProperty = Me.Properties.Item("MMSExecuteRecordPartID", False)
 				If lprop Is Nothing Then Return Nothing
@@ -78,7 +78,7 @@ Namespace Schema.Interface.Generated
 			End Set
 		End Property
 
-		Public Overridable Property MMSExecuteRecordBatchID() As String Implements SPF.Server.Schema.IMMSReport.MMSExecuteRecordBatchID
+		Public Overridable Property MMSExecuteRecordBatchID() As String Implements IMMSReport.MMSExecuteRecordBatchID
 			Get
 				Dim lprop As IProperty = Me.Properties.Item("MMSExecuteRecordBatchID", False)
 				If lprop Is Nothing Then Return Nothing
@@ -89,7 +89,7 @@ Namespace Schema.Interface.Generated
 			End Set
 		End Property
 
-		Public Overridable Property MMSExecuteRecordOtherID() As String Implements SPF.Server.Schema.IMMSReport.MMSExecuteRecordOtherID
+		Public Overridable Property MMSExecuteRecordOtherID() As String Implements IMMSReport.MMSExecuteRecordOtherID
 			Get
 				Dim lprop As IProperty = Me.Properties.Item("MMSExecuteRecordOtherID", False)
 				If lprop Is Nothing Then Return Nothing
@@ -100,7 +100,7 @@ Namespace Schema.Interface.Generated
 			End Set
 		End Property
 
-		Public Overridable Property MMSReportDimensionCount() As Integer Implements SPF.Server.Schema.IMMSReport.MMSReportDimensionCount
+		Public Overridable Property MMSReportDimensionCount() As Integer Implements IMMSReport.MMSReportDimensionCount
 			Get
 				' Returning Nothing from an Integer property yields 0 in Visual Basic. A missing
 				' count therefore reads the same as a stored 0. The same holds for both tolerance
@@ -116,7 +116,7 @@ Namespace Schema.Interface.Generated
 			End Set
 		End Property
 
-		Public Overridable Property MMSReportPositiveToleranceCount() As Integer Implements SPF.Server.Schema.IMMSReport.MMSReportPositiveToleranceCount
+		Public Overridable Property MMSReportPositiveToleranceCount() As Integer Implements IMMSReport.MMSReportPositiveToleranceCount
 			Get
 				Dim lprop As IProperty = Me.Properties.Item("MMSReportPositiveToleranceCount", False)
 				If lprop Is Nothing Then Return Nothing
@@ -127,7 +127,7 @@ Namespace Schema.Interface.Generated
 			End Set
 		End Property
 
-		Public Overridable Property MMSReportNegativeToleranceCount() As Integer Implements SPF.Server.Schema.IMMSReport.MMSReportNegativeToleranceCount
+		Public Overridable Property MMSReportNegativeToleranceCount() As Integer Implements IMMSReport.MMSReportNegativeToleranceCount
 			Get
 				Dim lprop As IProperty = Me.Properties.Item("MMSReportNegativeToleranceCount", False)
 				If lprop Is Nothing Then Return Nothing
@@ -144,14 +144,14 @@ Namespace Schema.Interface.Generated
 		''' <summary>
 		''' The parameterless form always passes pblnCacheOnly = False.
 		''' </summary>
-		Public Function GetExecuteRecord() As SPF.Server.Schema.IMMSExecuteRecord Implements SPF.Server.Schema.IMMSReport.GetExecuteRecord
+		Public Function GetExecuteRecord() As IMMSExecuteRecord Implements IMMSReport.GetExecuteRecord
 			Return Me.GetExecuteRecord(False)
 		End Function
 
 		''' <summary>
 		''' Finds the execution record for this report, or returns Nothing if none is found.
 		''' </summary>
-		Public Overridable Function GetExecuteRecord(ByVal pblnCacheOnly As Boolean) As SPF.Server.Schema.IMMSExecuteRecord Implements SPF.Server.Schema.IMMSReport.GetExecuteRecord
+		Public Overridable Function GetExecuteRecord(ByVal pblnCacheOnly As Boolean) As IMMSExecuteRecord Implements IMMSReport.GetExecuteRecord
 			' The report sits at End2 of the "MMSExecuteReport" relationship, and the execution
 			' record is at End1. Swapping the ends or renaming the relationship would make this
 			' return Nothing or the wrong object.

@@ -1,0 +1,29 @@
+' Stand-in for the engineering-data server: the workflow service that attaches workflows to objects.
+Imports SPF.Server.Interfaces.Workflow
+Imports SPF.Server.Schema.Interface.Generated
+
+Namespace SPF.Server.Classes.Workflow
+
+    Public Class AttachWorkflowSupport
+        Implements IAttachWorkflowSupport
+
+        Private Const NotYet As String = "AttachWorkflowSupport: workflow objects are made in the store (issue 5)"
+
+        Public Function AttachWorkflow(ByVal pobjNotification As IObject, ByVal pcolObjects As List(Of IObject), ByVal pobjTemplate As ISPFWorkflowTemplate, ByVal pblnAltered As Boolean, ByVal pobjUnalteredTemplate As IObject) As ISPFObjectWorkflow Implements IAttachWorkflowSupport.AttachWorkflow
+            Throw New NotImplementedException(NotYet)
+        End Function
+
+        Public Function GenerateNotificationName(ByVal pstrConfigName As String) As String Implements IAttachWorkflowSupport.GenerateNotificationName
+            Throw New NotImplementedException(NotYet)
+        End Function
+
+        Public Function GenerateNotificationDescription(ByVal pstrConfigName As String) As String Implements IAttachWorkflowSupport.GenerateNotificationDescription
+            Throw New NotImplementedException(NotYet)
+        End Function
+
+        Public Function CreateWorkflowNotification(ByVal pstrName As String, ByVal pstrDescription As String, ByVal plngCount As Long) As IObject Implements IAttachWorkflowSupport.CreateWorkflowNotification
+            Throw New NotImplementedException(NotYet)
+        End Function
+    End Class
+
+End Namespace

@@ -1,0 +1,71 @@
+' Stand-in for the engineering-data server: containers, the sets of objects a request creates or
+' reads in one configuration.
+Imports SPF.Server.Schema.Interface.Generated
+
+Namespace SPF.Server.Schema.Collections
+
+    Public Interface IContainer
+        Inherits IObjectDictionary
+    End Interface
+
+    Public Class ContainerDictionary
+        Inherits ObjectDictionary
+        Implements IContainer
+
+        Private Const NotYet As String = "ContainerDictionary: store (issue 5)"
+
+        Private ReadOnly mobjCreateConfiguration As SPFConfiguration
+        Private ReadOnly mobjQueryConfiguration As SPFConfiguration
+
+        ''' <summary>A container in the configurations of the current request.</summary>
+        Public Sub New()
+            Me.New(SPF.Server.Context.SPFRequestContext.Instance.CreateConfiguration(), SPF.Server.Context.SPFRequestContext.Instance.QueryConfiguration(), String.Empty, False)
+        End Sub
+
+        ''' <summary>A container in the configurations of the current request (pblnResults: it holds query results).</summary>
+        Public Sub New(ByVal pblnResults As Boolean)
+            Me.New()
+        End Sub
+
+        ''' <summary>A container that creates in the first configuration and reads in the second.</summary>
+        Public Sub New(ByVal pobjCreateConfiguration As SPFConfiguration, ByVal pobjQueryConfiguration As SPFConfiguration, ByVal pstrName As String, ByVal pblnResults As Boolean)
+            mobjCreateConfiguration = pobjCreateConfiguration
+            mobjQueryConfiguration = pobjQueryConfiguration
+        End Sub
+
+        ''' <summary>The configuration this container creates in.</summary>
+        Friend ReadOnly Property CreateConfig As SPFConfiguration
+            Get
+                Return mobjCreateConfiguration
+            End Get
+        End Property
+
+        ''' <summary>The configuration this container reads in.</summary>
+        Friend ReadOnly Property QueryConfig As SPFConfiguration
+            Get
+                Return mobjQueryConfiguration
+            End Get
+        End Property
+
+        ''' <summary>Creates an object of the class def in this container (events run when the request commits).</summary>
+        Public Function CreateObject(ByVal pstrClassDefUID As String, ByVal pstrName As String, ByVal pstrDescription As String, ByVal pstrDomainUID As String, ByVal pstrUID As String) As IObject
+            Throw New NotImplementedException(NotYet)
+        End Function
+
+        ''' <summary>Creates a relationship of the rel def from End 1 to End 2 in this container.</summary>
+        Public Function CreateRelation(ByVal pstrRelDefUID As String, ByVal pobjEnd1 As IObject, ByVal pobjEnd2 As IObject) As IObject
+            Throw New NotImplementedException(NotYet)
+        End Function
+
+        ''' <summary>Adds a copy of the object (same identity and values) to this container.</summary>
+        Public Function AddCopy(ByVal pobjObject As IObject) As IObject
+            Throw New NotImplementedException(NotYet)
+        End Function
+
+        ''' <summary>The configuration of the kind given for the configuration item (it and the items above it).</summary>
+        Public Shared Function CreateConfiguration(ByVal pobjConfigurationItem As ISPFConfigurationItem, ByVal penuType As SPFConfiguration.SPFConfigurationType) As SPFConfiguration
+            Throw New NotImplementedException("ContainerDictionary.CreateConfiguration: queries (issue 6)")
+        End Function
+    End Class
+
+End Namespace

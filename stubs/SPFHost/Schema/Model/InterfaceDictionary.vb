@@ -1,0 +1,52 @@
+' Stand-in for the engineering-data server: the interface layers of one object, by interface def.
+Imports SPF.Server.Schema.Interface.Default
+
+Namespace SPF.Server.Schema.Model
+
+    Public Class InterfaceDictionary
+        Implements IEnumerable(Of IInterface)
+
+        Private ReadOnly mobjCore As IObjectDefault
+
+        Public Sub New(ByVal pobjCore As IObjectDefault)
+            mobjCore = pobjCore
+        End Sub
+
+        ''' <summary>The layer of the interface named, or Nothing when the object lacks it.</summary>
+        Default Public ReadOnly Property Item(ByVal pstrInterfaceDefUID As String) As IInterface
+            Get
+                Return Item(pstrInterfaceDefUID, False)
+            End Get
+        End Property
+
+        ''' <summary>The layer of the interface named; when the object lacks it, added if pblnInstantiate.</summary>
+        Default Public ReadOnly Property Item(ByVal pstrInterfaceDefUID As String, ByVal pblnInstantiate As Boolean) As IInterface
+            Get
+                For Each lobjLayer As InterfaceBase In mobjCore.Layers
+                    If lobjLayer.InterfaceDefinitionUID = pstrInterfaceDefUID Then Return lobjLayer
+                Next
+                If pblnInstantiate Then Return mobjCore.AddLayer(New PlainInterface(pstrInterfaceDefUID))
+                Return Nothing
+            End Get
+        End Property
+
+        Public Function Contains(ByVal pstrInterfaceDefUID As String) As Boolean
+            Return Item(pstrInterfaceDefUID, False) IsNot Nothing
+        End Function
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return mobjCore.Layers.Count
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator(Of IInterface) Implements IEnumerable(Of IInterface).GetEnumerator
+            Return mobjCore.Layers.Cast(Of IInterface)().GetEnumerator()
+        End Function
+
+        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return GetEnumerator()
+        End Function
+    End Class
+
+End Namespace

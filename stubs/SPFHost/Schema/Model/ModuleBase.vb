@@ -1,0 +1,7 @@
+' Stand-in for the engineering-data server: the base of a server module (a plug-in assembly's entry).
+Namespace SPF.Server.Schema.Model
+
+    Public MustInherit Class ModuleBase
+    End Class
+
+End Namespace
