@@ -80,7 +80,7 @@ Namespace SPF.Server.Context
         Public ReadOnly Property QueryRequest As New QueryRequest()
         Public ReadOnly Property ProcessCache As New ProcessCache()
         ''' <summary>The container of the objects the process cache has read.</summary>
-        Public ReadOnly Property ProcessCacheContainer As New ContainerDictionary()
+        Public ReadOnly Property ProcessCacheContainer As New ContainerDictionary(Nothing, Nothing, "ProcessCache", True)
 
         Private mobjCreateConfiguration As SPFConfiguration
         Private mobjQueryConfiguration As SPFConfiguration
