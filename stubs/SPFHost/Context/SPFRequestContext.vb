@@ -127,9 +127,12 @@ Namespace SPF.Server.Context
         Public Property UserName As String
     End Class
 
-    ''' <summary>What kind of database the server runs on.</summary>
+    ''' <summary>
+    ''' What kind of database the server runs on. The stand-in's store takes SQL as SQL Server does
+    ''' (its provider turns SELECT TOP n into the store's form), so it answers SqlServer.
+    ''' </summary>
     Public Class DBProviderDetails
-        Public Property DatabaseType As DatabaseType = DatabaseType.SQLite
+        Public ReadOnly Property DatabaseType As DatabaseType = DatabaseType.SqlServer
     End Class
 
 End Namespace

@@ -5,7 +5,7 @@ Imports System.Globalization
 Namespace SPF
 
     Public Class SPFDate
-        Public Const ServerFormat As String = "yyyy/MM/dd-HH:mm:ss:fff"
+        Private Const ServerFormat As String = "yyyy/MM/dd-HH:mm:ss:fff"
         Public Const TerminationDateServerString As String = "9999/12/31-23:59:59:999"
 
         Private ReadOnly mdatDate As Date

@@ -26,7 +26,7 @@ Namespace SPF.Server
             Next
         End Sub
 
-        Public ReadOnly Property ConfigurationType As SPFConfigurationType
+        Friend ReadOnly Property ConfigurationType As SPFConfigurationType
             Get
                 Return menuType
             End Get

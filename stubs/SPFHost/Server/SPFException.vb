@@ -22,7 +22,7 @@ Namespace SPF.Server
             mlngNumber = plngNumber
         End Sub
 
-        Public ReadOnly Property Number As Long
+        Friend ReadOnly Property Number As Long
             Get
                 Return mlngNumber
             End Get

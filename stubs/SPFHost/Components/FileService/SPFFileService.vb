@@ -9,7 +9,7 @@ Namespace SPF.Server.Components.FileService
     Public Class SPFFileService
 
         ''' <summary>The file service folder of the current session.</summary>
-        Public Shared ReadOnly Property SessionFolder As String
+        Friend Shared ReadOnly Property SessionFolder As String
             Get
                 Return Path.Combine(Path.GetTempPath(), "SPFFileService", If(SPFRequestContext.Instance.SessionID, String.Empty))
             End Get

@@ -52,7 +52,7 @@ Namespace SPF.Server.Schema.Model
         End Function
 
         ''' <summary>The layers of this object, first to last.</summary>
-        Public ReadOnly Property Layers As IList(Of InterfaceBase)
+        Friend ReadOnly Property Layers As IList(Of InterfaceBase)
             Get
                 Return mcolChain.AsReadOnly()
             End Get

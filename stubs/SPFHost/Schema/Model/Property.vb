@@ -88,12 +88,12 @@ Namespace SPF.Server.Schema.Model
         End Sub
 
         ''' <summary>Adds an older value (a history read).</summary>
-        Public Sub AddHistoryValue(ByVal pobjValue As Object)
+        Friend Sub AddHistoryValue(ByVal pobjValue As Object)
             mcolValues.Add(New PropertyValue(pobjValue, PropertyValueUpdateStates.Unchanged))
         End Sub
 
         ''' <summary>Marks the values as stored: the next change is an update.</summary>
-        Public Sub AcceptChanges()
+        Friend Sub AcceptChanges()
             mblnNew = False
             If mcolValues.Count > 0 Then mcolValues(0).UpdateState = PropertyValueUpdateStates.Unchanged
         End Sub

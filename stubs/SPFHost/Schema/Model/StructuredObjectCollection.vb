@@ -13,7 +13,7 @@ Namespace SPF.Server.Schema.Model
         Private ReadOnly mcolChildren As StructuredObjectCollection
         Private ReadOnly mcolProperties As New OrderedDictionary()
 
-        Public Sub New(ByVal pobjObject As IObject, ByVal pobjParent As StructuredObject)
+        Friend Sub New(ByVal pobjObject As IObject, ByVal pobjParent As StructuredObject)
             mobjObject = pobjObject
             mobjParent = pobjParent
             mcolChildren = New StructuredObjectCollection(Me)

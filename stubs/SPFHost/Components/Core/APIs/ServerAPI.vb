@@ -10,7 +10,7 @@ Namespace SPF.Server.Components.Core.APIs
     Public Class RequestObjectItem
         Private ReadOnly mobjObject As IObject
 
-        Public Sub New(ByVal pobjObject As IObject)
+        Friend Sub New(ByVal pobjObject As IObject)
             mobjObject = pobjObject
         End Sub
 
@@ -23,7 +23,7 @@ Namespace SPF.Server.Components.Core.APIs
     Public Class RequestObjectCollection
         Private ReadOnly mcolObjects As IObjectDictionary
 
-        Public Sub New(ByVal pcolObjects As IObjectDictionary)
+        Friend Sub New(ByVal pcolObjects As IObjectDictionary)
             mcolObjects = pcolObjects
         End Sub
 

@@ -42,7 +42,7 @@ Namespace SPF.Server.Components.Core.Serialization
         End Sub
 
         ''' <summary>What has been written so far.</summary>
-        Public ReadOnly Property Document As XmlDocument
+        Friend ReadOnly Property Document As XmlDocument
             Get
                 Return mobjDocument
             End Get

@@ -6,7 +6,7 @@ Namespace SPF.Server.Components.Workflow.ProcessSteps
 
     Public Class ProcessStepArgs
         ''' <summary>The object the workflow runs on.</summary>
-        Public Property StartingObj As IObject
+        Friend Property StartingObj As IObject
     End Class
 
     Public MustInherit Class ProcessStepBase

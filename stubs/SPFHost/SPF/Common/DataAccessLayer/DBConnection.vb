@@ -9,7 +9,6 @@ Namespace SPF.Common.DataAccessLayer.DBConnection
     Public Enum DatabaseType
         SqlServer
         Oracle
-        SQLite
     End Enum
 
 End Namespace

@@ -17,7 +17,7 @@ Namespace SPF.Common.DataAccessLayer.DataRetrieval
         End Sub
 
         ''' <summary>The bound values, in order, by placeholder name.</summary>
-        Public ReadOnly Property Parameters As IList(Of KeyValuePair(Of String, Object))
+        Friend ReadOnly Property Parameters As IList(Of KeyValuePair(Of String, Object))
             Get
                 Return mcolParameters
             End Get

@@ -51,7 +51,7 @@ Namespace SPF.Server.Schema.Model.PropertyTypes
             If Not String.IsNullOrEmpty(pstrUIDs) Then mcolUIDs.AddRange(pstrUIDs.Split("~"c))
         End Sub
 
-        Public ReadOnly Property UIDs As List(Of String)
+        Friend ReadOnly Property UIDs As List(Of String)
             Get
                 Return mcolUIDs
             End Get
