@@ -16,6 +16,7 @@ Namespace SPF.Server.DataAccess
         Relation1To2
         DirectionRelation2to1
         DBToSession
+        Side1
     End Enum
 
     ''' <summary>How a criterion joins the others of the same property.</summary>
@@ -37,6 +38,7 @@ Namespace SPF.Server.DataAccess
         Rev
         SPFConfiguration
         ConfigurationTop
+        ClassDef
     End Enum
 
 End Namespace

@@ -7,6 +7,7 @@ Namespace SPF.Diagnostics
 
     Public Enum TracingTypes
         General
+        API
         Application
         ApplicationLayer
         BusinessLogicLayer
@@ -14,8 +15,11 @@ Namespace SPF.Diagnostics
         CoreServerModulesL2
         DataAccess
         Database
+        DebugCOM
         Exceptions
         Focus
+        Framework
+        Infrastructure
         Login
         MAIN
         MMS
@@ -27,6 +31,7 @@ Namespace SPF.Diagnostics
         MMS_API
         ObjectManipulation
         OtherMMSDataAccessAPI
+        PLMService
         Profiling
         Reporting
         SPFFramework
@@ -38,7 +43,12 @@ Namespace SPF.Diagnostics
         ServerConsole
         ServerLogic
         ServerModuleMMS
+        SQADebug
+        TCIntegration
+        TCInterface
+        TCIntServer
         Util
+        Utilities
         Web
     End Enum
 

@@ -27,13 +27,21 @@ Namespace SPF.Utilities
             End Using
         End Sub
 
-        ''' <summary>Writes the file held in the compressed source to the target; the source goes when pblnDeleteSource.</summary>
-        Public Shared Sub DeCompressFile(ByVal pstrSource As String, ByVal pstrTarget As String, Optional ByVal pblnDeleteSource As Boolean = False)
+        ''' <summary>As CompressFile; the source goes when pblnDeleteSource. True once the target is written.</summary>
+        Public Shared Function CompressFile(ByVal pstrSource As String, ByVal pstrTarget As String, ByVal pblnDeleteSource As Boolean) As Boolean
+            CompressFile(pstrSource, pstrTarget)
+            If pblnDeleteSource Then File.Delete(pstrSource)
+            Return True
+        End Function
+
+        ''' <summary>Writes the file held in the compressed source to the target; the source goes when pblnDeleteSource. True once the target is written.</summary>
+        Public Shared Function DeCompressFile(ByVal pstrSource As String, ByVal pstrTarget As String, Optional ByVal pblnDeleteSource As Boolean = False) As Boolean
             Using lobjArchive As ZipArchive = ZipFile.OpenRead(pstrSource)
                 lobjArchive.Entries(0).ExtractToFile(pstrTarget, True)
             End Using
             If pblnDeleteSource Then File.Delete(pstrSource)
-        End Sub
+            Return True
+        End Function
 
     End Class
 

@@ -6,6 +6,7 @@ Namespace SPF.Server.Schema.Collections
         Standard
         UniqueID
         ClassDefinition
+        ClassDefinitionByName
         SchemaObj
         SchemaObjByUID
         Objects_Definitions

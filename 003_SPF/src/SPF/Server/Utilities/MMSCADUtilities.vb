@@ -255,7 +255,7 @@ Public Class MMSCADUtilities
             If System.IO.File.Exists(lstrLogFile) Then
                 ' The log is read before it is deleted so its text can be stored on the failure
                 ' item.
-                pstrLogContent = My.Computer.FileSystem.ReadAllText(lstrLogFile)
+                pstrLogContent = Microsoft.VisualBasic.FileIO.FileSystem.ReadAllText(lstrLogFile)
                 System.IO.File.Delete(lstrLogFile)
             End If
 

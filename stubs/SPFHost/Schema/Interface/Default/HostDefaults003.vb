@@ -1,0 +1,42 @@
+' Stand-in for the engineering-data server: the members 003 calls on the server's own layers for
+' files and file compositions (the rest of each layer is in HostDefaults.vb).
+Imports System.IO
+Imports SPF.Server.Schema.Collections
+Imports SPF.Server.Schema.Interface.Generated
+Imports SPF.Utilities
+
+Namespace SPF.Server.Schema.Interface.Default
+
+    Partial Public Class ISPFFileDefault
+
+        ''' <summary>
+        ''' Copies the file from its vault to the target file; a file the vault holds compressed is
+        ''' written decompressed unless pblnKeepCompressed.
+        ''' </summary>
+        Public Sub Download(ByVal pstrTargetFile As String, ByVal pblnKeepCompressed As Boolean) Implements ISPFFile.Download
+            Dim lstrVaultFile As String = Path.Combine(GetVault().SPFLocalPath, SPFRemoteFileName)
+            If Not pblnKeepCompressed AndAlso FileUtilities.IsFileCompressed(lstrVaultFile) Then
+                FileUtilities.DeCompressFile(lstrVaultFile, pstrTargetFile)
+            Else
+                File.Copy(lstrVaultFile, pstrTargetFile, True)
+            End If
+        End Sub
+
+    End Class
+
+    Partial Public Class ISPFFileCompositionDefault
+        Implements ISPFFileComposition
+
+        ''' <summary>The files of the object: the End 1 objects of its SPFFileComposition relationships.</summary>
+        Public Function GetAllFiles() As IObjectDictionary Implements ISPFFileComposition.GetAllFiles
+            Return GetEnd2Relationships().GetRels("SPFFileComposition").GetEnd1s()
+        End Function
+
+        ''' <summary>The vault that holds the object's files.</summary>
+        Public Function GetVault() As ISPFVault Implements ISPFFileComposition.GetVault
+            Throw New NotImplementedException("ISPFFileComposition.GetVault: store (issue 5)")
+        End Function
+
+    End Class
+
+End Namespace
