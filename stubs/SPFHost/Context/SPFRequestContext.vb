@@ -103,14 +103,44 @@ Namespace SPF.Server.Context
             mobjQueryConfiguration = pobjConfiguration
         End Sub
 
-        ''' <summary>The roles the login user holds in the create configuration.</summary>
+        ''' <summary>
+        ''' The roles the login user holds in the create configuration: the roles of the user's role
+        ''' assignments (SPFRoleAssignmentUser) made for one of its levels (SPFRoleAssignmentConfigItem);
+        ''' every assignment counts when there is no create configuration.
+        ''' </summary>
         Public Function ValidRoles() As IObjectDictionary
-            Throw New NotImplementedException("SPFRequestContext.ValidRoles: queries (issue 6)")
+            Dim lcolRoles As New ObjectDictionary()
+            If LoginUser Is Nothing Then Return lcolRoles
+            Dim lcolLevels As New List(Of String)
+            If mobjCreateConfiguration IsNot Nothing Then
+                For Each lobjLevel As IObject In mobjCreateConfiguration.Levels
+                    lcolLevels.Add(lobjLevel.UID)
+                Next
+            End If
+            For Each lobjAssignment As IObject In LoginUser.GetEnd2Relationships().GetRels("SPFRoleAssignmentUser").GetEnd1s()
+                Dim lblnInConfiguration As Boolean = lcolLevels.Count = 0
+                For Each lobjItem As IObject In lobjAssignment.GetEnd1Relationships().GetRels("SPFRoleAssignmentConfigItem").GetEnd2s()
+                    If lcolLevels.Contains(lobjItem.UID) Then lblnInConfiguration = True
+                Next
+                If lblnInConfiguration Then lcolRoles.AddRange(lobjAssignment.GetEnd1Relationships().GetRels("SPFRoleAssignmentRole").GetEnd2s())
+            Next
+            Return lcolRoles
         End Function
 
-        ''' <summary>The SPFLoginUser of the login name.</summary>
+        ''' <summary>The SPFLoginUser of the login name (whatever the configuration); Nothing when there is none.</summary>
         Public Function GetLoginUser(ByVal pstrLoginName As String) As IObject
-            Throw New NotImplementedException("SPFRequestContext.GetLoginUser: queries (issue 6)")
+            Dim lblnIgnoreConfiguration As Boolean = IgnoreConfiguration
+            IgnoreConfiguration = True
+            Try
+                Dim lobjQuery As New QueryRequest()
+                lobjQuery.AddQueryInterface("ISPFLoginUser")
+                lobjQuery.AddQueryProperty("ISPFLoginUser", "SPFLoginName", "=" & pstrLoginName)
+                Dim lcolUsers As IObjectDictionary = lobjQuery.RunByAdvancedQuery()
+                If lcolUsers.Count = 0 Then Return Nothing
+                Return lcolUsers(0)
+            Finally
+                IgnoreConfiguration = lblnIgnoreConfiguration
+            End Try
         End Function
 
         ''' <summary>The address of this server's request service (where the request came to).</summary>

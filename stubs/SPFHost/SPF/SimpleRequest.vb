@@ -1,5 +1,6 @@
 ' Stand-in for the engineering-data server: a request this server sends to itself (a <Query>
-' document with the session it runs in).
+' document with the session it runs in). Sent requests wait in Sent; the start runs them, in
+' order, after the request that sent them.
 Imports System.Xml
 
 Namespace SPF
@@ -30,9 +31,12 @@ Namespace SPF
             mobjRequest.DocumentElement.AppendChild(lobjElement)
         End Sub
 
+        ''' <summary>The requests sent and not yet run.</summary>
+        Friend Shared ReadOnly Property Sent As New Queue(Of SimpleRequest)
+
         ''' <summary>Sends the request and returns without waiting for the reply.</summary>
         Public Sub ExecuteAsync()
-            Throw New NotImplementedException("SimpleRequest.ExecuteAsync: requests (issue 6)")
+            Sent.Enqueue(Me)
         End Sub
     End Class
 

@@ -4,6 +4,8 @@ Imports SPF.Server.Schema.Interface.Generated
 
 Namespace SPF.Server.Classes.Workflow
 
+    ''' <summary>Offered to the APIs that import it (the start composes each API with the server's exports).</summary>
+    <System.ComponentModel.Composition.Export(GetType(IAttachWorkflowSupport))>
     Public Class AttachWorkflowSupport
         Implements IAttachWorkflowSupport
 

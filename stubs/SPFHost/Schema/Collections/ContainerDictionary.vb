@@ -62,9 +62,25 @@ Namespace SPF.Server.Schema.Collections
             Throw New NotImplementedException(NotYet)
         End Function
 
-        ''' <summary>The configuration of the kind given for the configuration item (it and the items above it).</summary>
+        ''' <summary>
+        ''' The configuration of the kind given for the configuration item: its levels are the item,
+        ''' the items above it (each the configuration item its level lives in, its Config), and the
+        ''' top configuration; a query configuration includes the higher levels.
+        ''' </summary>
         Public Shared Function CreateConfiguration(ByVal pobjConfigurationItem As ISPFConfigurationItem, ByVal penuType As SPFConfiguration.SPFConfigurationType) As SPFConfiguration
-            Throw New NotImplementedException("ContainerDictionary.CreateConfiguration: queries (issue 6)")
+            Dim lcolLevels As New List(Of ISPFConfigurationItem)
+            Dim lobjLevel As IObject = pobjConfigurationItem
+            While lobjLevel IsNot Nothing AndAlso Not lcolLevels.Exists(Function(l) l.UID = lobjLevel.UID)
+                Dim lobjItem As ISPFConfigurationItem = TryCast(lobjLevel.ToInterface("ISPFConfigurationItem"), ISPFConfigurationItem)
+                If lobjItem Is Nothing Then Exit While
+                lcolLevels.Add(lobjItem)
+                lobjLevel = If(String.IsNullOrEmpty(lobjLevel.Config), Nothing, SPF.Server.Context.SPFRequestContext.Instance.QueryRequest.GetObject(SPF.Server.DataAccess.GetObjType.SPFConfiguration, lobjLevel.Config))
+            End While
+            Dim lobjTop As ISPFConfigurationItem = SPF.Server.Context.SPFApplicationContext.Instance.ConfigurationTop
+            If lobjTop IsNot Nothing AndAlso Not lcolLevels.Exists(Function(l) l.UID = lobjTop.UID) Then lcolLevels.Add(lobjTop)
+            Dim lobjConfiguration As New SPFConfiguration(penuType, lcolLevels)
+            lobjConfiguration.IncludeHigherConfiguration = (penuType = SPFConfiguration.SPFConfigurationType.Query OrElse penuType = SPFConfiguration.SPFConfigurationType.BGQueryType OrElse penuType = SPFConfiguration.SPFConfigurationType.QueryCitingConfig)
+            Return lobjConfiguration
         End Function
     End Class
 

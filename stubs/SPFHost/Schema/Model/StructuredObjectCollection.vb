@@ -49,6 +49,9 @@ Namespace SPF.Server.Schema.Model
                 Return mcolProperties
             End Get
         End Property
+
+        ''' <summary>The relationship through which an expansion with relationships reached this node from its parent.</summary>
+        Friend Property Relationship As IRel
     End Class
 
     Public Class StructuredObjectCollection
@@ -84,6 +87,20 @@ Namespace SPF.Server.Schema.Model
                 lobjItem = New StructuredObject(pobjObject, mobjOwner)
                 mcolItems.Add(lobjItem)
             End If
+            Return lobjItem
+        End Function
+
+        ''' <summary>Adds a copy of the node (its object, extra values and subtree) under this collection's owner and returns it.</summary>
+        Public Function Add(ByVal pobjNode As StructuredObject) As StructuredObject
+            Dim lobjItem As New StructuredObject(pobjNode.IObject, mobjOwner)
+            lobjItem.Relationship = pobjNode.Relationship
+            For Each lobjEntry As DictionaryEntry In pobjNode.Properties
+                lobjItem.Properties.Add(lobjEntry.Key, lobjEntry.Value)
+            Next
+            For Each lobjChild As StructuredObject In pobjNode.Children
+                lobjItem.Children.Add(lobjChild)
+            Next
+            mcolItems.Add(lobjItem)
             Return lobjItem
         End Function
 

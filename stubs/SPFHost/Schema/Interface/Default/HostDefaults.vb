@@ -258,12 +258,19 @@ Namespace SPF.Server.Schema.Interface.Default
             End Set
         End Property
 
+        ''' <summary>Replaces the user's password, given the present one (else the server refuses).</summary>
         Public Sub ChangeUserPassword(ByVal pstrOldPassword As String, ByVal pstrNewPassword As String) Implements ISPFLoginUser.ChangeUserPassword
-            Throw New NotImplementedException("ISPFLoginUser.ChangeUserPassword: sessions and login (issue 6)")
+            If Not SPF.Utilities.SecurityUtilities.VerifyPassword(pstrOldPassword, SPFPassword) Then
+                Throw New InvalidOperationException("The present password of " & SPFLoginName & " is not the one given.")
+            End If
+            BeginUpdate()
+            SPFPassword = pstrNewPassword
+            FinishUpdate()
         End Sub
 
+        ''' <summary>The user's default roles (SPFLoginUserDefaultRole).</summary>
         Public Function GetDefaultRoles() As IObjectDictionary Implements ISPFLoginUser.GetDefaultRoles
-            Throw New NotImplementedException("ISPFLoginUser.GetDefaultRoles: queries (issue 6)")
+            Return GetEnd1Relationships().GetRels("SPFLoginUserDefaultRole").GetEnd2s()
         End Function
 
 
