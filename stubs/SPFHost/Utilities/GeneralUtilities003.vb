@@ -32,9 +32,22 @@ Namespace SPF.Server.Utilities
         Private Sub New()
         End Sub
 
-        ''' <summary>The revision of the same master before the one given, as seen in the current configuration.</summary>
+        ''' <summary>
+        ''' The revision of the same master (SPFDocumentRevisions) created last before the one given,
+        ''' among those in the query configuration (unless the request ignores it); Nothing when there is none.
+        ''' </summary>
         Public Shared Function GetPreviousRevisionInConfig(ByVal pobjRevision As ISPFDocumentRevision, ByVal pblnCacheOnly As Boolean) As ISPFDocumentRevision
-            Throw New NotImplementedException("DocMgmtUtilities.GetPreviousRevisionInConfig: queries (issue 6)")
+            Dim lobjPrevious As IObject = Nothing
+            Dim lobjConfiguration As SPF.Server.SPFConfiguration = SPFRequestContext.Instance.QueryConfiguration()
+            For Each lobjMaster As IObject In pobjRevision.GetEnd2Relationships().GetRels("SPFDocumentRevisions").GetEnd1s()
+                For Each lobjRevision As IObject In lobjMaster.GetEnd1Relationships().GetRels("SPFDocumentRevisions").GetEnd2s()
+                    If lobjRevision.UID = pobjRevision.UID OrElse lobjRevision.CreationDate.Date >= pobjRevision.CreationDate.Date Then Continue For
+                    If Not SPFRequestContext.Instance.IgnoreConfiguration AndAlso lobjConfiguration IsNot Nothing AndAlso Not String.IsNullOrEmpty(lobjRevision.Config) _
+                        AndAlso Not lobjConfiguration.Levels.Contains(lobjRevision.Config) Then Continue For
+                    If lobjPrevious Is Nothing OrElse lobjRevision.CreationDate.Date > lobjPrevious.CreationDate.Date Then lobjPrevious = lobjRevision
+                Next
+            Next
+            Return If(lobjPrevious Is Nothing, Nothing, DirectCast(lobjPrevious.ToInterface("ISPFDocumentRevision"), ISPFDocumentRevision))
         End Function
 
     End Class
