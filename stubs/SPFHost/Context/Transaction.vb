@@ -1,6 +1,8 @@
 ' Stand-in for the engineering-data server: the transaction of a request. Begin opens it (an inner
-' Begin nests), Commit closes one level, Rollback closes all. (Keeping and undoing the store's
-' changes comes with the store.)
+' Begin nests), Commit closes one level and, at the outermost, keeps the store's changes; Rollback
+' closes every level and undoes the store's changes made since the outermost Begin.
+Imports SPF.Server.DataAccess
+
 Namespace SPF.Server.Context
 
     Public Class Transaction
@@ -13,20 +15,24 @@ Namespace SPF.Server.Context
         End Property
 
         Public Sub Begin()
+            If mintDepth = 0 AndAlso SPFStore.IsOpen Then SPFStore.Current.BeginTransaction()
             mintDepth += 1
         End Sub
 
         Public Sub Commit()
-            If mintDepth > 0 Then mintDepth -= 1
+            If mintDepth = 0 Then Return
+            mintDepth -= 1
+            If mintDepth = 0 AndAlso SPFStore.IsOpen Then SPFStore.Current.CommitTransaction()
         End Sub
 
-        ''' <summary>Commits after the checks given (pblnRunEvents: run the objects' commit steps).</summary>
+        ''' <summary>Commits after the checks given (pblnRunEvents: run the objects' commit steps; the stand-in ran them as each change was made).</summary>
         Public Sub Commit(ByVal pblnRunEvents As Boolean, ByVal penuValidation As CommitValidationOptions)
             Commit()
         End Sub
 
         Public Sub Rollback()
             mintDepth = 0
+            If SPFStore.IsOpen Then SPFStore.Current.RollbackTransaction()
         End Sub
     End Class
 

@@ -2,6 +2,7 @@
 ' server's tables.
 Imports SPF.Common.DataAccessLayer.DataRetrieval
 Imports SPF.Common.DataAccessLayer.Provider
+Imports SPF.Server.DataAccess
 Imports SPF.Server.Schema.Collections
 
 Namespace SPF.Server.QueryClasses
@@ -30,9 +31,15 @@ Namespace SPF.Server.QueryClasses
             Return False
         End Function
 
-        ''' <summary>Runs SQL that selects OBIDs and returns their objects of the domain, read into the container.</summary>
+        ''' <summary>Runs SQL that selects OBIDs (first column) and returns their objects, read into the container.</summary>
         Protected Function GetIObjectsWithSpecificSQL(ByVal pobjSQL As SPFSQL, ByVal pstrDomainUID As String, ByVal pobjContainer As IContainer) As IObjectDictionary
-            Throw New NotImplementedException("BaseQuery.GetIObjectsWithSpecificSQL: store (issue 5)")
+            Dim lcolOBIDs As New List(Of String)
+            For Each lobjRow As DataRow In ExecuteDataTable(pobjSQL).Rows
+                If Not TypeOf lobjRow(0) Is DBNull Then lcolOBIDs.Add(lobjRow(0).ToString())
+            Next
+            Dim lcolObjects As New ObjectDictionary(SPFStore.Current.GetByOBIDs(lcolOBIDs))
+            If pobjContainer IsNot Nothing Then pobjContainer.AddRange(lcolObjects)
+            Return lcolObjects
         End Function
     End Class
 
@@ -42,7 +49,7 @@ Namespace SPF.Server.QueryClasses
 
         ''' <summary>The object of the OBID with each property's values, newest first, over its history.</summary>
         Public Function GetObjHistoryByOBID(ByVal pstrOBID As String) As Schema.Interface.Generated.IObject
-            Throw New NotImplementedException("GeneralQuery.GetObjHistoryByOBID: store (issue 5)")
+            Return SPFStore.Current.GetHistoryByOBID(pstrOBID)
         End Function
     End Class
 

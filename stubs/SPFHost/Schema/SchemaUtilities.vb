@@ -8,9 +8,14 @@ Namespace SPF.Server.Schema
         Private Sub New()
         End Sub
 
-        ''' <summary>Begins an update of the object, claiming it into the current configuration first if need be.</summary>
+        ''' <summary>
+        ''' Begins an update of the object, claiming it into the current configuration first if need
+        ''' be. The store keeps one object per OBID whatever the configuration, so there is nothing to
+        ''' claim: the object itself is returned, its update begun.
+        ''' </summary>
         Public Shared Function BeginUpdateWithImplicitClaim(ByVal pobjObject As IObject) As IObject
-            Throw New NotImplementedException("SchemaUtilities.BeginUpdateWithImplicitClaim: store (issue 5)")
+            pobjObject.BeginUpdate()
+            Return pobjObject
         End Function
 
     End Class

@@ -1,36 +1,58 @@
 ' Stand-in for the engineering-data server: makes new objects and relationships in the current
-' request's container (from values, or from their XML).
+' request's create configuration, from values or from their XML (the form the serializer writes:
+' an element named after the class def, a child element per interface, an attribute per property;
+' a relationship is a <Rel> whose IRel element gives DefUID, UID1 and UID2). Each is created by
+' its class def's FinishCreate (or Commit).
 Imports System.Xml
+Imports SPF.Server.Context
+Imports SPF.Server.Schema.Interface.Default
 Imports SPF.Server.Schema.Interface.Generated
+Imports SPF.Server.Schema.Model
 
 Namespace SPF.Server.Utilities
 
     Public NotInheritable Class GeneralUtilities
 
-        Private Const NotYet As String = "GeneralUtilities: objects are made in the store (issue 5)"
-
         Private Sub New()
         End Sub
 
         Public Shared Function InstantiateObject(ByVal pstrClassDefUID As String, ByVal pstrName As String, ByVal pstrDescription As String, ByVal pstrDomainUID As String, ByVal pblnInstantiateRequiredItems As Boolean) As IObject
-            Throw New NotImplementedException(NotYet)
+            Return InstantiateObject(pstrClassDefUID, pstrName, pstrDescription, pstrDomainUID, String.Empty, pblnInstantiateRequiredItems)
         End Function
 
         Public Shared Function InstantiateObject(ByVal pstrClassDefUID As String, ByVal pstrName As String, ByVal pstrDescription As String, ByVal pstrDomainUID As String, ByVal pstrUID As String, ByVal pblnInstantiateRequiredItems As Boolean) As IObject
-            Throw New NotImplementedException(NotYet)
+            Return IObjectDefault.NewInstance(pstrClassDefUID, pstrName, pstrDescription, pstrDomainUID, pstrUID, SPFRequestContext.Instance.CreateConfiguration()).Head
         End Function
 
+        ''' <summary>An object from its XML: the element's name is the class def, each child an interface with its property values.</summary>
         Public Shared Function InstantiateObject(ByVal pobjNode As XmlNode) As IObject
-            Throw New NotImplementedException(NotYet)
+            Dim lobjIObject As XmlElement = TryCast(pobjNode.SelectSingleNode("IObject"), XmlElement)
+            Dim lobjCore As IObjectDefault = IObjectDefault.NewInstance(pobjNode.Name, String.Empty, String.Empty,
+                If(lobjIObject Is Nothing, String.Empty, lobjIObject.GetAttribute("DomainUID")), If(lobjIObject Is Nothing, String.Empty, lobjIObject.GetAttribute("UID")),
+                SPFRequestContext.Instance.CreateConfiguration())
+            SetValues(lobjCore, pobjNode)
+            Return lobjCore.Head
         End Function
 
         Public Shared Function InstantiateRelation(ByVal pstrRelDefUID As String, ByVal pobjEnd1 As IObject, ByVal pobjEnd2 As IObject, ByVal pblnInstantiateRequiredItems As Boolean) As IObject
-            Throw New NotImplementedException(NotYet)
+            Return IObjectDefault.NewRel(pstrRelDefUID, pobjEnd1, pobjEnd2, SPFRequestContext.Instance.CreateConfiguration()).Head
         End Function
 
+        ''' <summary>A relationship from its XML; its ends are the objects of UID1 and UID2 (found when it is created).</summary>
         Public Shared Function InstantiateRelation(ByVal pobjNode As XmlNode) As IObject
-            Throw New NotImplementedException(NotYet)
+            Return InstantiateObject(pobjNode)
         End Function
+
+        ''' <summary>Sets the values of the XML on the object: each child element's attributes, through that interface's layer.</summary>
+        Private Shared Sub SetValues(ByVal pobjCore As IObjectDefault, ByVal pobjNode As XmlNode)
+            For Each lobjInterface As XmlNode In pobjNode.ChildNodes
+                If Not TypeOf lobjInterface Is XmlElement Then Continue For
+                Dim lobjLayer As IInterface = pobjCore.Interfaces.Item(lobjInterface.Name, True)
+                For Each lobjAttribute As XmlAttribute In lobjInterface.Attributes
+                    lobjLayer.Properties.Item(lobjAttribute.Name).SetValue(lobjAttribute.Value)
+                Next
+            Next
+        End Sub
 
     End Class
 

@@ -1,5 +1,6 @@
 ' Stand-in for the engineering-data server: containers, the sets of objects a request creates or
 ' reads in one configuration.
+Imports SPF.Server.Schema.Interface.Default
 Imports SPF.Server.Schema.Interface.Generated
 
 Namespace SPF.Server.Schema.Collections
@@ -11,8 +12,6 @@ Namespace SPF.Server.Schema.Collections
     Public Class ContainerDictionary
         Inherits ObjectDictionary
         Implements IContainer
-
-        Private Const NotYet As String = "ContainerDictionary: store (issue 5)"
 
         Private ReadOnly mobjCreateConfiguration As SPFConfiguration
         Private ReadOnly mobjQueryConfiguration As SPFConfiguration
@@ -47,19 +46,28 @@ Namespace SPF.Server.Schema.Collections
             End Get
         End Property
 
-        ''' <summary>Creates an object of the class def in this container (events run when the request commits).</summary>
+        ''' <summary>
+        ''' Makes a new object of the class def in this container's create configuration (the UID
+        ''' given, else a new one; the domain given, else the class def's). Its caller sets its values;
+        ''' GetClassDefinition().FinishCreate then runs its create events and writes it.
+        ''' </summary>
         Public Function CreateObject(ByVal pstrClassDefUID As String, ByVal pstrName As String, ByVal pstrDescription As String, ByVal pstrDomainUID As String, ByVal pstrUID As String) As IObject
-            Throw New NotImplementedException(NotYet)
+            Dim lobjObject As IObject = IObjectDefault.NewInstance(pstrClassDefUID, pstrName, pstrDescription, pstrDomainUID, pstrUID, mobjCreateConfiguration).Head
+            Add(lobjObject)
+            Return lobjObject
         End Function
 
-        ''' <summary>Creates a relationship of the rel def from End 1 to End 2 in this container.</summary>
+        ''' <summary>Makes a new relationship of the rel def from End 1 to End 2 in this container; FinishCreate creates it.</summary>
         Public Function CreateRelation(ByVal pstrRelDefUID As String, ByVal pobjEnd1 As IObject, ByVal pobjEnd2 As IObject) As IObject
-            Throw New NotImplementedException(NotYet)
+            Dim lobjRel As IObject = IObjectDefault.NewRel(pstrRelDefUID, pobjEnd1, pobjEnd2, mobjCreateConfiguration).Head
+            Add(lobjRel)
+            Return lobjRel
         End Function
 
-        ''' <summary>Adds a copy of the object (same identity and values) to this container.</summary>
+        ''' <summary>Adds the object to this container and returns it (the store keeps one object per OBID, so its copy is itself).</summary>
         Public Function AddCopy(ByVal pobjObject As IObject) As IObject
-            Throw New NotImplementedException(NotYet)
+            Add(pobjObject)
+            Return pobjObject
         End Function
 
         ''' <summary>The configuration of the kind given for the configuration item (it and the items above it).</summary>

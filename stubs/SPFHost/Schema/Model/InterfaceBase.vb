@@ -65,6 +65,12 @@ Namespace SPF.Server.Schema.Model
             End Get
         End Property
 
+        Friend ReadOnly Property CoreLayer As IObjectDefault
+            Get
+                Return Core
+            End Get
+        End Property
+
         ''' <summary>
         ''' The next layer after this one that implements the interface named (a .NET interface of
         ''' that name); Nothing past the core.

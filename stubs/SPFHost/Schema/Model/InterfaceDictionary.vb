@@ -12,20 +12,20 @@ Namespace SPF.Server.Schema.Model
             mobjCore = pobjCore
         End Sub
 
-        ''' <summary>The layer of the interface named, or Nothing when the object lacks it.</summary>
+        ''' <summary>The layer of the interface named: added when the class def realizes it as optional, Nothing when the object lacks it.</summary>
         Default Public ReadOnly Property Item(ByVal pstrInterfaceDefUID As String) As IInterface
             Get
-                Return Item(pstrInterfaceDefUID, False)
+                Return Item(pstrInterfaceDefUID, SPF.Server.Schema.SchemaDefinitions.IsOptionalInterface(mobjCore.ClassDefinitionUID, pstrInterfaceDefUID))
             End Get
         End Property
 
-        ''' <summary>The layer of the interface named; when the object lacks it, added if pblnInstantiate.</summary>
+        ''' <summary>The layer of the interface named; when the object lacks it, added if pblnInstantiate (of the class the schema names).</summary>
         Default Public ReadOnly Property Item(ByVal pstrInterfaceDefUID As String, ByVal pblnInstantiate As Boolean) As IInterface
             Get
                 For Each lobjLayer As InterfaceBase In mobjCore.Layers
                     If lobjLayer.InterfaceDefinitionUID = pstrInterfaceDefUID Then Return lobjLayer
                 Next
-                If pblnInstantiate Then Return mobjCore.AddLayer(New PlainInterface(pstrInterfaceDefUID))
+                If pblnInstantiate Then Return mobjCore.AddLayer(SPF.Server.Schema.SchemaDefinitions.NewLayer(pstrInterfaceDefUID))
                 Return Nothing
             End Get
         End Property

@@ -1,5 +1,7 @@
 ' Stand-in for the engineering-data server: property values of an object. A property keeps its
-' values newest first (a history read gives more than one); the first is the current value.
+' values newest first (a history read gives more than one); the first is the current value. A value
+' set is held as the property's schema type gives (text "2024/03/05-14:30:00:000" set on a date
+' property is held as a DateTimeType, "0" on a Double property as 0.0).
 Namespace SPF.Server.Schema.Model
 
     ''' <summary>What the current request did to a property value.</summary>
@@ -75,26 +77,44 @@ Namespace SPF.Server.Schema.Model
             End Set
         End Property
 
+        ''' <summary>
+        ''' Sets the current value. A stored value that is replaced stays behind it (as the second
+        ''' value) until the change is written, so a layer can see what it was.
+        ''' </summary>
         Public Sub SetValue(ByVal pobjValue As Object) Implements IProperty.SetValue
+            Dim lobjValue As Object = SPF.Server.Schema.SchemaDefinitions.Coerce(mstrPropertyDefUID, pobjValue)
             Dim lobjCurrent As PropertyValue = CurrentValue
             If mblnNew Then
                 lobjCurrent.UpdateState = PropertyValueUpdateStates.Inserted
+            ElseIf lobjCurrent.UpdateState <> PropertyValueUpdateStates.Unchanged Then
+                ' Changed again in the same update: it keeps its state.
             ElseIf lobjCurrent.Value Is Nothing OrElse String.IsNullOrEmpty(lobjCurrent.Value.ToString()) Then
                 lobjCurrent.UpdateState = PropertyValueUpdateStates.Set
             Else
-                lobjCurrent.UpdateState = PropertyValueUpdateStates.Updated
+                mcolValues.Insert(0, New PropertyValue(lobjValue, PropertyValueUpdateStates.Updated))
+                Return
             End If
+            lobjCurrent.Value = lobjValue
+        End Sub
+
+        ''' <summary>Sets the value as read from the store (unchanged).</summary>
+        Friend Sub SetLoaded(ByVal pobjValue As Object)
+            mblnNew = False
+            Dim lobjCurrent As PropertyValue = CurrentValue
             lobjCurrent.Value = pobjValue
+            lobjCurrent.UpdateState = PropertyValueUpdateStates.Unchanged
         End Sub
 
         ''' <summary>Adds an older value (a history read).</summary>
         Friend Sub AddHistoryValue(ByVal pobjValue As Object)
+            mblnNew = False
             mcolValues.Add(New PropertyValue(pobjValue, PropertyValueUpdateStates.Unchanged))
         End Sub
 
         ''' <summary>Marks the values as stored: the next change is an update.</summary>
         Friend Sub AcceptChanges()
             mblnNew = False
+            If mcolValues.Count > 1 Then mcolValues.RemoveRange(1, mcolValues.Count - 1)
             If mcolValues.Count > 0 Then mcolValues(0).UpdateState = PropertyValueUpdateStates.Unchanged
         End Sub
 

@@ -1,6 +1,7 @@
 ' Stand-in for the engineering-data server: the database provider through which SQL binds its
-' values and runs.
+' values and runs (on the store's SQLite file, see SPF.Server.DataAccess.SPFStore).
 Imports SPF.Common.DataAccessLayer.DataRetrieval
+Imports SPF.Server.DataAccess
 
 Namespace SPF.Common.DataAccessLayer.Provider
 
@@ -21,21 +22,21 @@ Namespace SPF.Common.DataAccessLayer.Provider
             Next
         End Sub
 
-        ''' <summary>Opens the connection (pblnKeepOpen: until CloseConnection).</summary>
+        ''' <summary>Opens the connection (pblnKeepOpen: until CloseConnection). The store's connection stays open while the store is.</summary>
         Public Sub OpenConnection(Optional ByVal pblnKeepOpen As Boolean = False)
-            Throw New NotImplementedException("DBProvider.OpenConnection: store (issue 5)")
+            If Not SPFStore.IsOpen Then Throw New InvalidOperationException("The store is not open: SPFApplicationContext.Open opens it.")
         End Sub
 
         ''' <summary>The request's configuration as the database sees it.</summary>
         Public ReadOnly Property ContextInformation As New DBContextInformation()
 
+        ''' <summary>Ends the use begun by OpenConnection (the store keeps its connection).</summary>
         Public Sub CloseConnection()
-            Throw New NotImplementedException("DBProvider.CloseConnection: store (issue 5)")
         End Sub
 
         ''' <summary>Runs the SQL with its bound values; a SELECT gives its rows.</summary>
         Public Function ExecuteDataTable(ByVal pobjSQL As SPFSQL) As DataTable
-            Throw New NotImplementedException("DBProvider.ExecuteDataTable: store (issue 5)")
+            Return SPFStore.Current.ExecuteDataTable(pobjSQL.ToString(), pobjSQL.Parameters)
         End Function
     End Class
 

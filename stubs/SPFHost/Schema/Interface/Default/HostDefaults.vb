@@ -99,13 +99,15 @@ Namespace SPF.Server.Schema.Interface.Default
             DomainUID2 = pobjEnd2.DomainUID
         End Sub
 
+        ''' <summary>End 1: the object joined, or (for a relationship read from the store) the object of OBID1 or UID1.</summary>
         Public Function GetEnd1() As IObject Implements IRel.GetEnd1
-            If mobjEnd1 Is Nothing Then Throw New NotImplementedException("IRel.GetEnd1 of a stored relationship: store (issue 5)")
+            If mobjEnd1 Is Nothing AndAlso SPF.Server.DataAccess.SPFStore.IsOpen Then mobjEnd1 = SPF.Server.DataAccess.SPFStore.Current.GetEnd(OBID1, UID1, DomainUID1)
             Return mobjEnd1
         End Function
 
+        ''' <summary>End 2: the object joined, or (for a relationship read from the store) the object of OBID2 or UID2.</summary>
         Public Function GetEnd2() As IObject Implements IRel.GetEnd2
-            If mobjEnd2 Is Nothing Then Throw New NotImplementedException("IRel.GetEnd2 of a stored relationship: store (issue 5)")
+            If mobjEnd2 Is Nothing AndAlso SPF.Server.DataAccess.SPFStore.IsOpen Then mobjEnd2 = SPF.Server.DataAccess.SPFStore.Current.GetEnd(OBID2, UID2, DomainUID2)
             Return mobjEnd2
         End Function
     End Class
@@ -179,20 +181,25 @@ Namespace SPF.Server.Schema.Interface.Default
             End Set
         End Property
 
+        ''' <summary>The vault holding the file (End 2 of its SPFFileVault relationship).</summary>
         Public Function GetVault() As ISPFVault Implements ISPFFile.GetVault
-            Throw New NotImplementedException("ISPFFile.GetVault: store (issue 5)")
+            Dim lobjRel As IRel = GetEnd1Relationships().GetRel("SPFFileVault")
+            If lobjRel Is Nothing OrElse lobjRel.GetEnd2() Is Nothing Then Return Nothing
+            Return TryCast(lobjRel.GetEnd2().ToInterface("ISPFVault"), ISPFVault)
         End Function
 
         Public Function GetNewVault(ByVal pobjAttachedObject As IObject) As ISPFVault Implements ISPFFile.GetNewVault
-            Throw New NotImplementedException("ISPFFile.GetNewVault: store (issue 5)")
+            Throw New NotImplementedException("ISPFFile.GetNewVault: file vault and file service (issue 6)")
         End Function
 
         Public Sub MoveFileToVault(ByVal pobjVault As ISPFVault) Implements ISPFFile.MoveFileToVault
-            Throw New NotImplementedException("ISPFFile.MoveFileToVault: store (issue 5)")
+            Throw New NotImplementedException("ISPFFile.MoveFileToVault: file vault and file service (issue 6)")
         End Sub
 
+        ''' <summary>The object holding the file (End 2 of its SPFFileComposition relationship).</summary>
         Public Function GetParentBusinessItem() As IObject Implements ISPFFile.GetParentBusinessItem
-            Throw New NotImplementedException("ISPFFile.GetParentBusinessItem: store (issue 5)")
+            Dim lobjRel As IRel = GetEnd1Relationships().GetRel("SPFFileComposition")
+            Return If(lobjRel Is Nothing, Nothing, lobjRel.GetEnd2())
         End Function
     End Class
 

@@ -32,9 +32,13 @@ Namespace SPF.Server.Schema.Interface.Default
             Return GetEnd2Relationships().GetRels("SPFFileComposition").GetEnd1s()
         End Function
 
-        ''' <summary>The vault that holds the object's files.</summary>
+        ''' <summary>The vault that holds the object's files (that of its first file).</summary>
         Public Function GetVault() As ISPFVault Implements ISPFFileComposition.GetVault
-            Throw New NotImplementedException("ISPFFileComposition.GetVault: store (issue 5)")
+            For Each lobjFile As IObject In GetAllFiles()
+                Dim lobjISPFFile As ISPFFile = TryCast(lobjFile.ToInterface("ISPFFile"), ISPFFile)
+                If lobjISPFFile IsNot Nothing Then Return lobjISPFFile.GetVault()
+            Next
+            Return Nothing
         End Function
 
     End Class

@@ -1,0 +1,156 @@
+' Stand-in for the engineering-data server: the server's layers for the schema's own items (class,
+' interface, rel, graph and edge defs, which are objects of the store too), for configuration
+' items and for vaults. The core schema file names them.
+Imports SPF.Server.Context
+Imports SPF.Server.Schema.Collections
+Imports SPF.Server.Schema.Interface.Generated
+Imports SPF.Server.Schema.Model
+
+Namespace SPF.Server.Schema.Interface.Default
+
+    ''' <summary>The IClassDef layer of a class def: it makes and creates objects of the class.</summary>
+    Public Class IClassDefDefault
+        Inherits InterfaceBase
+        Implements IClassDef
+
+        Public Sub New(ByVal pblnInstantiateRequiredItems As Boolean)
+            MyBase.New("IClassDef", pblnInstantiateRequiredItems)
+        End Sub
+
+        ''' <summary>A new object of the class, in the current request's create configuration; FinishCreate creates it.</summary>
+        Public Function BeginCreate() As IObject Implements IClassDef.BeginCreate
+            Return IObjectDefault.NewInstance(UID, String.Empty, String.Empty, String.Empty, String.Empty, SPFRequestContext.Instance.CreateConfiguration()).Head
+        End Function
+
+        ''' <summary>Creates the object begun: its create events run through its layers and it is written to the store.</summary>
+        Public Sub FinishCreate(ByVal pobjObject As IObject) Implements IClassDef.FinishCreate
+            IObjectDefault.CoreOf(pobjObject).FinishCreate()
+        End Sub
+
+        ''' <summary>The domain the class's objects are made in (its schema's default domain).</summary>
+        Public Function GetClassDomains() As IObjectDictionary Implements IClassDef.GetClassDomains
+            Dim lcolDomains As New ObjectDictionary()
+            Dim lobjDomain As IProperty = Properties.Item("ClassDefDomain", False)
+            If lobjDomain IsNot Nothing Then lcolDomains.Add(SPFApplicationContext.Instance.Domains(lobjDomain.ToDisplayValue()))
+            Return lcolDomains
+        End Function
+    End Class
+
+    ''' <summary>The IInterfaceDef layer of an interface def.</summary>
+    Public Class IInterfaceDefDefault
+        Inherits InterfaceBase
+        Implements IInterfaceDef
+
+        Public Sub New(ByVal pblnInstantiateRequiredItems As Boolean)
+            MyBase.New("IInterfaceDef", pblnInstantiateRequiredItems)
+        End Sub
+
+        Public Function GetHandledByScheduler() As ISPFScheduler Implements IInterfaceDef.GetHandledByScheduler
+            Throw New NotImplementedException("IInterfaceDef.GetHandledByScheduler: schedulers (issue 6)")
+        End Function
+
+        ''' <summary>The interface defs that imply this one.</summary>
+        Public Function GetImpliedByInterfaceDefs() As IObjectDictionary Implements IInterfaceDef.GetImpliedByInterfaceDefs
+            Return GetEnd2Relationships().GetRels("Implies").GetEnd1s()
+        End Function
+    End Class
+
+    ''' <summary>The IRelDef layer of a rel def.</summary>
+    Public Class IRelDefDefault
+        Inherits InterfaceBase
+        Implements IRelDef
+
+        Public Sub New(ByVal pblnInstantiateRequiredItems As Boolean)
+            MyBase.New("IRelDef", pblnInstantiateRequiredItems)
+        End Sub
+    End Class
+
+    ''' <summary>The IDirectedGraphDef layer of a graph def.</summary>
+    Public Class IDirectedGraphDefDefault
+        Inherits InterfaceBase
+        Implements IDirectedGraphDef
+
+        Public Sub New(ByVal pblnInstantiateRequiredItems As Boolean)
+            MyBase.New("IDirectedGraphDef", pblnInstantiateRequiredItems)
+        End Sub
+    End Class
+
+    ''' <summary>The IEdgeDef layer of an edge def: a path of rel defs from an interface.</summary>
+    Public Class IEdgeDefDefault
+        Inherits InterfaceBase
+        Implements IEdgeDef
+
+        Public Sub New(ByVal pblnInstantiateRequiredItems As Boolean)
+            MyBase.New("IEdgeDef", pblnInstantiateRequiredItems)
+        End Sub
+
+        Public Property StartInterfaceName As String Implements IEdgeDef.StartInterfaceName
+            Get
+                Dim lobjProperty As IProperty = Properties.Item("StartInterfaceName", False)
+                Return If(lobjProperty Is Nothing, Nothing, lobjProperty.ToDisplayValue())
+            End Get
+            Set(value As String)
+                Properties.Item("StartInterfaceName").SetValue(value)
+            End Set
+        End Property
+
+        ''' <summary>The rel defs walked, each after + (End 1 to End 2) or - (End 2 to End 1).</summary>
+        Public Property PathDefn As String Implements IEdgeDef.PathDefn
+            Get
+                Dim lobjProperty As IProperty = Properties.Item("PathDefn", False)
+                Return If(lobjProperty Is Nothing, Nothing, lobjProperty.ToDisplayValue())
+            End Get
+            Set(value As String)
+                Properties.Item("PathDefn").SetValue(value)
+            End Set
+        End Property
+
+        ''' <summary>Conditions on the objects reached: Interface~Property~Operator~Value, joined by ~.</summary>
+        Public Property PropComparisons As String Implements IEdgeDef.PropComparisons
+            Get
+                Dim lobjProperty As IProperty = Properties.Item("PropComparisons", False)
+                Return If(lobjProperty Is Nothing, Nothing, lobjProperty.ToDisplayValue())
+            End Get
+            Set(value As String)
+                Properties.Item("PropComparisons").SetValue(value)
+            End Set
+        End Property
+    End Class
+
+    ''' <summary>The ISPFConfigurationItem layer of a configuration item (a plant, the top configuration).</summary>
+    Public Class ISPFConfigurationItemDefault
+        Inherits InterfaceBase
+        Implements ISPFConfigurationItem
+
+        Public Sub New(ByVal pblnInstantiateRequiredItems As Boolean)
+            MyBase.New("ISPFConfigurationItem", pblnInstantiateRequiredItems)
+        End Sub
+
+        ''' <summary>The configuration item as a scheduler task's context names it (its UID).</summary>
+        Public Function GetSchedulerString() As String Implements ISPFConfigurationItem.GetSchedulerString
+            Return UID
+        End Function
+    End Class
+
+    ''' <summary>The ISPFVault layer of a vault: the folder holding its files.</summary>
+    Public Class ISPFVaultDefault
+        Inherits InterfaceBase
+        Implements ISPFVault
+
+        Public Sub New(ByVal pblnInstantiateRequiredItems As Boolean)
+            MyBase.New("ISPFVault", pblnInstantiateRequiredItems)
+        End Sub
+
+        Public ReadOnly Property SPFLocalPath As String Implements ISPFVault.SPFLocalPath
+            Get
+                Dim lobjProperty As IProperty = Properties.Item("SPFLocalPath", False)
+                Return If(lobjProperty Is Nothing, Nothing, lobjProperty.ToDisplayValue())
+            End Get
+        End Property
+
+        Public Function GetHost() As ISPFHost Implements ISPFVault.GetHost
+            Throw New NotImplementedException("ISPFVault.GetHost: file vault and file service (issue 6)")
+        End Function
+    End Class
+
+End Namespace
