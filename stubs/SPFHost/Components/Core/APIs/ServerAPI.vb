@@ -71,15 +71,47 @@ Namespace SPF.Server.Components.Core.APIs
         Protected Overridable Sub OnSerialize()
         End Sub
 
-        ''' <summary>Reads the object of an &lt;Object&gt; element into ObjectItem.</summary>
+        ''' <summary>
+        ''' Reads the object of an &lt;Object&gt; element (holding one object as the serializer writes
+        ''' it, or itself holding the IObject element) into ObjectItem; no element gives Nothing.
+        ''' </summary>
         Protected Sub DeSerializeObject(ByVal pobjNode As XmlNode)
-            Throw New NotImplementedException("ServerAPI.DeSerializeObject: requests (issue 6)")
+            ObjectItem = Nothing
+            If pobjNode Is Nothing Then Return
+            Dim lobjElement As XmlElement = pobjNode.ChildNodes.OfType(Of XmlElement)().FirstOrDefault()
+            If lobjElement Is Nothing Then Return
+            If lobjElement.Name = "IObject" Then lobjElement = DirectCast(pobjNode, XmlElement)
+            ObjectItem = New RequestObjectItem(ReadObject(lobjElement))
         End Sub
 
-        ''' <summary>Reads the objects of an &lt;Objects&gt; element into ObjectCollection.</summary>
+        ''' <summary>Reads the objects of an element holding objects as the serializer writes them (an &lt;Objects&gt; element) into ObjectCollection.</summary>
         Protected Sub DeSerializeObjects(ByVal pobjNode As XmlNode)
-            Throw New NotImplementedException("ServerAPI.DeSerializeObjects: requests (issue 6)")
+            Dim lcolObjects As New ObjectDictionary()
+            If pobjNode IsNot Nothing Then
+                For Each lobjElement As XmlElement In pobjNode.ChildNodes.OfType(Of XmlElement)()
+                    lcolObjects.Add(ReadObject(lobjElement))
+                Next
+            End If
+            ObjectCollection = New RequestObjectCollection(lcolObjects)
         End Sub
+
+        ''' <summary>
+        ''' The object an element names: the stored object of its OBID, or of its UID (in its domain,
+        ''' when it gives one); when the store holds none, an object made from the element's values
+        ''' (not stored).
+        ''' </summary>
+        Private Shared Function ReadObject(ByVal pobjElement As XmlElement) As IObject
+            Dim lobjIdentity As XmlElement = TryCast(pobjElement.SelectSingleNode("IObject"), XmlElement)
+            If lobjIdentity IsNot Nothing Then
+                Dim lobjStored As IObject = Nothing
+                If lobjIdentity.HasAttribute("OBID") Then lobjStored = SPF.Server.DataAccess.SPFStore.Current.GetByOBID(lobjIdentity.GetAttribute("OBID"))
+                If lobjStored Is Nothing AndAlso lobjIdentity.HasAttribute("UID") Then
+                    lobjStored = SPF.Server.Context.SPFRequestContext.Instance.QueryRequest.GetObjectByUIDAndDomain(lobjIdentity.GetAttribute("UID"), lobjIdentity.GetAttribute("DomainUID"))
+                End If
+                If lobjStored IsNot Nothing Then Return lobjStored
+            End If
+            Return SPF.Server.Utilities.GeneralUtilities.InstantiateObject(pobjElement)
+        End Function
 
     End Class
 

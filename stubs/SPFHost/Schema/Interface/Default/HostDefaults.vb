@@ -290,6 +290,7 @@ Namespace SPF.Server.Schema.Interface.Default
     ''' <summary>The ISPFScheduler layer of a scheduler. The stand-in polls on demand and runs due tasks one at a time.</summary>
     Public Class ISPFSchedulerDefault
         Inherits InterfaceBase
+        Implements ISPFScheduler
 
         Public Sub New(ByVal pblnInstantiateRequiredItems As Boolean)
             MyBase.New("ISPFScheduler", pblnInstantiateRequiredItems)
@@ -307,9 +308,45 @@ Namespace SPF.Server.Schema.Interface.Default
             Return 1
         End Function
 
-        ''' <summary>The tasks due on this scheduler.</summary>
+        ''' <summary>
+        ''' The tasks due on this scheduler, at most the number given (all when it is 0): live tasks
+        ''' ready (e1SchdReady), not locked, whose start date has come, and which this scheduler runs:
+        ''' the first of their interfaces handled by a scheduler names it, else the one handling
+        ''' ISPFSchedulerTask does. Tasks are looked for in every configuration.
+        ''' </summary>
         Public Overridable Function GetScheduledTasks(ByVal pintNumberOfTasksToPull As Integer) As IObjectDictionary
-            Throw New NotImplementedException("ISPFScheduler.GetScheduledTasks: queries (issue 6)")
+            Dim lcolTasks As New ObjectDictionary()
+            Dim lobjContext As SPF.Server.Context.SPFRequestContext = SPF.Server.Context.SPFRequestContext.Instance
+            Dim lblnIgnoreConfiguration As Boolean = lobjContext.IgnoreConfiguration
+            lobjContext.IgnoreConfiguration = True
+            Try
+                Dim lobjQuery As New SPF.Server.QueryEngine.QueryRequest()
+                lobjQuery.AddQueryInterface("ISPFSchedulerTask")
+                lobjQuery.AddQueryProperty("ISPFSchedulerTask", "SPFSchTskStatus", "=e1SchdReady")
+                lobjQuery.AddQueryProperty("ISPFSchedulerTask", "SPFSchTskStartDate", "<=" & SPF.SPFDate.CreateServer(Date.UtcNow).ToServerString())
+                Dim lobjDefault As ISPFScheduler = HandledBy("ISPFSchedulerTask")
+                For Each lobjTask As IObject In lobjQuery.RunByAdvancedQuery()
+                    If DirectCast(lobjTask.ToInterface("ISPFSchedulerTask"), ISPFSchedulerTask).SPFSchTskLocked Then Continue For
+                    Dim lobjScheduler As ISPFScheduler = Nothing
+                    For Each lobjLayer As IInterface In lobjTask.Interfaces
+                        lobjScheduler = HandledBy(lobjLayer.InterfaceDefinitionUID)
+                        If lobjScheduler IsNot Nothing Then Exit For
+                    Next
+                    If lobjScheduler Is Nothing Then lobjScheduler = lobjDefault
+                    If lobjScheduler IsNot Nothing AndAlso lobjScheduler.OBID = OBID Then lcolTasks.Add(lobjTask)
+                    If pintNumberOfTasksToPull > 0 AndAlso lcolTasks.Count >= pintNumberOfTasksToPull Then Exit For
+                Next
+            Finally
+                lobjContext.IgnoreConfiguration = lblnIgnoreConfiguration
+            End Try
+            Return lcolTasks
+        End Function
+
+        ''' <summary>The scheduler the interface def names as handling its tasks.</summary>
+        Private Shared Function HandledBy(ByVal pstrInterfaceDefUID As String) As ISPFScheduler
+            Dim lobjInterfaceDef As IObject = SPF.Server.Context.SPFRequestContext.Instance.ProcessCache(pstrInterfaceDefUID, "SCHEMA")
+            If lobjInterfaceDef Is Nothing OrElse lobjInterfaceDef.ToInterface("IInterfaceDef") Is Nothing Then Return Nothing
+            Return DirectCast(lobjInterfaceDef.ToInterface("IInterfaceDef"), IInterfaceDef).GetHandledByScheduler()
         End Function
     End Class
 

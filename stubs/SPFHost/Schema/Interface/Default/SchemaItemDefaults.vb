@@ -45,8 +45,12 @@ Namespace SPF.Server.Schema.Interface.Default
             MyBase.New("IInterfaceDef", pblnInstantiateRequiredItems)
         End Sub
 
+        ''' <summary>The scheduler that runs tasks of this interface (SPFInterfaceDefScheduler); Nothing when none is named.</summary>
         Public Function GetHandledByScheduler() As ISPFScheduler Implements IInterfaceDef.GetHandledByScheduler
-            Throw New NotImplementedException("IInterfaceDef.GetHandledByScheduler: schedulers (issue 6)")
+            For Each lobjScheduler As IObject In GetEnd1Relationships().GetRels("SPFInterfaceDefScheduler").GetEnd2s()
+                Return TryCast(lobjScheduler.ToInterface("ISPFScheduler"), ISPFScheduler)
+            Next
+            Return Nothing
         End Function
 
         ''' <summary>The interface defs that imply this one.</summary>

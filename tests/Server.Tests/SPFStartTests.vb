@@ -1,0 +1,228 @@
+Imports System.Collections.Specialized
+Imports System.IO
+Imports System.Xml
+Imports Xunit
+
+''' <summary>
+''' Jobs of 002 run through the server stand-in's start (SPFStart.modStart.Run) as the server runs
+''' them: the test writes the data and request files, the start loads the data into a new store and
+''' runs the requests in order, and the test reads the printed replies.
+''' </summary>
+Public Class SPFStartTests
+    Implements IDisposable
+
+    Private ReadOnly mstrFolder As String = Path.Combine(Path.GetTempPath(), "SPFStartTests", Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(mstrFolder)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Directory.Delete(mstrFolder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+#Region "Helpers"
+
+    ''' <summary>An object as the serializer writes it.</summary>
+    Private Shared Function Obj(ByVal pstrClassDefUID As String, ByVal pstrUID As String, ByVal pstrConfig As String, Optional ByVal pstrMore As String = "", Optional ByVal pstrIObject As String = "") As String
+        Return "<" & pstrClassDefUID & "><IObject UID=""" & pstrUID & """ Name=""" & pstrUID & """ Config=""" & pstrConfig & """ " & pstrIObject & "/>" & pstrMore & "</" & pstrClassDefUID & ">"
+    End Function
+
+    Private Shared Function Rel(ByVal pstrRelDefUID As String, ByVal pstrUID1 As String, ByVal pstrUID2 As String, ByVal pstrConfig As String) As String
+        Return "<Rel><IObject UID=""" & pstrUID1 & "." & pstrUID2 & """ Config=""" & pstrConfig & """/><IRel DefUID=""" & pstrRelDefUID & """ UID1=""" & pstrUID1 & """ UID2=""" & pstrUID2 & """/></Rel>"
+    End Function
+
+    ''' <summary>The top configuration, the login user anna and two plants; the items given follow.</summary>
+    Private Function WriteData(ByVal ParamArray parrItems As String()) As String
+        Dim strFile As String = Path.Combine(mstrFolder, "data.xml")
+        File.WriteAllText(strFile, "<Container>" &
+            Obj("SPFConfiguration", "CF_ConfigurationTop", "") &
+            Obj("SPFLoginUser", "USR_anna", "", "<ISPFLoginUser SPFLoginName=""anna""/><IMMSOrg MMSOrgID=""ORG1""/>") &
+            Obj("SPFPlant", "PL_A", "CF_ConfigurationTop") & Obj("SPFPlant", "PL_B", "CF_ConfigurationTop") &
+            String.Join("", parrItems) & "</Container>")
+        Return strFile
+    End Function
+
+    Private Function WriteRequest(ByVal pstrName As String, ByVal pstrRequest As String) As String
+        Dim strFile As String = Path.Combine(mstrFolder, pstrName)
+        File.WriteAllText(strFile, pstrRequest)
+        Return strFile
+    End Function
+
+    ''' <summary>Runs the start on a new store in the test folder; returns its exit code.</summary>
+    Private Function RunStart(ByRef pstrOutput As String, ByVal ParamArray parrArguments As String()) As Integer
+        Dim colSettings As New NameValueCollection From {
+            {"StoreFile", Path.Combine(mstrFolder, "store.db")}, {"PlugInFolder", "."},
+            {"PlugIns", "MMSServerModule.dll;TCIntServerModule.dll"}, {"SchemaFiles", "MMSSchema.xml;TCIntSchema.xml"},
+            {"LoginUser", "anna"}, {"ServerURL", "http://localhost/SPFServer/"}}
+        Using objOut As New StringWriter()
+            Dim intExit As Integer = SPFStart.modStart.Run(parrArguments, colSettings, objOut)
+            pstrOutput = objOut.ToString()
+            Return intExit
+        End Using
+    End Function
+
+    ''' <summary>What the start printed for the request file: the XML after its "== file" line.</summary>
+    Private Shared Function ReplyOf(ByVal pstrOutput As String, ByVal pstrRequestFile As String) As XmlElement
+        Dim intStart As Integer = pstrOutput.IndexOf("== " & pstrRequestFile & ":", StringComparison.Ordinal)
+        Assert.True(intStart >= 0, "No reply of " & pstrRequestFile & " in:" & Environment.NewLine & pstrOutput)
+        intStart = pstrOutput.IndexOf(ControlChars.Lf, intStart) + 1
+        Dim intEnd As Integer = pstrOutput.IndexOf(ControlChars.Lf & "== ", intStart, StringComparison.Ordinal)
+        Dim objDocument As New XmlDocument()
+        objDocument.LoadXml(If(intEnd < 0, pstrOutput.Substring(intStart), pstrOutput.Substring(intStart, intEnd - intStart)))
+        Return objDocument.DocumentElement
+    End Function
+
+    ''' <summary>The UID of each object of the reply's container, by OBID.</summary>
+    Private Shared Function UIDsByOBID(ByVal pobjReply As XmlElement) As Dictionary(Of String, String)
+        Dim colUIDs As New Dictionary(Of String, String)
+        For Each objIdentity As XmlElement In pobjReply.SelectNodes("Container/*/IObject")
+            colUIDs.Add(objIdentity.GetAttribute("OBID"), objIdentity.GetAttribute("UID"))
+        Next
+        Return colUIDs
+    End Function
+
+    ''' <summary>The tree of the reply's structure as "UID(child,child)" text, children sorted.</summary>
+    Private Shared Function Tree(ByVal pobjNode As XmlElement, ByVal pcolUIDs As Dictionary(Of String, String)) As String
+        Dim colChildren As New List(Of String)
+        For Each objChild As XmlElement In pobjNode.SelectNodes("obj")
+            colChildren.Add(Tree(objChild, pcolUIDs))
+        Next
+        Dim strUID As String = If(pobjNode.Name = "obj", pcolUIDs(pobjNode.GetAttribute("obid")), "")
+        Return strUID & If(colChildren.Count = 0, "", "(" & String.Join(",", colChildren.OrderBy(Function(c) c, StringComparer.Ordinal)) & ")")
+    End Function
+
+#End Region
+
+    <Fact>
+    Public Sub GetRelsAnswersTheRelationshipsOfTheRelDefInTheStore()
+        Dim strData As String = WriteData(
+            Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSMachine", "MCH_2", "PL_A"), Obj("MMSMachine", "MCH_3", "PL_B"),
+            Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"), Rel("MMSFactoryMachines", "PL_A", "MCH_2", "PL_A"),
+            Rel("MMSFactoryMachines", "PL_B", "MCH_3", "PL_B"), Rel("MMSUserFactory", "USR_anna", "PL_A", "PL_A"))
+        Dim strRequest As String = WriteRequest("rels.xml", "<Query API=""MMSGetRels""><DefUID>MMSFactoryMachines</DefUID></Query>")
+        Dim strOutput As String = Nothing
+
+        Dim intExit As Integer = RunStart(strOutput, "-data", strData, strRequest)
+        Assert.True(intExit = 0, "Exit code " & intExit & ":" & Environment.NewLine & strOutput)
+
+        Dim objReply As XmlElement = ReplyOf(strOutput, strRequest)
+        Dim colRels As New List(Of String)
+        For Each objRel As XmlElement In objReply.SelectNodes("Container/Rel/IRel")
+            Assert.Equal("MMSFactoryMachines", objRel.GetAttribute("DefUID"))
+            colRels.Add(objRel.GetAttribute("UID1") & ">" & objRel.GetAttribute("UID2"))
+        Next
+        Assert.Equal({"PL_A>MCH_1", "PL_A>MCH_2", "PL_B>MCH_3"}, colRels.OrderBy(Function(r) r).ToArray())
+        Assert.Equal(3, objReply.SelectNodes("Container/Rel/IObject[@OBID!='']").Count)
+    End Sub
+
+    <Fact>
+    Public Sub ExpandGraphDefHangsWhatEachPathReachesUnderTheStart()
+        Dim strData As String = WriteData(
+            Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSMachine", "MCH_2", "PL_A"), Obj("MMSSubFactory", "SUB_1", "PL_A"),
+            Obj("MMSMachine", "MCH_4", "PL_A"), Obj("MMSMachine", "MCH_3", "PL_B"),
+            Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"), Rel("MMSFactoryMachines", "PL_A", "MCH_2", "PL_A"),
+            Rel("MMSFactorySubFactories", "PL_A", "SUB_1", "PL_A"), Rel("MMSSubFactoryMachines", "SUB_1", "MCH_4", "PL_A"),
+            Rel("MMSFactoryMachines", "PL_B", "MCH_3", "PL_B"))
+        Dim strRequest As String = WriteRequest("expand.xml", "<Query API=""MMSExpandGraphDef"" Config=""PL_A""><Object><SPFPlant><IObject UID=""PL_A""/></SPFPlant></Object>" &
+            "<GraphDefUID>DGD_MMSFactoryDataGraph</GraphDefUID><IncludeRel>true</IncludeRel></Query>")
+        Dim strOutput As String = Nothing
+
+        Dim intExit As Integer = RunStart(strOutput, "-data", strData, strRequest)
+        Assert.True(intExit = 0, "Exit code " & intExit & ":" & Environment.NewLine & strOutput)
+
+        Dim objReply As XmlElement = ReplyOf(strOutput, strRequest)
+        Assert.Equal("(PL_A(MCH_1,MCH_2,SUB_1(MCH_4)))", Tree(DirectCast(objReply.SelectSingleNode("Container/Structure"), XmlElement), UIDsByOBID(objReply)))
+        Dim colRels As New List(Of String)
+        For Each objRel As XmlElement In objReply.SelectNodes("Container/Rel/IRel")
+            colRels.Add(objRel.GetAttribute("UID1") & ">" & objRel.GetAttribute("UID2"))
+        Next
+        Assert.Equal({"PL_A>MCH_1", "PL_A>MCH_2", "PL_A>SUB_1", "SUB_1>MCH_4"}, colRels.OrderBy(Function(r) r).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ExpansionSeesOnlyTheRequestsConfigurationUnlessItIgnoresIt()
+        Dim strData As String = WriteData(
+            Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSMachine", "MCH_3", "PL_B"),
+            Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"), Rel("MMSFactoryMachines", "PL_A", "MCH_3", "PL_A"))
+        Dim strQuery As String = "<Object><SPFPlant><IObject UID=""PL_A""/></SPFPlant></Object><GraphDefUID>DGD_MMSFactoryDataGraph</GraphDefUID>"
+        Dim strInConfig As String = WriteRequest("inconfig.xml", "<Query API=""MMSExpandGraphDef"" Config=""PL_A"">" & strQuery & "</Query>")
+        Dim strIgnoring As String = WriteRequest("ignoring.xml", "<Query API=""MMSExpandGraphDef"" Config=""PL_A"">" & strQuery & "<IgnoreConfig>true</IgnoreConfig></Query>")
+        Dim strOutput As String = Nothing
+
+        Dim intExit As Integer = RunStart(strOutput, "-data", strData, strInConfig, strIgnoring)
+        Assert.True(intExit = 0, "Exit code " & intExit & ":" & Environment.NewLine & strOutput)
+
+        Dim objReply As XmlElement = ReplyOf(strOutput, strInConfig)
+        Assert.Equal("(PL_A(MCH_1))", Tree(DirectCast(objReply.SelectSingleNode("Container/Structure"), XmlElement), UIDsByOBID(objReply)))
+        objReply = ReplyOf(strOutput, strIgnoring)
+        Assert.Equal("(PL_A(MCH_1,MCH_3))", Tree(DirectCast(objReply.SelectSingleNode("Container/Structure"), XmlElement), UIDsByOBID(objReply)))
+    End Sub
+
+    <Fact>
+    Public Sub TemperatureDataAreTheMachinesReadingsCreatedBetweenTheDates()
+        Dim strData As String = WriteData(
+            Obj("MMSMachine", "MCH_1", "CF_ConfigurationTop"), Obj("MMSMachine", "MCH_2", "CF_ConfigurationTop"),
+            Obj("MMSMachineTemperature", "TMP_In", "CF_ConfigurationTop", "", "CreationDate=""2024/03/05-10:00:00:000"""),
+            Obj("MMSMachineTemperature", "TMP_Late", "CF_ConfigurationTop", "", "CreationDate=""2024/03/09-10:00:00:000"""),
+            Obj("MMSMachineTemperature", "TMP_Other", "CF_ConfigurationTop", "", "CreationDate=""2024/03/05-11:00:00:000"""),
+            Rel("MMSMachineMachineTemperature", "MCH_1", "TMP_In", "CF_ConfigurationTop"),
+            Rel("MMSMachineMachineTemperature", "MCH_1", "TMP_Late", "CF_ConfigurationTop"),
+            Rel("MMSMachineMachineTemperature", "MCH_2", "TMP_Other", "CF_ConfigurationTop"))
+        Dim strRequest As String = WriteRequest("temperatures.xml", "<Query API=""MMSGetMachineTemperatureData""><MachineUID>MCH_1</MachineUID>" &
+            "<StartDate>2024/03/01-00:00:00:000</StartDate><EndDate>2024/03/08-00:00:00:000</EndDate></Query>")
+        Dim strOutput As String = Nothing
+
+        Dim intExit As Integer = RunStart(strOutput, "-data", strData, strRequest)
+        Assert.True(intExit = 0, "Exit code " & intExit & ":" & Environment.NewLine & strOutput)
+
+        Dim colUIDs As List(Of String) = UIDsByOBID(ReplyOf(strOutput, strRequest)).Values.ToList()
+        Assert.Equal({"TMP_In"}, colUIDs)
+    End Sub
+
+    <Fact>
+    Public Sub APollProcessesTheReadyTasksWhoseStartHasComeOfTheScheduler()
+        Dim strTask As String = "<ISPFSchedulerTask SPFSchTskStatus=""{0}"" SPFSchTskStartDate=""{1}""/>"
+        Dim strData As String = WriteData(
+            Obj("SPFScheduler", "SCH_Test", ""), Obj("SPFScheduler", "SCH_Other", ""),
+            Obj("SPFSchedulerTask", "TSK_Due", "", String.Format(strTask, "e1SchdReady", "2024/01/01-00:00:00:000")),
+            Obj("SPFSchedulerTask", "TSK_Later", "", String.Format(strTask, "e1SchdReady", "2999/01/01-00:00:00:000")),
+            Obj("SPFSchedulerTask", "TSK_Done", "", String.Format(strTask, "e1SchdProcessed", "2024/01/01-00:00:00:000")),
+            Rel("SPFInterfaceDefScheduler", "ISPFSchedulerTask", "SCH_Test", ""))
+        Dim strOutput As String = Nothing
+
+        Dim intExit As Integer = RunStart(strOutput, "-data", strData, "-poll", "SCH_Test")
+        Assert.True(intExit = 0, "Exit code " & intExit & ":" & Environment.NewLine & strOutput)
+        Dim objPoll As XmlElement = ReplyOf(strOutput, "poll")
+        Assert.Equal({"TSK_Due"}, objPoll.SelectNodes("Task/@UID").Cast(Of XmlNode)().Select(Function(n) n.Value).ToArray())
+
+        intExit = RunStart(strOutput, "-poll", "SCH_Other")
+        Assert.True(intExit = 0, "Exit code " & intExit & ":" & Environment.NewLine & strOutput)
+        Assert.Equal(0, ReplyOf(strOutput, "poll").SelectNodes("Task").Count)
+    End Sub
+
+    <Fact>
+    Public Sub AFailedRequestPrintsItsErrorAndTheNextOneStillRuns()
+        Dim strData As String = WriteData()
+        Dim strUnknown As String = WriteRequest("unknown.xml", "<Query API=""MMSNoSuchApi""/>")
+        Dim strBroken As String = WriteRequest("broken.xml", "<Query API=""MMSGetRels""><DefUID>MMSFactoryMachines</Query>")
+        Dim strIncomplete As String = WriteRequest("incomplete.xml", "<Query API=""MMSFactoryGetRoutines""/>")
+        Dim strGood As String = WriteRequest("good.xml", "<Query API=""MMSGetRels""><DefUID>MMSFactoryMachines</DefUID></Query>")
+        Dim strOutput As String = Nothing
+
+        Dim intExit As Integer = RunStart(strOutput, "-data", strData, strUnknown, strBroken, strIncomplete, strGood)
+        Assert.True(intExit = 3, "Exit code " & intExit & ":" & Environment.NewLine & strOutput)
+
+        Dim objError As XmlElement = ReplyOf(strOutput, strUnknown)
+        Assert.Equal("Error", objError.Name)
+        Assert.Equal("No API class MMSNoSuchApi in the plug-ins.", objError.InnerText)
+        Assert.Contains("== " & strBroken & Environment.NewLine & "<Error Type=""XmlException"">", strOutput)
+        objError = ReplyOf(strOutput, strIncomplete)
+        Assert.Equal("Factory UID is not provided in the request for MMSGetManagePageData", objError.InnerText)
+        Assert.Equal("Reply", ReplyOf(strOutput, strGood).Name)
+    End Sub
+
+End Class
