@@ -137,8 +137,15 @@ Public Module modStart
 
 #Region "Opening"
 
-    ''' <summary>Opens the store with the schemas and plug-ins, makes the plug-ins' modules and the mail and composition services.</summary>
+    ''' <summary>Readies the process as the server's, opens the store with the schemas and plug-ins, makes the plug-ins' modules and the mail and composition services.</summary>
     Private Sub OpenServer()
+        ' What the server's process has: TEMP (a Windows process always does) and the web site's folder (HttpRuntime.AppDomainAppPath).
+        If String.IsNullOrEmpty(Environment.GetEnvironmentVariable("TEMP")) Then Environment.SetEnvironmentVariable("TEMP", Path.GetTempPath())
+        If Not String.IsNullOrEmpty(mcolSettings("AppPath")) Then
+            Dim lstrAppPath As String = SettingPath("AppPath")
+            Directory.CreateDirectory(lstrAppPath)
+            AppDomain.CurrentDomain.SetData(".appPath", lstrAppPath.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar)
+        End If
         Dim lstrStoreFile As String = SettingPath("StoreFile")
         Directory.CreateDirectory(Path.GetDirectoryName(lstrStoreFile))
         Dim lstrPlugInFolder As String = SettingPath("PlugInFolder")
@@ -171,7 +178,11 @@ Public Module modStart
         End Try
     End Function
 
-    ''' <summary>Loads the objects, then the relationships, of the XML file (the form the serializer writes) in one transaction.</summary>
+    ''' <summary>
+    ''' Loads the objects, then the relationships, of the XML file (the form the serializer writes) in
+    ''' one transaction; a relationship's row records the OBIDs and domains of the objects of its UID1
+    ''' and UID2, as one made between two objects does.
+    ''' </summary>
     Private Sub LoadData(ByVal pstrFile As String)
         Dim lobjDocument As New XmlDocument()
         lobjDocument.Load(Path.GetFullPath(pstrFile))
@@ -188,6 +199,8 @@ Public Module modStart
             Next
             For Each lobjElement As XmlElement In lcolElements.Where(Function(e) e.Name = "Rel")
                 Dim lobjRel As IObject = GeneralUtilities.InstantiateRelation(lobjElement)
+                Dim lobjEnds As IRelDefault = TryCast(lobjRel.ToInterface("IRel"), IRelDefault)
+                If lobjEnds IsNot Nothing AndAlso lobjEnds.GetEnd1() IsNot Nothing AndAlso lobjEnds.GetEnd2() IsNot Nothing Then lobjEnds.SetEnds(lobjEnds.GetEnd1(), lobjEnds.GetEnd2())
                 lobjRel.GetClassDefinition().FinishCreate(lobjRel)
                 lintRels += 1
             Next

@@ -57,7 +57,7 @@ Public Class SPFStartTests
         Dim colSettings As New NameValueCollection From {
             {"StoreFile", Path.Combine(mstrFolder, "store.db")}, {"PlugInFolder", "."},
             {"PlugIns", "MMSServerModule.dll;TCIntServerModule.dll"}, {"SchemaFiles", "MMSSchema.xml;TCIntSchema.xml"},
-            {"LoginUser", "anna"}, {"ServerURL", "http://localhost/SPFServer/"}}
+            {"LoginUser", "anna"}, {"ServerURL", "http://localhost/MMSServer/ServerRequest.asmx"}}
         Using objOut As New StringWriter()
             Dim intExit As Integer = SPFStart.modStart.Run(parrArguments, colSettings, objOut)
             pstrOutput = objOut.ToString()
