@@ -184,6 +184,46 @@ Public Class SPFStartTests
     End Sub
 
     <Fact>
+    Public Sub MachineUsingReportDataNestsTheMachinesRecordsOfTheDatesUnderIt()
+        Dim strTimes As String = "<IMMSExecuteRecord MMSExecuteRecordStartTime=""{0}-10:00:00:000"" MMSExecuteRecordEndTime=""{0}-11:00:00:000""/>"
+        Dim strData As String = WriteData(
+            Obj("MMSMachine", "MCH_1", "CF_ConfigurationTop"), Obj("MMSMachine", "MCH_2", "CF_ConfigurationTop"),
+            Obj("MMSExecuteRecord", "EXE_In", "CF_ConfigurationTop", String.Format(strTimes, "2024/03/05")),
+            Obj("MMSExecuteRecord", "EXE_Later", "CF_ConfigurationTop", String.Format(strTimes, "2024/04/05")),
+            Obj("MMSExecuteRecord", "EXE_Other", "CF_ConfigurationTop", String.Format(strTimes, "2024/03/05")),
+            Rel("MMSExecuteMachine", "EXE_In", "MCH_1", "CF_ConfigurationTop"), Rel("MMSExecuteMachine", "EXE_Later", "MCH_1", "CF_ConfigurationTop"),
+            Rel("MMSExecuteMachine", "EXE_Other", "MCH_2", "CF_ConfigurationTop"))
+        Dim strRequest As String = WriteRequest("using.xml", "<Query API=""MMSGetMachineUsingReportData""><MachineUID>MCH_1</MachineUID><MMSModel>MMSExecuteRecord</MMSModel>" &
+            "<StartDate>2024/03/01-00:00:00:000</StartDate><EndDate>2024/03/31-00:00:00:000</EndDate></Query>")
+        Dim strOutput As String = Nothing
+
+        Dim intExit As Integer = RunStart(strOutput, "-data", strData, strRequest)
+        Assert.True(intExit = 0, "Exit code " & intExit & ":" & Environment.NewLine & strOutput)
+
+        Dim objReply As XmlElement = ReplyOf(strOutput, strRequest)
+        Assert.Equal("(MCH_1(EXE_In))", Tree(DirectCast(objReply.SelectSingleNode("Container/Structure"), XmlElement), UIDsByOBID(objReply)))
+    End Sub
+
+    <Fact>
+    Public Sub FileCompositionDataLeavesOutTheFilesTypesAndVaults()
+        Dim strData As String = WriteData(
+            Obj("MMSCalibrationRecord", "REC_1", "CF_ConfigurationTop", "<ISPFFileComposition/>"), Obj("MMSFile", "FIL_1", "CF_ConfigurationTop"),
+            Obj("SPFFileType", "FT_txt", ""), Obj("SPFVault", "VLT_1", ""),
+            Rel("SPFFileComposition", "FIL_1", "REC_1", "CF_ConfigurationTop"), Rel("SPFFileFileType", "FIL_1", "FT_txt", "CF_ConfigurationTop"),
+            Rel("SPFFileVault", "FIL_1", "VLT_1", "CF_ConfigurationTop"))
+        Dim strRequest As String = WriteRequest("files.xml", "<Query API=""MMSGetFileCompositionData""><ClassDefUID>MMSCalibrationRecord</ClassDefUID></Query>")
+        Dim strOutput As String = Nothing
+
+        Dim intExit As Integer = RunStart(strOutput, "-data", strData, strRequest)
+        Assert.True(intExit = 0, "Exit code " & intExit & ":" & Environment.NewLine & strOutput)
+
+        Dim objReply As XmlElement = ReplyOf(strOutput, strRequest)
+        Assert.Equal("(REC_1(FIL_1))", Tree(DirectCast(objReply.SelectSingleNode("Container/Structure"), XmlElement), UIDsByOBID(objReply)))
+        Assert.Equal({"FIL_1>REC_1"}, objReply.SelectNodes("Container/Rel/IRel").Cast(Of XmlElement)().Select(Function(r) r.GetAttribute("UID1") & ">" & r.GetAttribute("UID2")).ToArray())
+        Assert.Empty(objReply.SelectNodes("Container/SPFFileType|Container/SPFVault").Cast(Of XmlNode)())
+    End Sub
+
+    <Fact>
     Public Sub APollProcessesTheReadyTasksWhoseStartHasComeOfTheScheduler()
         Dim strTask As String = "<ISPFSchedulerTask SPFSchTskStatus=""{0}"" SPFSchTskStartDate=""{1}""/>"
         Dim strData As String = WriteData(
