@@ -125,6 +125,34 @@ Public Class StoreJobTests
     End Sub
 
     <Fact>
+    Public Sub ARepeatingCalibrationTaskMovesOnByItsCalibrationInterval()
+        Dim objTask As IObject = Create("MMSMachineCalibrationTask", "Calibrate CMM-1",
+            "ISPFSchedulerTask", "SPFSchTskStartDate", "2024/03/05-08:00:00:000",
+            "ISPFSchedulerTask", "SPFSchTskInterval", "0",
+            "ISPFSchedulerTask", "SPFSchTskFrequency", "2",
+            "IMMSMachineCalibrationTask", "MMSCalibrationDayInterval", "2",
+            "IMMSMachineCalibrationTask", "MMSCalibrationIntervalUnit", "W")
+
+        DirectCast(objTask, ISPFSchedulerTask).Process()
+
+        Assert.StartsWith("2024/03/19", New MMSDBQueryUtilities().GetPropertyValue(objTask.OBID, "SPFSchTskStartDate", "SCHEMA"))
+    End Sub
+
+    <Fact>
+    Public Sub RelatingACalibrationTaskSetsTheMachinesNextCalibration()
+        Dim objMachine As IObject = Create("MMSMachine", "CMM-1")
+        Dim objTask As IObject = Create("MMSMachineCalibrationTask", "Calibrate CMM-1",
+            "ISPFSchedulerTask", "SPFSchTskInterval", "0",
+            "IMMSMachineCalibrationTask", "MMSCalibrationDayInterval", "3",
+            "IMMSMachineCalibrationTask", "MMSCalibrationIntervalUnit", "d")
+
+        Relate("MachineCalibrationSchedulerTask", objMachine, objTask)
+
+        Dim strNext As String = New MMSDBQueryUtilities().GetPropertyValue(objMachine.OBID, "MMSMachineNextCalibration")
+        Assert.InRange(SPF.SPFDate.CreateServer(strNext).ServerDate, Date.UtcNow.AddDays(3).AddMinutes(-1), Date.UtcNow.AddDays(3))
+    End Sub
+
+    <Fact>
     Public Sub ProductDocumentGoesOnlyIntoAFolderOfAProductRevision()
         Dim objFolder As IObject = Create("MMSFolder", "Drawings")
         Dim objDocument As IObject = Create("MMSProdDocument", "Drawing 1", "IMMSProdDocument", "MMSProdDocRevisionUID", "REV-1")

@@ -3,7 +3,8 @@
 ' runs them against the store; each run uses up the criteria. A run is SQL over the store's tables:
 ' the live objects (of both table groups) having every interface named, every property value
 ' compared (the IObject properties Name, UID, ObjDefUID, ... are columns, the others OBJPR rows)
-' and a relationship of each rel def named to an object whose value compares. Text compares
+' and a relationship of each rel def named to an object whose value compares, in the query
+' configuration's items (or in none) unless the request ignores configurations. Text compares
 ' without case, as the store does. (Of the criteria and runs, those the create, update and
 ' utilization rules of 002 use are here; the others come with the queries, issue 6.)
 Imports SPF.Common.DataAccessLayer.DataRetrieval
@@ -84,6 +85,18 @@ Namespace SPF.Server.QueryEngine
             End If
         End Sub
 
+        ''' <summary>
+        ''' Unless the request ignores configurations, only objects of the query configuration's items
+        ''' (or of none, the top) are found.
+        ''' </summary>
+        Private Shared Sub AppendConfigurations(ByVal pobjSQL As SPFSQL, ByVal pobjProvider As DBProvider)
+            Dim lobjConfiguration As SPFConfiguration = SPF.Server.Context.SPFRequestContext.Instance.QueryConfiguration()
+            If SPF.Server.Context.SPFRequestContext.Instance.IgnoreConfiguration OrElse lobjConfiguration Is Nothing OrElse lobjConfiguration.Levels.Count = 0 Then Return
+            pobjSQL.Append(" AND (o.CONFIG IS NULL OR o.CONFIG = '' OR o.CONFIG IN (")
+            pobjProvider.AppendInListBindValues(pobjSQL, lobjConfiguration.Levels.Cast(Of IObject)().Select(Function(l) l.UID), "CONFIG")
+            pobjSQL.Append("))")
+        End Sub
+
         ''' <summary>Runs the criteria added (on both table groups) and forgets them.</summary>
         Private Function Run() As IObjectDictionary
             Try
@@ -121,6 +134,7 @@ Namespace SPF.Server.QueryEngine
                         Next
                         lobjSQL.Append(")")
                     Next
+                    AppendConfigurations(lobjSQL, lobjProvider)
                     lobjSQL.Append(" ORDER BY o.CREATIONDATE")
                     For Each lobjRow As DataRow In lobjProvider.ExecuteDataTable(lobjSQL).Rows
                         lcolOBIDs.Add(lobjRow(0).ToString())
