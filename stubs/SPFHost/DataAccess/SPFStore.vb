@@ -121,8 +121,9 @@ Namespace SPF.Server.DataAccess
                 If mobjTransaction IsNot Nothing Then lobjCommand.Transaction = mobjTransaction
                 If pcolParameters IsNot Nothing Then
                     For Each lobjParameter As KeyValuePair(Of String, Object) In pcolParameters
+                        ' Values are bound in the store's text form (numbers as they are: a text column compares them as text).
                         Dim lobjValue As Object = lobjParameter.Value
-                        If TypeOf lobjValue Is Date Then lobjValue = SchemaDefinitions.ToText(lobjValue)
+                        If lobjValue IsNot Nothing AndAlso Not TypeOf lobjValue Is String AndAlso Not (TypeOf lobjValue Is IConvertible AndAlso Not TypeOf lobjValue Is Boolean AndAlso Not TypeOf lobjValue Is Date) Then lobjValue = SchemaDefinitions.ToText(lobjValue)
                         lobjCommand.Parameters.AddWithValue(lobjParameter.Key, If(lobjValue, DBNull.Value))
                     Next
                 End If
