@@ -229,7 +229,7 @@ Public Module modStart
         Return lobjRequest
     End Function
 
-    ''' <summary>A new request context of the run's user and session, in the configuration of the item named (else the top one).</summary>
+    ''' <summary>A new request context of the run's user and session, in the configuration of the item named (else the top one), in the user's roles there.</summary>
     Private Sub BeginRequest(ByVal pobjRequest As RequestDocument, ByVal pstrConfigUID As String)
         Dim lobjContext As SPFRequestContext = SPFRequestContext.BeginRequest(pobjRequest)
         lobjContext.SessionID = mstrSessionID
@@ -251,6 +251,8 @@ Public Module modStart
             lobjContext.SetCreateConfiguration(ContainerDictionary.CreateConfiguration(lobjItem, SPFConfiguration.SPFConfigurationType.Create))
             lobjContext.SetQueryConfiguration(ContainerDictionary.CreateConfiguration(lobjItem, SPFConfiguration.SPFConfigurationType.Query))
         End If
+        ' The request works in the roles the user holds in its configuration.
+        lobjContext.RequestedRoles = lobjContext.ValidRoles()
     End Sub
 
     ''' <summary>Runs the request of the file and prints its response; False when it failed.</summary>
