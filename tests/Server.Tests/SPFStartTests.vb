@@ -224,24 +224,25 @@ Public Class SPFStartTests
     End Sub
 
     <Fact>
-    Public Sub APollProcessesTheReadyTasksWhoseStartHasComeOfTheScheduler()
-        Dim strTask As String = "<ISPFSchedulerTask SPFSchTskStatus=""{0}"" SPFSchTskStartDate=""{1}""/>"
+    Public Sub ACalibrationPollProcessesTheDueTaskAndMovesItOnByItsInterval()
+        Dim strTask As String = "<ISPFSchedulerTask SPFSchTskStatus=""e1SchdReady"" SPFSchTskStartDate=""{0}-08:00:00:000"" SPFSchTskInterval=""0"" SPFSchTskFrequency=""2""/>" &
+            "<IMMSMachineCalibrationTask MMSCalibrationDayInterval=""2"" MMSCalibrationIntervalUnit=""W""/>"
         Dim strData As String = WriteData(
-            Obj("SPFScheduler", "SCH_Test", ""), Obj("SPFScheduler", "SCH_Other", ""),
-            Obj("SPFSchedulerTask", "TSK_Due", "", String.Format(strTask, "e1SchdReady", "2024/01/01-00:00:00:000")),
-            Obj("SPFSchedulerTask", "TSK_Later", "", String.Format(strTask, "e1SchdReady", "2999/01/01-00:00:00:000")),
-            Obj("SPFSchedulerTask", "TSK_Done", "", String.Format(strTask, "e1SchdProcessed", "2024/01/01-00:00:00:000")),
-            Rel("SPFInterfaceDefScheduler", "ISPFSchedulerTask", "SCH_Test", ""))
+            Obj("SPFScheduler", "CalibrationScheduler", ""),
+            Obj("MMSMachineCalibrationTask", "TSK_Due", "", String.Format(strTask, "2024/03/05")),
+            Obj("MMSMachineCalibrationTask", "TSK_Later", "", String.Format(strTask, "2999/03/05")),
+            Rel("SPFInterfaceDefScheduler", "IMMSMachineCalibrationTask", "CalibrationScheduler", ""))
+        Dim strRequest As String = WriteRequest("task.xml", "<Query API=""GetObjByUIDAndDomain""><UID>TSK_Due</UID><DomainUID>ADMIN</DomainUID></Query>")
         Dim strOutput As String = Nothing
 
-        Dim intExit As Integer = RunStart(strOutput, "-data", strData, "-poll", "SCH_Test")
+        Dim intExit As Integer = RunStart(strOutput, "-data", strData, "-poll", "CalibrationScheduler")
         Assert.True(intExit = 0, "Exit code " & intExit & ":" & Environment.NewLine & strOutput)
         Dim objPoll As XmlElement = ReplyOf(strOutput, "poll")
         Assert.Equal({"TSK_Due"}, objPoll.SelectNodes("Task/@UID").Cast(Of XmlNode)().Select(Function(n) n.Value).ToArray())
 
-        intExit = RunStart(strOutput, "-poll", "SCH_Other")
+        intExit = RunStart(strOutput, strRequest)
         Assert.True(intExit = 0, "Exit code " & intExit & ":" & Environment.NewLine & strOutput)
-        Assert.Equal(0, ReplyOf(strOutput, "poll").SelectNodes("Task").Count)
+        Assert.Equal("2024/03/19-08:00:00:000", DirectCast(ReplyOf(strOutput, strRequest).SelectSingleNode("Container/*/ISPFSchedulerTask"), XmlElement).GetAttribute("SPFSchTskStartDate"))
     End Sub
 
     <Fact>
