@@ -180,8 +180,7 @@ Public Module modStart
 
     ''' <summary>
     ''' Loads the objects, then the relationships, of the XML file (the form the serializer writes) in
-    ''' one transaction; a relationship's row records the OBIDs and domains of the objects of its UID1
-    ''' and UID2, as one made between two objects does.
+    ''' one transaction.
     ''' </summary>
     Private Sub LoadData(ByVal pstrFile As String)
         Dim lobjDocument As New XmlDocument()
@@ -199,8 +198,6 @@ Public Module modStart
             Next
             For Each lobjElement As XmlElement In lcolElements.Where(Function(e) e.Name = "Rel")
                 Dim lobjRel As IObject = GeneralUtilities.InstantiateRelation(lobjElement)
-                Dim lobjEnds As IRelDefault = TryCast(lobjRel.ToInterface("IRel"), IRelDefault)
-                If lobjEnds IsNot Nothing AndAlso lobjEnds.GetEnd1() IsNot Nothing AndAlso lobjEnds.GetEnd2() IsNot Nothing Then lobjEnds.SetEnds(lobjEnds.GetEnd1(), lobjEnds.GetEnd2())
                 lobjRel.GetClassDefinition().FinishCreate(lobjRel)
                 lintRels += 1
             Next

@@ -38,9 +38,15 @@ Namespace SPF.Server.Utilities
             Return IObjectDefault.NewRel(pstrRelDefUID, pobjEnd1, pobjEnd2, SPFRequestContext.Instance.CreateConfiguration()).Head
         End Function
 
-        ''' <summary>A relationship from its XML; its ends are the objects of UID1 and UID2 (found when it is created).</summary>
+        ''' <summary>
+        ''' A relationship from its XML; its ends are the objects of UID1 and UID2, and its row records their
+        ''' OBIDs and domains, as one made between two objects does.
+        ''' </summary>
         Public Shared Function InstantiateRelation(ByVal pobjNode As XmlNode) As IObject
-            Return InstantiateObject(pobjNode)
+            Dim lobjRel As IObject = InstantiateObject(pobjNode)
+            Dim lobjEnds As IRelDefault = TryCast(lobjRel.ToInterface("IRel"), IRelDefault)
+            If lobjEnds IsNot Nothing AndAlso lobjEnds.GetEnd1() IsNot Nothing AndAlso lobjEnds.GetEnd2() IsNot Nothing Then lobjEnds.SetEnds(lobjEnds.GetEnd1(), lobjEnds.GetEnd2())
+            Return lobjRel
         End Function
 
         ''' <summary>Sets the values of the XML on the object: each child element's attributes, through that interface's layer.</summary>
