@@ -9,7 +9,7 @@ Namespace SPF.Server.Classes.Workflow
     Public Class AttachWorkflowSupport
         Implements IAttachWorkflowSupport
 
-        Private Const NotYet As String = "AttachWorkflowSupport: workflow objects are made in the store (issue 5)"
+        Private Const NotYet As String = "AttachWorkflowSupport: workflows (plan item 7, no issue yet)"
 
         Public Function AttachWorkflow(ByVal pobjNotification As IObject, ByVal pcolObjects As List(Of IObject), ByVal pobjTemplate As ISPFWorkflowTemplate, ByVal pblnAltered As Boolean, ByVal pobjUnalteredTemplate As IObject) As ISPFObjectWorkflow Implements IAttachWorkflowSupport.AttachWorkflow
             Throw New NotImplementedException(NotYet)

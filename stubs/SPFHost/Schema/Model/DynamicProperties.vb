@@ -76,7 +76,7 @@ Namespace SPF.Server.Schema.Interface.Default
 
         ''' <summary>The unique key of the object, built as its class def's unique key definition says.</summary>
         Public Function GetUniqueKey() As String
-            Throw New NotImplementedException("IObject.GetUniqueKey: schema (issue 5)")
+            Throw New NotImplementedException("IObject.GetUniqueKey: unique-key definitions (no issue yet)")
         End Function
     End Class
 

@@ -7,7 +7,7 @@ Namespace SPF.Common.DifferenceClasses
     Public Class SchemaCompareUtilities
         ''' <summary>Compares the file with the store; returns the file of differences it writes.</summary>
         Public Function RunFileContextCompare(ByVal pstrFile As String, ByVal pblnIncludeDeletes As Boolean, ByVal pblnIncludeUpdates As Boolean) As String
-            Throw New NotImplementedException("SchemaCompareUtilities: store (issue 5)")
+            Throw New NotImplementedException("SchemaCompareUtilities: component schema update (no issue yet)")
         End Function
     End Class
 
@@ -33,7 +33,7 @@ Namespace SPF.Common.DifferenceClasses
 
         ''' <summary>Reads the differences from a file the compare wrote.</summary>
         Public Sub New(ByVal pstrFile As String)
-            Throw New NotImplementedException("ObjectDifferenceCollection: store (issue 5)")
+            Throw New NotImplementedException("ObjectDifferenceCollection: component schema update (no issue yet)")
         End Sub
 
         ''' <summary>The container's own attributes.</summary>
@@ -41,7 +41,7 @@ Namespace SPF.Common.DifferenceClasses
 
         ''' <summary>The load instructions that make the store match.</summary>
         Public Function GetInstructions() As XmlDocument
-            Throw New NotImplementedException("ObjectDifferenceCollection: store (issue 5)")
+            Throw New NotImplementedException("ObjectDifferenceCollection: component schema update (no issue yet)")
         End Function
     End Class
 

@@ -189,11 +189,11 @@ Namespace SPF.Server.Schema.Interface.Default
         End Function
 
         Public Function GetNewVault(ByVal pobjAttachedObject As IObject) As ISPFVault Implements ISPFFile.GetNewVault
-            Throw New NotImplementedException("ISPFFile.GetNewVault: file vault and file service (issue 6)")
+            Throw New NotImplementedException("ISPFFile.GetNewVault: file vault and file service (plan item 7, no issue yet)")
         End Function
 
         Public Sub MoveFileToVault(ByVal pobjVault As ISPFVault) Implements ISPFFile.MoveFileToVault
-            Throw New NotImplementedException("ISPFFile.MoveFileToVault: file vault and file service (issue 6)")
+            Throw New NotImplementedException("ISPFFile.MoveFileToVault: file vault and file service (plan item 7, no issue yet)")
         End Sub
 
         ''' <summary>The object holding the file (End 2 of its SPFFileComposition relationship).</summary>
@@ -283,7 +283,7 @@ Namespace SPF.Server.Schema.Interface.Default
 
         ''' <summary>The workflow steps waiting on this user at the step status given.</summary>
         Public Overridable Function GetWorkflowStepsAtStatus(ByVal pstrStepStatus As String, ByVal pblnConfigFiltering As Boolean, ByVal pblnFilterOutOnHoldWorkflows As Boolean) As StructuredObjectCollection
-            Throw New NotImplementedException("ISPFLoginUser.GetWorkflowStepsAtStatus: queries (issue 6)")
+            Throw New NotImplementedException("ISPFLoginUser.GetWorkflowStepsAtStatus: workflows (plan item 7, no issue yet)")
         End Function
     End Class
 

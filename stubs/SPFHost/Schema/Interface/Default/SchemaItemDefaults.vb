@@ -153,7 +153,7 @@ Namespace SPF.Server.Schema.Interface.Default
         End Property
 
         Public Function GetHost() As ISPFHost Implements ISPFVault.GetHost
-            Throw New NotImplementedException("ISPFVault.GetHost: file vault and file service (issue 6)")
+            Throw New NotImplementedException("ISPFVault.GetHost: file vault and file service (plan item 7, no issue yet)")
         End Function
     End Class
 
