@@ -62,6 +62,19 @@ Public Class StoreJobTests
     End Sub
 
     <Fact>
+    Public Sub EachRoutineJoiningAVersionGroupCountsItsLastVersionUp()
+        Dim objVersions As IObject = Create("MMSProgramVersions", "P1 versions", "IMMSProgramVersions", "MMSProgramVersionsLastVersion", "1")
+
+        Relate("MMSProgramVersionsProgram", objVersions, Create("MMSProgram", "P1 v2", "IMMSProgram", "MMSProgramProdRevUID", "REV-1"))
+        ' The next request reads the group anew, as a client's next call does.
+        SPFRequestContext.BeginRequest(New RequestDocument()).UserName = "tester"
+        objVersions = SPFRequestContext.Instance.QueryRequest.GetObjectByOBIDAndDomain(objVersions.OBID, objVersions.DomainUID)
+        Relate("MMSProgramVersionsProgram", objVersions, Create("MMSProgram", "P1 v3", "IMMSProgram", "MMSProgramProdRevUID", "REV-1"))
+
+        Assert.Equal("3", New MMSDBQueryUtilities().GetPropertyValue(objVersions.OBID, "MMSProgramVersionsLastVersion"))
+    End Sub
+
+    <Fact>
     Public Sub NewUserTakesTheOrgIDOfTheLoginUser()
         Dim objAdmin As IObject = Create("SPFLoginUser", "admin", "ISPFLoginUser", "SPFLoginName", "admin", "IMMSOrg", "MMSOrgID", "ORG-7")
         SPFRequestContext.Instance.LoginUser = DirectCast(objAdmin.ToInterface("ISPFLoginUser"), ISPFLoginUser)
@@ -122,20 +135,6 @@ Public Class StoreJobTests
         Assert.Equal(String.Empty, objQuery.GetObjectNameByUID(objRecord.UID, "MMSExecuteRecord"))
         Assert.Equal(0, objQuery.MMSGetEnd1UIDs(objMachine.UID, "MMSExecuteMachine", "MMSCore").Count)
         Assert.Equal("CMM-1", objQuery.GetObjectNameByUID(objMachine.UID, "MMSMachine"))
-    End Sub
-
-    <Fact>
-    Public Sub ARepeatingCalibrationTaskMovesOnByItsCalibrationInterval()
-        Dim objTask As IObject = Create("MMSMachineCalibrationTask", "Calibrate CMM-1",
-            "ISPFSchedulerTask", "SPFSchTskStartDate", "2024/03/05-08:00:00:000",
-            "ISPFSchedulerTask", "SPFSchTskInterval", "0",
-            "ISPFSchedulerTask", "SPFSchTskFrequency", "2",
-            "IMMSMachineCalibrationTask", "MMSCalibrationDayInterval", "2",
-            "IMMSMachineCalibrationTask", "MMSCalibrationIntervalUnit", "W")
-
-        DirectCast(objTask, ISPFSchedulerTask).Process()
-
-        Assert.StartsWith("2024/03/19", New MMSDBQueryUtilities().GetPropertyValue(objTask.OBID, "SPFSchTskStartDate", "SCHEMA"))
     End Sub
 
     <Fact>

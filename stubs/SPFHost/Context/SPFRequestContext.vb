@@ -20,8 +20,9 @@ Namespace SPF.Server.Context
             End Get
         End Property
 
-        ''' <summary>Starts a new request context (the start calls it for each request).</summary>
+        ''' <summary>Starts a new request context (the start calls it for each request); its objects are read anew from the store.</summary>
         Public Shared Function BeginRequest(ByVal pobjRequest As RequestDocument) As SPFRequestContext
+            If SPF.Server.DataAccess.SPFStore.IsOpen Then SPF.Server.DataAccess.SPFStore.Current.ForgetObjects()
             mobjInstance = New SPFRequestContext()
             mobjInstance.Request = pobjRequest
             Return mobjInstance

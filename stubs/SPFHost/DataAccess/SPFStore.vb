@@ -13,7 +13,8 @@
 ' one; a terminated object keeps its rows with their termination date; a deleted one loses them.
 ' Text compares without case, as on the server's SQL Server. The objects of the object API are
 ' read from and written to these rows, so the project's own SQL sees the same data; an object is
-' read once per OBID and then kept (until a rollback).
+' read once per OBID and then kept, until a rollback, a new request, or the project's own SQL
+' writes rows (its objects are then read anew).
 Imports System.Data
 Imports System.Text.RegularExpressions
 Imports Mono.Data.Sqlite
@@ -127,6 +128,8 @@ Namespace SPF.Server.DataAccess
                         lobjCommand.Parameters.AddWithValue(lobjParameter.Key, If(lobjValue, DBNull.Value))
                     Next
                 End If
+                ' SQL that writes rows itself (not through an object) leaves the kept objects stale.
+                If Not lstrSQL.TrimStart().StartsWith("SELECT", StringComparison.OrdinalIgnoreCase) Then ForgetObjects()
                 Using lobjReader As IDataReader = lobjCommand.ExecuteReader()
                     Dim lobjTable As New DataTable()
                     For lintColumn As Integer = 0 To lobjReader.FieldCount - 1
@@ -180,13 +183,18 @@ Namespace SPF.Server.DataAccess
             mobjTransaction = Nothing
         End Sub
 
+        ''' <summary>Objects are read anew from the store from now on.</summary>
+        Friend Sub ForgetObjects()
+            mcolObjects.Clear()
+        End Sub
+
         ''' <summary>Undoes the transaction's writes; objects are read anew from the store afterwards.</summary>
         Friend Sub RollbackTransaction()
             If mobjTransaction Is Nothing Then Return
             mobjTransaction.Rollback()
             mobjTransaction.Dispose()
             mobjTransaction = Nothing
-            mcolObjects.Clear()
+            ForgetObjects()
         End Sub
 
 #End Region
