@@ -195,19 +195,28 @@ Namespace SPF.Server.QueryEngine
             End If
             If lstrUpper.StartsWith("IN ") OrElse lstrUpper.StartsWith("IN(") Then
                 Dim lcolValues As IEnumerable(Of String) = lstrCriterion.Substring(2).Trim().TrimStart("("c).TrimEnd(")"c).Split(","c).Select(Function(v) Unquote(v))
-                Return pstrExpression & " IN " & pobjQuery.BindList(lcolValues)
+                Return Cased(pstrExpression) & " IN " & pobjQuery.BindList(lcolValues)
             End If
             If lstrUpper.StartsWith("NOT LIKE ") Then Return pstrExpression & " NOT LIKE " & pobjQuery.Bind(Wildcards(Unquote(lstrCriterion.Substring(9))))
             If lstrUpper.StartsWith("LIKE ") Then Return pstrExpression & " LIKE " & pobjQuery.Bind(Wildcards(Unquote(lstrCriterion.Substring(5))))
             For Each lstrOperator As String In {"!=", "<>", ">=", "<=", "=", ">", "<"}
                 If lstrCriterion.StartsWith(lstrOperator, StringComparison.Ordinal) Then
                     Dim lstrValue As String = Unquote(lstrCriterion.Substring(lstrOperator.Length))
-                    Return Numeric(pstrExpression, lblnNumber) & " " & If(lstrOperator = "!=", "<>", lstrOperator) & " " & Numeric(pobjQuery.Bind(lstrValue), lblnNumber)
+                    Return If(lblnNumber, Numeric(pstrExpression, True), Cased(pstrExpression)) & " " & If(lstrOperator = "!=", "<>", lstrOperator) & " " & Numeric(pobjQuery.Bind(lstrValue), lblnNumber)
                 End If
             Next
             Dim lstrPlain As String = Unquote(lstrCriterion)
             If lstrPlain.Contains("*") OrElse lstrPlain.Contains("%") Then Return pstrExpression & " LIKE " & pobjQuery.Bind(Wildcards(lstrPlain))
-            Return Numeric(pstrExpression, lblnNumber) & " = " & Numeric(pobjQuery.Bind(lstrPlain), lblnNumber)
+            Return If(lblnNumber, Numeric(pstrExpression, True), Cased(pstrExpression)) & " = " & Numeric(pobjQuery.Bind(lstrPlain), lblnNumber)
+        End Function
+
+        ''' <summary>
+        ''' A text expression compared with the request's case sensitivity: with case unless the request
+        ''' turns it off (the store's columns compare without case, as the project's own SQL expects).
+        ''' </summary>
+        Private Shared Function Cased(ByVal pstrExpression As String) As String
+            If SPFRequestContext.Instance.CaseSensitivity = SPF.Common.DataAccessLayer.DBConnection.CaseSensitivityOptions.No Then Return pstrExpression
+            Return pstrExpression & " COLLATE BINARY"
         End Function
 
         Private Shared Function Numeric(ByVal pstrExpression As String, ByVal pblnNumber As Boolean) As String
