@@ -28,9 +28,9 @@ Namespace SPF
             Throw New FormatException("Not a server date: " & lstrDate)
         End Function
 
-        ''' <summary>A date of this machine's clock.</summary>
+        ''' <summary>A date of this machine's clock, as the server date (the server keeps UTC, as the store writes it).</summary>
         Public Shared Function CreateLocal(ByVal pdatDate As Date) As SPFDate
-            Return New SPFDate(pdatDate)
+            Return New SPFDate(pdatDate.ToUniversalTime())
         End Function
 
         Public ReadOnly Property ServerDate As Date
@@ -43,8 +43,9 @@ Namespace SPF
             Return mdatDate.ToString(ServerFormat, CultureInfo.InvariantCulture)
         End Function
 
+        ''' <summary>The date on this machine's clock, for display.</summary>
         Public Function ToDateTimeDisplayString() As String
-            Return mdatDate.ToString("G", CultureInfo.CurrentCulture)
+            Return mdatDate.ToLocalTime().ToString("G", CultureInfo.CurrentCulture)
         End Function
 
         Public Overrides Function ToString() As String
