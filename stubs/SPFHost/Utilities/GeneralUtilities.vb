@@ -40,12 +40,15 @@ Namespace SPF.Server.Utilities
 
         ''' <summary>
         ''' A relationship from its XML; its ends are the objects of UID1 and UID2, and its row records their
-        ''' OBIDs and domains, as one made between two objects does.
+        ''' OBIDs and domains, and lies in their domain (unless the XML names one), as one made between two objects does.
         ''' </summary>
         Public Shared Function InstantiateRelation(ByVal pobjNode As XmlNode) As IObject
             Dim lobjRel As IObject = InstantiateObject(pobjNode)
             Dim lobjEnds As IRelDefault = TryCast(lobjRel.ToInterface("IRel"), IRelDefault)
-            If lobjEnds IsNot Nothing AndAlso lobjEnds.GetEnd1() IsNot Nothing AndAlso lobjEnds.GetEnd2() IsNot Nothing Then lobjEnds.SetEnds(lobjEnds.GetEnd1(), lobjEnds.GetEnd2())
+            If lobjEnds IsNot Nothing AndAlso lobjEnds.GetEnd1() IsNot Nothing AndAlso lobjEnds.GetEnd2() IsNot Nothing Then
+                lobjEnds.SetEnds(lobjEnds.GetEnd1(), lobjEnds.GetEnd2())
+                If String.IsNullOrEmpty(CType(pobjNode.SelectSingleNode("IObject/@DomainUID"), XmlNode)?.Value) Then lobjRel.DomainUID = IObjectDefault.RelDomainUID(lobjEnds.GetEnd1(), lobjEnds.GetEnd2())
+            End If
             Return lobjRel
         End Function
 

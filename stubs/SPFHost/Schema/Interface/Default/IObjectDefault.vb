@@ -311,13 +311,17 @@ Namespace SPF.Server.Schema.Interface.Default
             lobjRel.DefUID = pstrRelDefUID
             lobjRel.SetEnds(pobjEnd1, pobjEnd2)
             lobjCore.UID = Guid.NewGuid().ToString()
-            ' A relationship lies with its data end: in End 1's domain, unless End 1 is in the schema group and End 2 is not.
-            lobjCore.DomainUID = If(SPF.Server.Schema.SchemaDefinitions.TablePrefixOf(pobjEnd1.DomainUID) = "DATA" OrElse SPF.Server.Schema.SchemaDefinitions.TablePrefixOf(pobjEnd2.DomainUID) <> "DATA", pobjEnd1.DomainUID, pobjEnd2.DomainUID)
+            lobjCore.DomainUID = RelDomainUID(pobjEnd1, pobjEnd2)
             lobjCore.Config = ConfigUIDOf(pobjCreateConfiguration)
             lobjCore.MarkCreating()
             CoreOf(pobjEnd1).mcolPendingEnd1Rels.Add(lobjCore.Head)
             CoreOf(pobjEnd2).mcolPendingEnd2Rels.Add(lobjCore.Head)
             Return lobjCore
+        End Function
+
+        ''' <summary>A relationship lies with its data end: in End 1's domain, unless End 1 is in the schema group and End 2 is not.</summary>
+        Friend Shared Function RelDomainUID(ByVal pobjEnd1 As IObject, ByVal pobjEnd2 As IObject) As String
+            Return If(SPF.Server.Schema.SchemaDefinitions.TablePrefixOf(pobjEnd1.DomainUID) = "DATA" OrElse SPF.Server.Schema.SchemaDefinitions.TablePrefixOf(pobjEnd2.DomainUID) <> "DATA", pobjEnd1.DomainUID, pobjEnd2.DomainUID)
         End Function
 
         ''' <summary>Forgets the relationship as one made and not yet created (on both ends).</summary>
