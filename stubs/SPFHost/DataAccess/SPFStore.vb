@@ -15,7 +15,6 @@
 ' read from and written to these rows, so the project's own SQL sees the same data; an object is
 ' read once per OBID and then kept, until a rollback, a new request, or the project's own SQL
 ' writes rows (its objects are then read anew).
-Imports System.Data
 Imports System.Text.RegularExpressions
 Imports Mono.Data.Sqlite
 Imports SPF.Server.Context
