@@ -8,8 +8,6 @@
 ''' </summary>
 Public NotInheritable Class QDasPlusInterface
 
-    ''' <summary>Result the engine gives for success.</summary>
-    Public Const RESULT_OK As Integer = 0
     ''' <summary>Result the engine gives when the handle names no open session.</summary>
     Public Const RESULT_INVALID_HANDLE As Integer = -1
     ''' <summary>Result the engine gives when no licence can be had.</summary>
