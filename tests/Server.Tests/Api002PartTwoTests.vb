@@ -1,0 +1,212 @@
+Imports System.Collections.Specialized
+Imports System.IO
+Imports System.Xml
+Imports Xunit
+
+''' <summary>
+''' The second part of 002's APIs (MMSGetUsersUtilization on, the root APIs and the workflow APIs)
+''' run through the server stand-in's start (SPFStart.modStart.Run) as the server runs them: the test
+''' writes the data and request files, the start loads the data into a new store and runs the
+''' requests in order, and the test reads the printed replies.
+''' </summary>
+Public Class Api002PartTwoTests
+    Implements IDisposable
+
+    Private ReadOnly mstrFolder As String = Path.Combine(Path.GetTempPath(), "Api002PartTwoTests", Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(mstrFolder)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Directory.Delete(mstrFolder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+#Region "Helpers"
+
+    ''' <summary>An object as the serializer writes it.</summary>
+    Private Shared Function Obj(ByVal pstrClassDefUID As String, ByVal pstrUID As String, ByVal pstrConfig As String, Optional ByVal pstrMore As String = "", Optional ByVal pstrIObject As String = "") As String
+        Return "<" & pstrClassDefUID & "><IObject UID=""" & pstrUID & """ Name=""" & pstrUID & """ Config=""" & pstrConfig & """ " & pstrIObject & "/>" & pstrMore & "</" & pstrClassDefUID & ">"
+    End Function
+
+    Private Shared Function Rel(ByVal pstrRelDefUID As String, ByVal pstrUID1 As String, ByVal pstrUID2 As String, Optional ByVal pstrConfig As String = "CF_ConfigurationTop") As String
+        Return "<Rel><IObject UID=""" & pstrUID1 & "." & pstrUID2 & """ Config=""" & pstrConfig & """/><IRel DefUID=""" & pstrRelDefUID & """ UID1=""" & pstrUID1 & """ UID2=""" & pstrUID2 & """/></Rel>"
+    End Function
+
+    ''' <summary>The top configuration, the login user anna and a plant; the items given follow.</summary>
+    Private Function WriteData(ByVal ParamArray parrItems As String()) As String
+        Dim strFile As String = Path.Combine(mstrFolder, "data.xml")
+        File.WriteAllText(strFile, "<Container>" &
+            Obj("SPFConfiguration", "CF_ConfigurationTop", "") &
+            Obj("SPFLoginUser", "USR_anna", "", "<ISPFLoginUser SPFLoginName=""anna""/><IMMSOrg MMSOrgID=""ORG1""/>") &
+            Obj("SPFPlant", "PL_A", "CF_ConfigurationTop") &
+            String.Join("", parrItems) & "</Container>")
+        Return strFile
+    End Function
+
+    ''' <summary>Writes the request file of the API with the query's elements given.</summary>
+    Private Function WriteRequest(ByVal pstrApi As String, ByVal pstrElements As String, Optional ByVal pstrConfig As String = "") As String
+        Dim strFile As String = Path.Combine(mstrFolder, pstrApi & Guid.NewGuid().ToString("N").Substring(0, 6) & ".xml")
+        File.WriteAllText(strFile, "<Query API=""" & pstrApi & """" & If(pstrConfig = "", "", " Config=""" & pstrConfig & """") & ">" & pstrElements & "</Query>")
+        Return strFile
+    End Function
+
+    ''' <summary>Runs the start on the test's store with the data file and the requests; returns what it printed.</summary>
+    Private Function RunStart(ByVal pintFailures As Integer, ByVal pstrData As String, ByVal ParamArray parrRequests As String()) As String
+        Dim colSettings As New NameValueCollection From {
+            {"StoreFile", Path.Combine(mstrFolder, "store.db")}, {"PlugInFolder", "."},
+            {"PlugIns", "MMSServerModule.dll;TCIntServerModule.dll"}, {"SchemaFiles", "MMSSchema.xml;TCIntSchema.xml"},
+            {"LoginUser", "anna"}, {"ServerURL", "http://localhost/MMSServer/ServerRequest.asmx"}}
+        Dim colArguments As New List(Of String)
+        If pstrData IsNot Nothing Then colArguments.AddRange({"-data", pstrData})
+        colArguments.AddRange(parrRequests)
+        Using objOut As New StringWriter()
+            Dim intExit As Integer = SPFStart.modStart.Run(colArguments.ToArray(), colSettings, objOut)
+            Assert.True(intExit = pintFailures, "Exit code " & intExit & ":" & Environment.NewLine & objOut.ToString())
+            Return objOut.ToString()
+        End Using
+    End Function
+
+    ''' <summary>What the start printed for the request file: the XML after its "== file" line.</summary>
+    Private Shared Function ReplyOf(ByVal pstrOutput As String, ByVal pstrRequestFile As String) As XmlElement
+        Dim intStart As Integer = pstrOutput.IndexOf("== " & pstrRequestFile, StringComparison.Ordinal)
+        Assert.True(intStart >= 0, "No reply of " & pstrRequestFile & " in:" & Environment.NewLine & pstrOutput)
+        intStart = pstrOutput.IndexOf(ControlChars.Lf, intStart) + 1
+        Dim intEnd As Integer = pstrOutput.IndexOf(ControlChars.Lf & "== ", intStart, StringComparison.Ordinal)
+        Dim objDocument As New XmlDocument()
+        objDocument.LoadXml(If(intEnd < 0, pstrOutput.Substring(intStart), pstrOutput.Substring(intStart, intEnd - intStart)))
+        Return objDocument.DocumentElement
+    End Function
+
+    ''' <summary>The tree of the reply's structure as "UID(child,child)" text, children sorted.</summary>
+    Private Shared Function Tree(ByVal pobjReply As XmlElement) As String
+        Dim colUIDs As New Dictionary(Of String, String)
+        For Each objIdentity As XmlElement In pobjReply.SelectNodes("Container/*/IObject")
+            colUIDs(objIdentity.GetAttribute("OBID")) = objIdentity.GetAttribute("UID")
+        Next
+        Return TreeOf(DirectCast(pobjReply.SelectSingleNode("Container/Structure"), XmlElement), colUIDs)
+    End Function
+
+    Private Shared Function TreeOf(ByVal pobjNode As XmlElement, ByVal pcolUIDs As Dictionary(Of String, String)) As String
+        Dim colChildren As New List(Of String)
+        For Each objChild As XmlElement In pobjNode.SelectNodes("obj")
+            colChildren.Add(TreeOf(objChild, pcolUIDs))
+        Next
+        Dim strUID As String = If(pobjNode.Name = "obj", pcolUIDs(pobjNode.GetAttribute("obid")), "")
+        Return strUID & If(colChildren.Count = 0, "", "(" & String.Join(",", colChildren.OrderBy(Function(c) c, StringComparer.Ordinal)) & ")")
+    End Function
+
+    ''' <summary>The UIDs of the objects of the reply's container, sorted.</summary>
+    Private Shared Function UIDs(ByVal pobjReply As XmlElement, Optional ByVal pstrPath As String = "Container/*/IObject") As String()
+        Return pobjReply.SelectNodes(pstrPath).Cast(Of XmlElement)().Select(Function(o) o.GetAttribute("UID")).OrderBy(Function(u) u, StringComparer.Ordinal).ToArray()
+    End Function
+
+    Private Shared Function UserUtilization(ByVal pstrUID As String, ByVal pstrDateID As String) As String
+        Return Obj("MMSUserUtilization", pstrUID, "CF_ConfigurationTop", "<IMMSUserUtilization MMSUserUtilizationDateID=""" & pstrDateID & """/>")
+    End Function
+
+    ''' <summary>The live relationships of the rel def in the store as "UID1>UID2", sorted (asked of MMSGetRels after the run).</summary>
+    Private Function RelsInStore(ByVal pstrRelDefUID As String) As String()
+        Dim strRequest As String = WriteRequest("MMSGetRels", "<DefUID>" & pstrRelDefUID & "</DefUID>")
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, Nothing, strRequest), strRequest)
+        Return objReply.SelectNodes("Container/Rel/IRel").Cast(Of XmlElement)().Select(Function(r) r.GetAttribute("UID1") & ">" & r.GetAttribute("UID2")).OrderBy(Function(r) r, StringComparer.Ordinal).ToArray()
+    End Function
+
+    ''' <summary>The stored object of the UID and domain as the serializer writes it (asked of GetObjByUIDAndDomain after the run).</summary>
+    Private Function ObjectInStore(ByVal pstrUID As String, ByVal pstrDomainUID As String) As XmlElement
+        Dim strRequest As String = WriteRequest("GetObjByUIDAndDomain", "<UID>" & pstrUID & "</UID><DomainUID>" & pstrDomainUID & "</DomainUID>")
+        Return DirectCast(ReplyOf(RunStart(0, Nothing, strRequest), strRequest).SelectSingleNode("Container/*"), XmlElement)
+    End Function
+
+#End Region
+
+#Region "APIs"
+
+    <Fact>
+    Public Sub UsersUtilizationHangsTheListedUsersRecordsOfTheDaysUnderThem()
+        Dim strData As String = WriteData(
+            Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben""/><IMMSOrg MMSOrgID=""ORG1""/>"),
+            UserUtilization("UU_In", "20240305"), UserUtilization("UU_Last", "20240307"), UserUtilization("UU_Late", "20240308"),
+            UserUtilization("UU_Ben", "20240305"),
+            Rel("MMSUserUserUtilization", "USR_anna", "UU_In"), Rel("MMSUserUserUtilization", "USR_anna", "UU_Last"),
+            Rel("MMSUserUserUtilization", "USR_anna", "UU_Late"), Rel("MMSUserUserUtilization", "USR_ben", "UU_Ben"))
+        Dim strRequest As String = WriteRequest("MMSGetUsersUtilization", "<UserUID>USR_anna</UserUID><StartDate>20240305</StartDate><ReportDays>3</ReportDays>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal("(USR_anna(UU_In,UU_Last))", Tree(objReply))
+    End Sub
+
+    <Fact>
+    Public Sub UsersUtilizationForFactoriesTakesEveryUserWithTheRecordsOfTheDay()
+        Dim strData As String = WriteData(
+            Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben""/><IMMSOrg MMSOrgID=""ORG1""/>"),
+            UserUtilization("UU_In", "20240305"), UserUtilization("UU_Next", "20240306"), UserUtilization("UU_Ben", "20240305"),
+            Rel("MMSUserUserUtilization", "USR_anna", "UU_In"), Rel("MMSUserUserUtilization", "USR_anna", "UU_Next"),
+            Rel("MMSUserUserUtilization", "USR_ben", "UU_Ben"))
+        Dim strRequest As String = WriteRequest("MMSGetUsersUtilizationForFactories", "<StartDate>20240305</StartDate><ReportDays>1</ReportDays>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal("(USR_anna(UU_In),USR_ben(UU_Ben))", Tree(objReply))
+    End Sub
+
+    <Fact>
+    Public Sub HoneyCombCheckoutFallsBackToInspectAndReportsItsRefusal()
+        Dim strRequest As String = WriteRequest("MMSHoneyCombLicenseCheck", "<LicenseFunction>Checkout</LicenseFunction>")
+
+        Dim objError As XmlElement = ReplyOf(RunStart(1, WriteData(), strRequest), strRequest)
+
+        Assert.Equal("1568", objError.GetAttribute("Number"))
+        Assert.Contains("FEATURE=233", objError.InnerText)
+    End Sub
+
+    <Fact>
+    Public Sub ImportSchemasIsOnlyForTheSuperuser()
+        Dim strRequest As String = WriteRequest("MMSImportSchemas", "")
+
+        Dim objError As XmlElement = ReplyOf(RunStart(1, WriteData(), strRequest), strRequest)
+
+        Assert.Equal("Schema update is only available to superuser.", objError.InnerText)
+    End Sub
+
+    <Fact>
+    Public Sub IsAuthenticatedAnswersTheRequestsIdentity()
+        Dim strRequest As String = WriteRequest("MMSIsAuthenticated", "")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, WriteData(), strRequest), strRequest)
+
+        Assert.Equal("<Reply><IsAuthenticated>False</IsAuthenticated><AuthenticationType></AuthenticationType><IdentityName></IdentityName></Reply>", objReply.OuterXml)
+    End Sub
+
+    <Fact>
+    Public Sub LockMMSUserLocksTheUserOfTheLoginName()
+        Dim strData As String = WriteData(Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben""/><IMMSOrg MMSOrgID=""ORG1""/>"))
+        Dim strRequest As String = WriteRequest("MMSLockMMSUser", "<UserName>ben</UserName>")
+
+        RunStart(0, strData, strRequest)
+
+        Assert.Equal("True", DirectCast(ObjectInStore("USR_ben", "ADMIN").SelectSingleNode("IMMSUser"), XmlElement).GetAttribute("MMSUserIsLocked"))
+        Assert.NotEqual("True", DirectCast(ObjectInStore("USR_anna", "ADMIN").SelectSingleNode("IMMSUser"), XmlElement)?.GetAttribute("MMSUserIsLocked"))
+    End Sub
+
+    <Fact>
+    Public Sub ManageHubDataGivesTheMachineTheSensorsOfTheRequestOnly()
+        Dim strData As String = WriteData(
+            Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSPulseSensor", "SEN_Old", "PL_A"), Obj("MMSPulseSensor", "SEN_Kept", "PL_A"),
+            Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"),
+            Rel("MMSMachinePulseSensor", "MCH_1", "SEN_Old", "PL_A"), Rel("MMSMachinePulseSensor", "MCH_1", "SEN_Kept", "PL_A"))
+        Dim strSensor As String = "<MMSPulseSensor><IObject UID=""{0}"" Name=""{0}""/><IMMSPulseSensor MMSPulseSensorName=""{0}"" MMSPulseHubId=""H1"" MMSPulseSensorId=""S1"" MMSPulseSensorType=""T0""/></MMSPulseSensor>"
+        Dim strRequest As String = WriteRequest("MMSManageHubData", "<MachineUID>MCH_1</MachineUID>" & String.Format(strSensor, "SEN_Kept") & String.Format(strSensor, "SEN_New"), "PL_A")
+
+        RunStart(0, strData, strRequest)
+
+        Assert.Equal({"MCH_1>SEN_Kept", "MCH_1>SEN_New"}, RelsInStore("MMSMachinePulseSensor"))
+    End Sub
+
+#End Region
+
+End Class
