@@ -207,6 +207,68 @@ Public Class Api002PartTwoTests
         Assert.Equal({"MCH_1>SEN_Kept", "MCH_1>SEN_New"}, RelsInStore("MMSMachinePulseSensor"))
     End Sub
 
+    <Fact>
+    Public Sub MoveMachineTakesTheMachineAndItsRecordsToTheNewFactory()
+        Dim strData As String = WriteData(
+            Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"), Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSExecuteRecord", "EXE_1", "PL_A"),
+            Obj("MMSMachineCalibrationTask", "TSK_1", ""),
+            Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"), Rel("MMSExecuteMachine", "EXE_1", "MCH_1", "PL_A"),
+            Rel("MachineCalibrationSchedulerTask", "MCH_1", "TSK_1", ""))
+        Dim strRequest As String = WriteRequest("MMSMoveMachine", "<NewFactoryUID>PL_B</NewFactoryUID><MachineUID>MCH_1</MachineUID><NewMachineName>CMM 1</NewMachineName>")
+
+        RunStart(0, strData, strRequest)
+
+        Assert.Equal({"PL_B>MCH_1"}, RelsInStore("MMSFactoryMachines"))
+        Assert.Empty(RelsInStore("MachineCalibrationSchedulerTask"))
+        Dim objMachine As XmlElement = DirectCast(ObjectInStore("MCH_1", "MMSCore").SelectSingleNode("IObject"), XmlElement)
+        Assert.Equal({"PL_B", "CMM 1"}, {objMachine.GetAttribute("Config"), objMachine.GetAttribute("Name")})
+        Assert.Equal("PL_B", DirectCast(ObjectInStore("EXE_1", "MMSCore").SelectSingleNode("IObject"), XmlElement).GetAttribute("Config"))
+    End Sub
+
+    <Fact>
+    Public Sub ProcessExpiredDataEndsTheOpenLoginRecordOfAnUnknownSessionNow()
+        Dim strData As String = WriteData(Obj("MMSLoginKindRecord", "LR_1", "CF_ConfigurationTop",
+            "<IMMSLoginKindRecord MMSLoginKindRecordStartTime=""2024/03/05-08:00:00:000"" MMSLoginKindRecordEndTime=""9999/12/31-23:59:59:999""/>"))
+        Dim strRequest As String = WriteRequest("MMSProcessExpiredData", "<SessionID>S_gone</SessionID><UserLoginUID>LR_1</UserLoginUID>")
+        Dim strBefore As String = Date.UtcNow.AddSeconds(-6).ToString("yyyy/MM/dd-HH:mm:ss:fff")
+
+        RunStart(0, strData, strRequest)
+
+        Dim strEnd As String = DirectCast(ObjectInStore("LR_1", "MMSCore").SelectSingleNode("IMMSLoginKindRecord"), XmlElement).GetAttribute("MMSLoginKindRecordEndTime")
+        Assert.InRange(strEnd, strBefore, Date.UtcNow.ToString("yyyy/MM/dd-HH:mm:ss:fff"))
+    End Sub
+
+    <Fact>
+    Public Sub RoutineGetAllFilesAnswersTheCurrentFilesAndThenTheTerminatedOnes()
+        Dim strData As String = WriteData(
+            Obj("MMSProgram", "PRG_1", "CF_ConfigurationTop", "<IMMSProgram MMSProgramProdRevUID=""REV-1""/><ISPFFileComposition/>"),
+            Obj("MMSFile", "FIL_Now", "CF_ConfigurationTop"), Obj("MMSFile", "FIL_Old", "CF_ConfigurationTop"),
+            Rel("SPFFileComposition", "FIL_Now", "PRG_1"), Rel("SPFFileComposition", "FIL_Old", "PRG_1").Replace("/><IRel", " TerminationDate=""2024/03/05-10:00:00:000""/><IRel"))
+        Dim strRequest As String = WriteRequest("MMSRoutineGetAllFiles", "<RoutineUID>PRG_1</RoutineUID>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal(2, objReply.SelectNodes("Container").Count)
+        Assert.Equal({"FIL_Now"}, UIDs(objReply, "Container[1]/*/IObject"))
+        Assert.Equal({"FIL_Old"}, UIDs(objReply, "Container[2]/*/IObject"))
+    End Sub
+
+    <Fact>
+    Public Sub RoutineRestoreFilesComposesTheListedFilesIntoTheRoutineAgain()
+        Dim strData As String = WriteData(
+            Obj("MMSProgram", "PRG_1", "CF_ConfigurationTop", "<IMMSProgram MMSProgramProdRevUID=""REV-1""/><ISPFFileComposition/>"),
+            Obj("MMSFile", "FIL_Old", "CF_ConfigurationTop"), Obj("MMSFile", "FIL_Other", "CF_ConfigurationTop"),
+            Rel("SPFFileComposition", "FIL_Old", "PRG_1").Replace("/><IRel", " TerminationDate=""2024/03/05-10:00:00:000""/><IRel"),
+            Rel("SPFFileComposition", "FIL_Other", "PRG_1").Replace("/><IRel", " TerminationDate=""2024/03/05-10:00:00:000""/><IRel"))
+        Dim strRequest As String = WriteRequest("MMSRoutineRestoreFiles", "<RoutineUID>PRG_1</RoutineUID><FileUID>FIL_Old</FileUID>")
+        Dim strFiles As String = WriteRequest("MMSRoutineGetAllFiles", "<RoutineUID>PRG_1</RoutineUID>")
+
+        Dim objFiles As XmlElement = ReplyOf(RunStart(0, strData, strRequest, strFiles), strFiles)
+
+        Assert.Equal({"FIL_Old"}, UIDs(objFiles, "Container[1]/*/IObject"))
+        Assert.Equal({"FIL_Old>PRG_1"}, RelsInStore("SPFFileComposition"))
+    End Sub
+
 #End Region
 
 End Class

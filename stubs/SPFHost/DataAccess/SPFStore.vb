@@ -259,11 +259,12 @@ Namespace SPF.Server.DataAccess
             Return lcolObjects
         End Function
 
-        ''' <summary>The live relationships of which the object of the UID is End 1 (or End 2).</summary>
+        ''' <summary>The live relationships of which the object of the UID is End 1 (or End 2); the ended ones too when the request ignores effectivity.</summary>
         Friend Function GetRels(ByVal pstrUID As String, ByVal pblnAsEnd1 As Boolean) As List(Of IObject)
             Dim lcolOBIDs As New List(Of String)
+            Dim lstrLive As String = If(SPFRequestContext.Instance.IgnoreEffectivity, "", " AND TERMINATIONDATE = @p1")
             For Each lstrGroup As String In mcolGroups
-                For Each lobjRow As DataRow In Query("SELECT OBID FROM " & lstrGroup & "REL WHERE " & If(pblnAsEnd1, "UID1", "UID2") & " = @p0 AND TERMINATIONDATE = @p1 ORDER BY CREATIONDATE", pstrUID, LiveDate).Rows
+                For Each lobjRow As DataRow In Query("SELECT OBID FROM " & lstrGroup & "REL WHERE " & If(pblnAsEnd1, "UID1", "UID2") & " = @p0" & lstrLive & " ORDER BY CREATIONDATE", pstrUID, LiveDate).Rows
                     lcolOBIDs.Add(lobjRow(0).ToString())
                 Next
             Next
@@ -366,7 +367,8 @@ Namespace SPF.Server.DataAccess
             If pobjCore.CreationDate Is Nothing Then pobjCore.CreationDate = New Model.PropertyTypes.DateTimeType(lstrNow)
             If String.IsNullOrEmpty(pobjCore.CreationUser) Then pobjCore.CreationUser = UserName()
             pobjCore.LastUpdatedDate = pobjCore.CreationDate
-            pobjCore.TerminationDate = LiveDate
+            ' A termination date the object already carries (an ended item loaded from XML) stays.
+            If String.IsNullOrEmpty(pobjCore.TerminationDate) Then pobjCore.TerminationDate = LiveDate
             Dim lcolValues As Dictionary(Of String, Object) = ColumnValues(pobjCore)
             If pobjCore.IsRel Then
                 Insert(lstrGroup & "REL", lcolValues)
@@ -401,7 +403,7 @@ Namespace SPF.Server.DataAccess
                     Dim lstrRowOBID As String = NewOBID()
                     Insert(lstrGroup & "OBJIF", New Dictionary(Of String, Object) From {
                         {"OBID", lstrRowOBID}, {"OBJOBID", pobjCore.OBID}, {"INTERFACEDEFUID", lobjLayer.InterfaceDefinitionUID},
-                        {"CREATIONDATE", pstrNow}, {"CREATIONUSER", UserName()}, {"TERMINATIONDATE", LiveDate}})
+                        {"CREATIONDATE", pstrNow}, {"CREATIONUSER", UserName()}, {"TERMINATIONDATE", If(pblnNew, pobjCore.TerminationDate, LiveDate)}})
                     pobjCore.InterfaceRows(lobjLayer.InterfaceDefinitionUID) = lstrRowOBID
                 Next
             End If
@@ -416,7 +418,7 @@ Namespace SPF.Server.DataAccess
                 Insert(lstrGroup & "OBJPR", New Dictionary(Of String, Object) From {
                     {"OBID", NewOBID()}, {"OBJOBID", pobjCore.OBID}, {"INTERFACEOBID", InterfaceRowOf(pobjCore, lobjProperty.PropertyDefinitionUID)},
                     {"PROPERTYDEFUID", lobjProperty.PropertyDefinitionUID}, {"STRVALUE", SchemaDefinitions.ToText(lobjProperty.Value)},
-                    {"CREATIONDATE", pstrNow}, {"CREATIONUSER", UserName()}, {"TERMINATIONDATE", LiveDate}})
+                    {"CREATIONDATE", pstrNow}, {"CREATIONUSER", UserName()}, {"TERMINATIONDATE", If(pblnNew, pobjCore.TerminationDate, LiveDate)}})
             Next
             pobjCore.AcceptChanges()
         End Sub
