@@ -269,6 +269,84 @@ Public Class Api002PartTwoTests
         Assert.Equal({"FIL_Old>PRG_1"}, RelsInStore("SPFFileComposition"))
     End Sub
 
+    ''' <summary>Machine MCH_1 of plant PL_A (IP 192.0.2.7) with the open linked-in LI_1 (client IP 192.0.2.7) and its open login record LR_1.</summary>
+    Private Function WriteLinkedInData() As String
+        Return WriteData(
+            Obj("MMSMachine", "MCH_1", "PL_A", "<IMMSMachine MMSMachineMachineIP=""192.0.2.7""/>"),
+            Obj("MMSLinkedIn", "LI_1", "PL_A", "<IMMSLinkedIn MMSLinkedInClientIP=""192.0.2.7"" MMSLinkedInSessionID=""S_1""/>"),
+            Obj("MMSLoginKindRecord", "LR_1", "PL_A", "<IMMSLoginKindRecord MMSLoginKindRecordStartTime=""2024/03/05-08:00:00:000"" MMSLoginKindRecordEndTime=""9999/12/31-23:59:59:999""/>"),
+            Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"), Rel("MMSLinkedInMachine", "LI_1", "MCH_1", "PL_A"), Rel("MMSLinkedInLoginRecord", "LI_1", "LR_1", "PL_A"))
+    End Function
+
+    <Fact>
+    Public Sub SOIDeleteLinkedInLogsTheMachineOfTheNameOut()
+        Dim strRequest As String = WriteRequest("MMSSOIDeleteLinkedIn", "<MachineName>MCH_1</MachineName>", "PL_A")
+
+        RunStart(0, WriteLinkedInData(), strRequest)
+
+        Assert.Empty(RelsInStore("MMSLinkedInMachine"))
+        Assert.NotEqual(SPF.SPFDate.TerminationDateServerString, DirectCast(ObjectInStore("LR_1", "MMSCore").SelectSingleNode("IMMSLoginKindRecord"), XmlElement).GetAttribute("MMSLoginKindRecordEndTime"))
+    End Sub
+
+    <Fact>
+    Public Sub SOIDeleteLinkedInByIPLogsTheMachineOfTheIPOut()
+        Dim strRequest As String = WriteRequest("MMSSOIDeleteLinkedInByIP", "<MMSLinkedInClientIP>192.0.2.7</MMSLinkedInClientIP>", "PL_A")
+
+        RunStart(0, WriteLinkedInData(), strRequest)
+
+        Assert.Empty(RelsInStore("MMSLinkedInMachine"))
+        Assert.Null(ObjectInStore("LI_1", "MMSCore"))
+    End Sub
+
+    <Fact>
+    Public Sub SOIGetMachineByIPExpandsTheMachineOfTheIPInTheFactory()
+        Dim strData As String = WriteData(
+            Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"), Obj("MMSMachine", "MCH_1", "PL_A", "<IMMSMachine MMSMachineMachineIP=""192.0.2.7""/>"),
+            Obj("MMSMachine", "MCH_B", "PL_B", "<IMMSMachine MMSMachineMachineIP=""192.0.2.7""/>"),
+            Obj("MMSLinkedIn", "LI_1", "PL_A"), Obj("MMSPulseSensor", "SEN_1", "PL_A"),
+            Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"), Rel("MMSFactoryMachines", "PL_B", "MCH_B", "PL_B"),
+            Rel("MMSLinkedInMachine", "LI_1", "MCH_1", "PL_A"), Rel("MMSMachinePulseSensor", "MCH_1", "SEN_1", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSSOIGetMachineByIP", "<ClientIP>192.0.2.7</ClientIP><FactoryName>PL_A</FactoryName>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal("(MCH_1(LI_1,SEN_1))", Tree(objReply))
+    End Sub
+
+    <Fact>
+    Public Sub SOIGetMachineByNameExpandsTheMachineOfTheNameInTheFactory()
+        Dim strData As String = WriteData(
+            Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"), Obj("MMSMachine", "MCH_1", "PL_A"),
+            "<MMSMachine><IObject UID=""MCH_B"" Name=""MCH_1"" Config=""PL_B""/></MMSMachine>", Obj("MMSLinkedIn", "LI_1", "PL_A"),
+            Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"), Rel("MMSFactoryMachines", "PL_B", "MCH_B", "PL_B"),
+            Rel("MMSLinkedInMachine", "LI_1", "MCH_1", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSSOIGetMachineByName", "<MachineName>MCH_1</MachineName><FactoryName>PL_B</FactoryName>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal({"MCH_B"}, UIDs(objReply))
+    End Sub
+
+    <Fact>
+    Public Sub SOIGetReportDataExpandsTheRunsOfTheProgramOnTheMachineBetweenTheDates()
+        Dim strTimes As String = "<IMMSExecuteRecord MMSExecuteRecordStartTime=""{0}-10:00:00:000"" MMSExecuteRecordEndTime=""{0}-11:00:00:000""/>"
+        Dim strData As String = WriteData(
+            Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSProgram", "PRG_1", "PL_A", "<IMMSProgram MMSProgramProdRevUID=""REV-1""/>"),
+            Obj("MMSProgram", "PRG_2", "PL_A", "<IMMSProgram MMSProgramProdRevUID=""REV-1""/>"), Obj("MMSReport", "REP_1", "PL_A"),
+            Obj("MMSExecuteRecord", "EXE_In", "PL_A", String.Format(strTimes, "2024/03/05")),
+            Obj("MMSExecuteRecord", "EXE_Late", "PL_A", String.Format(strTimes, "2024/04/05")),
+            Obj("MMSExecuteRecord", "EXE_Other", "PL_A", String.Format(strTimes, "2024/03/05")),
+            Rel("MMSExecuteMachine", "EXE_In", "MCH_1", "PL_A"), Rel("MMSExecuteProgram", "EXE_In", "PRG_1", "PL_A"), Rel("MMSExecuteReport", "EXE_In", "REP_1", "PL_A"),
+            Rel("MMSExecuteMachine", "EXE_Late", "MCH_1", "PL_A"), Rel("MMSExecuteProgram", "EXE_Late", "PRG_1", "PL_A"),
+            Rel("MMSExecuteMachine", "EXE_Other", "MCH_1", "PL_A"), Rel("MMSExecuteProgram", "EXE_Other", "PRG_2", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSSOIGetReportData", "<ProgramUID>PRG_1</ProgramUID><MachineUID>MCH_1</MachineUID>" &
+            "<StartDate>2024/03/01-00:00:00:000</StartDate><EndDate>2024/03/31-00:00:00:000</EndDate>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal("(EXE_In(MCH_1,PRG_1,REP_1))", Tree(objReply))
+    End Sub
+
 #End Region
 
 End Class
