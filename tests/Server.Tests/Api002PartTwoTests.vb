@@ -347,6 +347,73 @@ Public Class Api002PartTwoTests
         Assert.Equal("(EXE_In(MCH_1,PRG_1,REP_1))", Tree(objReply))
     End Sub
 
+    <Fact>
+    Public Sub SetUserRolesReplacesTheUsersMMSRolesAndSetsTheDefaultFactory()
+        Dim strData As String = WriteData(
+            Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben""/><IMMSOrg MMSOrgID=""ORG1""/>"),
+            Obj("SPFRole", "RL_Quality", "", "<IMMSRole/>"), Obj("SPFRole", "RL_Old", "", "<IMMSRole/>"), Obj("SPFRoleAssignment", "RA_Old", ""),
+            Rel("SPFRoleAssignmentRole", "RA_Old", "RL_Old", ""), Rel("SPFRoleAssignmentUser", "RA_Old", "USR_ben", ""),
+            Rel("SPFLoginUserDefaultRole", "USR_ben", "RL_Old", ""))
+        Dim strRequest As String = WriteRequest("MMSSetUserRoles", "<UserUID>USR_ben</UserUID><RoleUID>RL_Quality</RoleUID><DefaultFactoryUID>PL_A</DefaultFactoryUID>")
+
+        RunStart(0, strData, strRequest)
+
+        Assert.Equal({"RL_Quality"}, RelsInStore("SPFRoleAssignmentRole").Select(Function(r) r.Substring(r.IndexOf(">") + 1)).ToArray())
+        Assert.Equal({"USR_ben>RL_Quality"}, RelsInStore("SPFLoginUserDefaultRole"))
+        Assert.Equal({"USR_ben>PL_A"}, RelsInStore("SPFLoginUserDefaultCreateConfig"))
+        Assert.Equal({"USR_ben>PL_A"}, RelsInStore("SPFLoginUserDefaultQueryConfig"))
+    End Sub
+
+    ''' <summary>A measurement report of the report file, created at the date given.</summary>
+    Private Shared Function Report(ByVal pstrUID As String, ByVal pstrConfig As String, ByVal pstrCreationDate As String, Optional ByVal pstrFile As String = Nothing) As String
+        Return Obj("MMSReport", pstrUID, pstrConfig, "<IMMSReport MMSReportReportFile=""" & If(pstrFile, pstrUID & ".pdf") & """/>", "CreationDate=""" & pstrCreationDate & "-10:00:00:000""")
+    End Function
+
+    <Fact>
+    Public Sub FactoriesReportDataPerDayGroupsEveryFactorysReportsOfTheDatesByDay()
+        Dim strData As String = WriteData(Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"),
+            Report("REP_A1", "PL_A", "2024/03/05"), Report("REP_A2", "PL_A", "2024/03/05"), Report("REP_B", "PL_B", "2024/03/05"),
+            Report("REP_A3", "PL_A", "2024/03/06"), Report("REP_Late", "PL_A", "2024/04/10"))
+        Dim strRequest As String = WriteRequest("MMSWebGetFactoriesReportDataPerDay", "<StartDate>2024/03/01-00:00:00:000</StartDate><EndDate>2024/03/31-00:00:00:000</EndDate><DateTimeUnit>Day</DateTimeUnit>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Dim colReports As IEnumerable(Of String) = objReply.SelectNodes("Reports/ReportUnit/Factory/Report").Cast(Of XmlElement)().Select(
+            Function(r) r.ParentNode.ParentNode.Attributes("DateTimeUnit").Value & "/" & r.ParentNode.Attributes("UID").Value & "/" & r.GetAttribute("Name"))
+        Assert.Equal({"20240305/PL_A/REP_A1.pdf", "20240305/PL_A/REP_A2.pdf", "20240305/PL_B/REP_B.pdf", "20240306/PL_A/REP_A3.pdf"}, colReports.OrderBy(Function(r) r, StringComparer.Ordinal).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub WebGetReportDataAnswersTheReportsOfTheMachinesBetweenTheDatesWithTheirFiles()
+        Dim strData As String = WriteData(
+            Obj("MMSMachine", "MCH_1", "CF_ConfigurationTop"), Obj("MMSMachine", "MCH_10", "CF_ConfigurationTop"), Obj("MMSFile", "FIL_1", "CF_ConfigurationTop"),
+            Report("REP_1", "CF_ConfigurationTop", "2024/03/05", "anna--MCH_1--PRG_1--0--5--0--SN1.pdf"),
+            Report("REP_10", "CF_ConfigurationTop", "2024/03/05", "anna--MCH_10--PRG_1--0--5--0--SN2.pdf"),
+            Report("REP_Late", "CF_ConfigurationTop", "2024/04/10", "anna--MCH_1--PRG_1--0--5--0--SN3.pdf"),
+            Rel("SPFFileComposition", "FIL_1", "REP_1"))
+        Dim strRequest As String = WriteRequest("MMSWebGetReportData", "<StartDate>2024/03/01-00:00:00:000</StartDate><EndDate>2024/03/31-00:00:00:000</EndDate><MachineUID>MCH_1</MachineUID>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal({"FIL_1", "REP_1"}, UIDs(objReply))
+    End Sub
+
+    <Fact>
+    Public Sub WebGetReportDataCountAnswersTheFactorysLastReportsWithFiles()
+        Dim strFile As String = "<Rel><IObject UID=""{0}.{1}"" Config=""PL_Count"" CreationDate=""2024/03/0{2}-10:00:00:000""/><IRel DefUID=""SPFFileComposition"" UID1=""{0}"" UID2=""{1}""/></Rel>"
+        Dim strData As String = WriteData(Obj("SPFPlant", "PL_Count", "CF_ConfigurationTop"),
+            Report("REP_1", "PL_Count", "2024/03/01"), Report("REP_2", "PL_Count", "2024/03/02"), Report("REP_3", "PL_Count", "2024/03/03"),
+            Report("REP_NoFile", "PL_Count", "2024/03/09"), Report("REP_Other", "PL_A", "2024/03/09"),
+            Obj("MMSFile", "FIL_1", "PL_Count"), Obj("MMSFile", "FIL_2", "PL_Count"), Obj("MMSFile", "FIL_3", "PL_Count"), Obj("MMSFile", "FIL_4", "PL_A"),
+            String.Format(strFile, "FIL_1", "REP_1", 1), String.Format(strFile, "FIL_2", "REP_2", 2), String.Format(strFile, "FIL_3", "REP_3", 3),
+            String.Format(strFile, "FIL_4", "REP_Other", 4))
+        Dim strRequest As String = WriteRequest("MMSWebGetReportDataCount", "<QueryCount>2</QueryCount>", "PL_Count")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal({"REP_2", "REP_3"}, UIDs(objReply))
+    End Sub
+
 #End Region
 
 End Class
