@@ -83,7 +83,8 @@ Public Module modStart
             lintIndex += 1
         End While
 
-        mstrSessionID = Guid.NewGuid().ToString("N")
+        ' The session of the run: the SessionID setting (a client's session going on), else a new one.
+        mstrSessionID = If(String.IsNullOrEmpty(mcolSettings("SessionID")), Guid.NewGuid().ToString("N"), mcolSettings("SessionID"))
         mstrUserName = lstrUser
         mobjLoginUser = Nothing
         Try

@@ -13,6 +13,8 @@ Public Class Api002PartTwoTests
     Implements IDisposable
 
     Private ReadOnly mstrFolder As String = Path.Combine(Path.GetTempPath(), "Api002PartTwoTests", Guid.NewGuid().ToString("N"))
+    ''' <summary>The session of the test's runs of the start.</summary>
+    Private ReadOnly mstrSessionID As String = Guid.NewGuid().ToString("N")
 
     Public Sub New()
         Directory.CreateDirectory(mstrFolder)
@@ -59,7 +61,7 @@ Public Class Api002PartTwoTests
         Dim colSettings As New NameValueCollection From {
             {"StoreFile", Path.Combine(mstrFolder, "store.db")}, {"PlugInFolder", "."},
             {"PlugIns", "MMSServerModule.dll;TCIntServerModule.dll"}, {"SchemaFiles", "MMSSchema.xml;TCIntSchema.xml"},
-            {"LoginUser", "anna"}, {"ServerURL", "http://localhost/MMSServer/ServerRequest.asmx"}}
+            {"LoginUser", "anna"}, {"ServerURL", "http://localhost/MMSServer/ServerRequest.asmx"}, {"SessionID", mstrSessionID}}
         Dim colArguments As New List(Of String)
         If pstrData IsNot Nothing Then colArguments.AddRange({"-data", pstrData})
         colArguments.AddRange(parrRequests)
@@ -412,6 +414,86 @@ Public Class Api002PartTwoTests
         Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
 
         Assert.Equal({"REP_2", "REP_3"}, UIDs(objReply))
+    End Sub
+
+    <Fact>
+    Public Sub WebGetReportDataNewAnswersTheReportsOfExactlyTheMachinesAndRoutines()
+        Dim strData As String = WriteData(
+            Obj("MMSMachine", "MCH_1", "CF_ConfigurationTop"), Obj("MMSProgram", "PRG_1", "CF_ConfigurationTop", "<IMMSProgram MMSProgramProdRevUID=""REV-1""/>"),
+            Report("REP_1", "CF_ConfigurationTop", "2024/03/05", "anna--MCH_1--PRG_1--0--5--0--SN1.pdf"),
+            Report("REP_P10", "CF_ConfigurationTop", "2024/03/05", "anna--MCH_1--PRG_10--0--5--0--SN2.pdf"),
+            Report("REP_M10", "CF_ConfigurationTop", "2024/03/05", "anna--MCH_10--PRG_1--0--5--0--SN3.pdf"))
+        Dim strRequest As String = WriteRequest("MMSWebGetReportDataNew", "<StartDate>2024/03/01-00:00:00:000</StartDate><EndDate>2024/03/31-00:00:00:000</EndDate>" &
+            "<MachineUID>MCH_1</MachineUID><RoutineUID>PRG_1</RoutineUID>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal({"REP_1"}, UIDs(objReply))
+    End Sub
+
+    <Fact>
+    Public Sub WebGetReportDataPerDayGroupsTheConfigurationsReportsByTheUnit()
+        Dim strData As String = WriteData(Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"),
+            Report("REP_1", "PL_A", "2024/03/05"), Report("REP_2", "PL_A", "2024/03/20"), Report("REP_3", "PL_A", "2024/04/02"),
+            Report("REP_B", "PL_B", "2024/03/05"), Report("REP_Late", "PL_A", "2024/06/10"))
+        Dim strRequest As String = WriteRequest("MMSWebGetReportDataPerDay", "<StartDate>2024/03/01-00:00:00:000</StartDate><EndDate>2024/04/30-00:00:00:000</EndDate><DateTimeUnit>Month</DateTimeUnit>", "PL_A")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Dim colFiles As IEnumerable(Of String) = objReply.SelectNodes("Reports/Report/File").Cast(Of XmlElement)().Select(
+            Function(f) f.ParentNode.Attributes("DateTimeUnit").Value & "/" & f.GetAttribute("Name"))
+        Assert.Equal({"202403/REP_1.pdf", "202403/REP_2.pdf", "202404/REP_3.pdf"}, colFiles.OrderBy(Function(f) f, StringComparer.Ordinal).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub MoveUploadedFileToFolderMovesTheSessionsUploadUnderANewNameBesideOneOfTheSameName()
+        Dim strUploads As String = Path.Combine(Path.GetTempPath(), mstrSessionID)
+        Directory.CreateDirectory(strUploads)
+        File.WriteAllText(Path.Combine(strUploads, "plan.txt"), "new plan")
+        Dim strTarget As String = Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), "Uploads" & mstrSessionID)
+        Directory.CreateDirectory(strTarget)
+        File.WriteAllText(Path.Combine(strTarget, "plan.txt"), "old plan")
+        Dim strRequest As String = WriteRequest("MMSMoveUploadedFileToFolder", "<FileName>plan.txt</FileName><TargetFolder>Uploads" & mstrSessionID & "</TargetFolder>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, WriteData(), strRequest), strRequest)
+
+        Try
+            Assert.Equal(Path.Combine(strTarget, "plan_1.txt"), objReply.SelectSingleNode("File").InnerText)
+            Assert.Equal("new plan", File.ReadAllText(Path.Combine(strTarget, "plan_1.txt")))
+            Assert.False(File.Exists(Path.Combine(strUploads, "plan.txt")))
+        Finally
+            Directory.Delete(strTarget, True)
+            Directory.Delete(strUploads, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UpdatePictureFileStoresTheUploadsAsTheProductsPicturesAndClearsTheSlotsAfter()
+        Dim strUploads As String = Path.Combine(Path.GetTempPath(), mstrSessionID)
+        Directory.CreateDirectory(strUploads)
+        File.WriteAllText(Path.Combine(strUploads, "front.png"), "front")
+        File.WriteAllText(Path.Combine(strUploads, "side.png"), "side")
+        Dim strProducts As String = Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), "Products")
+        Directory.CreateDirectory(strProducts)
+        File.WriteAllText(Path.Combine(strProducts, mstrSessionID & ".png"), "old")
+        Dim strData As String = WriteData(Obj("SPFDesignDocMaster", "DOC_1", "CF_ConfigurationTop", "<IMMSExternalProduct MMSProductProductID=""P1"" MMSProductPictureFile3=""" & mstrSessionID & ".png""/>"))
+        Dim strRequest As String = WriteRequest("MMSUpdatePictureFile", "<Object><SPFDesignDocMaster><IObject UID=""DOC_1""/></SPFDesignDocMaster></Object>" &
+            "<FileName>front.png</FileName><FileName>side.png</FileName><RemoveExistings>true</RemoveExistings>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Dim colPictures As String() = objReply.SelectNodes("PictureFile").Cast(Of XmlNode)().Select(Function(n) n.InnerText).ToArray()
+        Try
+            Assert.Equal({"front", "side"}, colPictures.Select(Function(p) File.ReadAllText(Path.Combine(strProducts, p))).ToArray())
+            Dim objProduct As XmlElement = DirectCast(ObjectInStore("DOC_1", "DATA").SelectSingleNode("IMMSExternalProduct"), XmlElement)
+            Assert.Equal({colPictures(0), colPictures(1), ""}, {objProduct.GetAttribute("MMSProductPictureFile"), objProduct.GetAttribute("MMSProductPictureFile2"), objProduct.GetAttribute("MMSProductPictureFile3")})
+            Assert.False(File.Exists(Path.Combine(strProducts, mstrSessionID & ".png")))
+        Finally
+            For Each strPicture As String In colPictures
+                File.Delete(Path.Combine(strProducts, strPicture))
+            Next
+            Directory.Delete(strUploads, True)
+        End Try
     End Sub
 
 #End Region
