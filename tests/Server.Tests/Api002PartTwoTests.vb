@@ -496,6 +496,69 @@ Public Class Api002PartTwoTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub PrepareMMSPictureFilesForViewPutsEachPictureFileInTheViewFolderForItsOwner()
+        Dim strVault As String = Path.Combine(mstrFolder, "vault")
+        Directory.CreateDirectory(strVault)
+        File.WriteAllText(Path.Combine(mstrFolder, "photo.jpg"), "photo")
+        SPF.Utilities.FileUtilities.CompressFile(Path.Combine(mstrFolder, "photo.jpg"), Path.Combine(strVault, "v1.jpg"))
+        File.Copy(Path.Combine(strVault, "v1.jpg"), Path.Combine(strVault, "v2.jpg"))
+        Dim strPicture As String = "FIL_" & mstrSessionID
+        Dim strData As String = WriteData(
+            Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSMachine", "MCH_2", "PL_A"), Obj("SPFVault", "VLT_1", "", "<ISPFVault SPFLocalPath=""" & strVault & """/>"),
+            Obj("MMSFile", strPicture, "PL_A", "<IMMSFile MMSFileFileRole=""{5819E762-9376-42EC-A489-0DC77CDC0473}""/><ISPFFile SPFRemoteFileName=""v1.jpg""/>"),
+            Obj("MMSFile", "FIL_Doc", "PL_A", "<IMMSFile MMSFileFileRole=""Document""/><ISPFFile SPFRemoteFileName=""v2.jpg""/>"),
+            Rel("SPFFileComposition", strPicture, "MCH_1", "PL_A"), Rel("SPFFileVault", strPicture, "VLT_1", "PL_A"),
+            Rel("SPFFileComposition", "FIL_Doc", "MCH_2", "PL_A"), Rel("SPFFileVault", "FIL_Doc", "VLT_1", "PL_A"))
+        Dim strRequest As String = WriteRequest("PrepareMMSPictureFilesForView", "")
+
+        RunStart(0, strData, strRequest)
+
+        Dim strPictures As String = Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), "Pictures")
+        Try
+            Assert.Equal("photo", File.ReadAllText(Path.Combine(strPictures, strPicture & ".jpg")))
+            Assert.False(File.Exists(Path.Combine(strPictures, "FIL_Doc.jpg")))
+            Assert.Equal(strPicture & ".jpg", DirectCast(ObjectInStore("MCH_1", "MMSCore").SelectSingleNode("IMMSMachine"), XmlElement).GetAttribute("MMSMachinePictureFile"))
+        Finally
+            File.Delete(Path.Combine(strPictures, strPicture & ".jpg"))
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RunProgramDownloadTaskPublishesTheChosenProgramsOfEachMachineOfThem()
+        Dim strPlant As String = "PL_" & mstrSessionID
+        Dim strData As String = WriteData(Obj("SPFPlant", strPlant, "CF_ConfigurationTop"), Obj("MMSMachine", "MCH_1", strPlant),
+            Obj("MMSProgram", "PRG_1", strPlant, "<IMMSProgram MMSProgramProdRevUID=""REV-1""/>"), Obj("MMSProgram", "PRG_2", strPlant, "<IMMSProgram MMSProgramProdRevUID=""REV-1""/>"),
+            Rel("MMSFactoryMachines", strPlant, "MCH_1", strPlant), Rel("MMSMachinePrograms", "MCH_1", "PRG_1", strPlant), Rel("MMSMachinePrograms", "MCH_1", "PRG_2", strPlant))
+        Dim strRequest As String = WriteRequest("RunProgramDownloadTask", "<Object><MMSProgram><IObject UID=""PRG_1""/></MMSProgram></Object><FactoryUID>" & strPlant & "</FactoryUID>")
+
+        RunStart(0, strData, strRequest)
+
+        Dim strFactoryFolder As String = Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), "MMSPrograms", strPlant)
+        Try
+            Dim objContent As New XmlDocument()
+            objContent.Load(Path.Combine(strFactoryFolder, "MCH_1", "content.xml"))
+            Assert.Equal({"PRG_1"}, objContent.SelectNodes("PartPrograms/PartProgram/@Name").Cast(Of XmlNode)().Select(Function(n) n.Value).ToArray())
+            Assert.Equal(strPlant, DirectCast(objContent.SelectSingleNode("PartPrograms/Machine"), XmlElement).GetAttribute("FactoryName"))
+        Finally
+            Directory.Delete(strFactoryFolder, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TestMMSServerAPIGetsTheMachinesReportsThroughItsRuns()
+        Dim strData As String = WriteData(
+            Obj("MMSMachine", "MCH_1", "CF_ConfigurationTop"), Obj("MMSMachine", "MCH_2", "CF_ConfigurationTop"), Obj("MMSExecuteRecord", "EXE_1", "CF_ConfigurationTop"),
+            Obj("MMSExecuteRecord", "EXE_2", "CF_ConfigurationTop"), Report("REP_1", "CF_ConfigurationTop", "2024/03/05"), Report("REP_2", "CF_ConfigurationTop", "2024/03/05"),
+            Rel("MMSExecuteMachine", "EXE_1", "MCH_1"), Rel("MMSExecuteReport", "EXE_1", "REP_1"),
+            Rel("MMSExecuteMachine", "EXE_2", "MCH_2"), Rel("MMSExecuteReport", "EXE_2", "REP_2"))
+        Dim strRequest As String = WriteRequest("TestMMSServerAPI", "<TestFunction>GetReportData</TestFunction><MachineUID>MCH_1</MachineUID>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal("(MCH_1(EXE_1(REP_1)))", Tree(objReply))
+    End Sub
+
 #End Region
 
 End Class
