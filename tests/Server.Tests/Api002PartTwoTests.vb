@@ -61,7 +61,7 @@ Public Class Api002PartTwoTests
         Dim colSettings As New NameValueCollection From {
             {"StoreFile", Path.Combine(mstrFolder, "store.db")}, {"PlugInFolder", "."},
             {"PlugIns", "MMSServerModule.dll;TCIntServerModule.dll"}, {"SchemaFiles", "MMSSchema.xml;TCIntSchema.xml"},
-            {"LoginUser", "anna"}, {"ServerURL", "http://localhost/MMSServer/ServerRequest.asmx"}, {"SessionID", mstrSessionID}}
+            {"LoginUser", "anna"}, {"ServerURL", "http://localhost/MMSServer/ServerRequest.asmx"}, {"SessionID", mstrSessionID}, {"AppPath", Path.Combine(mstrFolder, "SPFFiles", "Web", "Sites", "MMSServer")}}
         Dim colArguments As New List(Of String)
         If pstrData IsNot Nothing Then colArguments.AddRange({"-data", pstrData})
         colArguments.AddRange(parrRequests)
@@ -557,6 +557,27 @@ Public Class Api002PartTwoTests
         Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
 
         Assert.Equal("(MCH_1(EXE_1(REP_1)))", Tree(objReply))
+    End Sub
+
+    <Fact>
+    Public Sub ValidateUserRefusesALockedUserAndLeavesTheOthersToTheLicence()
+        ' The component schema of the site (SPFFiles\Models\MMS\Schema_MMSCore.xml) is as new as the store's. Under Mono the
+        ' code's Windows path is one file name to File.Exists and a path of folders to XmlDocument.Load: both are written.
+        Dim strSchema As String = "<Container><CompSchema><IObject UID=""MMSComponentCore""/><ISchemaObj SchemaRevVer=""01.02""/></CompSchema></Container>"
+        Directory.CreateDirectory(Path.Combine(mstrFolder, "SPFFiles", "Models", "MMS"))
+        File.WriteAllText(Path.Combine(mstrFolder, "SPFFiles", "Models\MMS\Schema_MMSCore.xml"), strSchema)
+        File.WriteAllText(Path.Combine(mstrFolder, "SPFFiles", "Models", "MMS", "Schema_MMSCore.xml"), strSchema)
+        Dim strData As String = WriteData("<CompSchema><IObject UID=""MMSComponentCore"" Name=""MMSComponentCore""/><ICompSchema SchemaRevVer=""01.02""/></CompSchema>",
+            Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben"" SPFPassword=""pw""/><IMMSOrg MMSOrgID=""ORG1""/><IMMSUser MMSUserIsLocked=""True""/>"),
+            Obj("SPFLoginUser", "USR_carl", "", "<ISPFLoginUser SPFLoginName=""carl"" SPFPassword=""pw""/><IMMSOrg MMSOrgID=""ORG1""/>"))
+        Dim strLogin As String = "<UserName>{0}</UserName><Password>pw</Password><SessionInfo><HostName>CMM-PC1</HostName><CalledFrom>MMSThickClient</CalledFrom></SessionInfo>"
+        Dim strLocked As String = WriteRequest("ValidateUser", String.Format(strLogin, "ben"))
+        Dim strOpen As String = WriteRequest("ValidateUser", String.Format(strLogin, "carl"))
+
+        Dim strOutput As String = RunStart(2, strData, strLocked, strOpen)
+
+        Assert.Equal("MMS User ben is locked.", ReplyOf(strOutput, strLocked).InnerText)
+        Assert.Equal("1568", ReplyOf(strOutput, strOpen).GetAttribute("Number"))
     End Sub
 
 #End Region
