@@ -580,6 +580,79 @@ Public Class Api002PartTwoTests
         Assert.Equal("1568", ReplyOf(strOutput, strOpen).GetAttribute("Number"))
     End Sub
 
+    <Fact>
+    Public Sub CheckRelatedObjExistsFindsANamedObjectAtTheOtherEndOnly()
+        Dim strData As String = WriteData(Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"), Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSMachine", "MCH_3", "PL_B"),
+            Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"), Rel("MMSFactoryMachines", "PL_B", "MCH_3", "PL_B"))
+        Dim strEnd2 As String = WriteRequest("MMSCheckRelatedObjExists", "<OBJUID>PL_A</OBJUID><CheckEnd>END2</CheckEnd><DEFUID>MMSFactoryMachines</DEFUID><OBJDEFUID>MMSMachine</OBJDEFUID><OBJNAME>MCH_1</OBJNAME>")
+        Dim strElsewhere As String = WriteRequest("MMSCheckRelatedObjExists", "<OBJUID>PL_A</OBJUID><CheckEnd>END2</CheckEnd><DEFUID>MMSFactoryMachines</DEFUID><OBJDEFUID>MMSMachine</OBJDEFUID><OBJNAME>MCH_3</OBJNAME>")
+        Dim strEnd1 As String = WriteRequest("MMSCheckRelatedObjExists", "<OBJUID>MCH_1</OBJUID><DEFUID>MMSFactoryMachines</DEFUID><OBJDEFUID>SPFPlant</OBJDEFUID><OBJNAME>PL_A</OBJNAME>")
+
+        Dim strOutput As String = RunStart(0, strData, strEnd2, strElsewhere, strEnd1)
+
+        Assert.Equal({"True", "False", "True"}, {strEnd2, strElsewhere, strEnd1}.Select(Function(r) ReplyOf(strOutput, r).SelectSingleNode("Exists").InnerText).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub GetFileInfoMeasuresTheFilesWithoutASizeFromTheVault()
+        Dim strVault As String = Path.Combine(mstrFolder, "vault")
+        Directory.CreateDirectory(strVault)
+        File.WriteAllText(Path.Combine(mstrFolder, "a.txt"), "hello world")
+        SPF.Utilities.FileUtilities.CompressFile(Path.Combine(mstrFolder, "a.txt"), Path.Combine(strVault, "v1.zip"))
+        Dim strData As String = WriteData(Obj("SPFVault", "VLT_1", "", "<ISPFVault SPFLocalPath=""" & strVault & """/>"),
+            Obj("MMSFile", "FIL_1", "PL_A", "<ISPFFile SPFLocalFileName=""a.txt"" SPFRemoteFileName=""v1.zip""/>"),
+            Obj("MMSFile", "FIL_2", "PL_A", "<ISPFFile SPFLocalFileName=""b.txt"" SPFRemoteFileName=""v2.zip"" SPFFileSizeInByte=""99""/>"),
+            Rel("SPFFileVault", "FIL_1", "VLT_1", "PL_A"), Rel("SPFFileVault", "FIL_2", "VLT_1", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSGetFileInfo", "<Objects><MMSFile><IObject UID=""FIL_1""/></MMSFile><MMSFile><IObject UID=""FIL_2""/></MMSFile></Objects>")
+
+        Try
+            RunStart(0, strData, strRequest)
+        Finally
+            Directory.Delete(Path.Combine(Path.GetTempPath(), mstrSessionID), True)
+        End Try
+
+        Assert.Equal({"11", "99"}, {"FIL_1", "FIL_2"}.Select(Function(u) DirectCast(ObjectInStore(u, "MMSCore").SelectSingleNode("ISPFFile"), XmlElement).GetAttribute("SPFFileSizeInByte")).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub GetMeasurementReportsAnswersTheRoutinesReportsOfExactlyTheMachine()
+        Dim strReport As String = "<IMMSReport MMSReportRoutineUID=""{0}"" MMSReportReportFile=""anna--{1}--R--0--5--0--SN1.pdf""/>"
+        Dim strData As String = WriteData(Obj("MMSMachine", "MCH_1", "PL_A"),
+            Obj("MMSReport", "REP_1", "PL_A", String.Format(strReport, "PRG_1", "MCH_1")), Obj("MMSReport", "REP_10", "PL_A", String.Format(strReport, "PRG_1", "MCH_10")),
+            Obj("MMSReport", "REP_P2", "PL_A", String.Format(strReport, "PRG_2", "MCH_1")))
+        Dim strRequest As String = WriteRequest("MMSGetMeasurementReports", "<MMSMachine>MCH_1</MMSMachine><MMSProgram>PRG_1</MMSProgram>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal({"REP_1"}, UIDs(objReply))
+    End Sub
+
+    <Fact>
+    Public Sub GetRolesHangsUnderEachRoleTheRolesItManages()
+        Dim strData As String = WriteData(Obj("SPFRole", "RL_Admin", "", "<IMMSRole/>"), Obj("SPFRole", "RL_Author", "", "<IMMSRole/>"), Obj("SPFRole", "RL_Viewer", "", "<IMMSRole/>"),
+            Rel("SPFManagesRoles", "RL_Admin", "RL_Author", ""), Rel("SPFManagesRoles", "RL_Author", "RL_Viewer", ""))
+        Dim strRequest As String = WriteRequest("MMSGetRoles", "<IncludeMangedRoles>true</IncludeMangedRoles>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal("(RL_Admin(RL_Author,RL_Viewer),RL_Author(RL_Viewer),RL_Viewer)", Tree(objReply))
+    End Sub
+
+    <Fact>
+    Public Sub GetServerInfoDescribesTheSitesModuleAndSchema()
+        Dim strBin As String = Path.Combine(mstrFolder, "SPFFiles", "Web", "Sites", "MMSServer", "bin")
+        Directory.CreateDirectory(strBin)
+        Dim strModule As String = Path.Combine(Path.GetDirectoryName(New Uri(GetType(Api002PartTwoTests).Assembly.CodeBase).LocalPath), "MMSServerModule.dll")
+        File.Copy(strModule, Path.Combine(strBin, "MMSServerModule.dll"))
+        Dim strData As String = WriteData("<CompSchema><IObject UID=""MMSComponentCore"" Name=""MMSComponentCore""/><ICompSchema SchemaRevVer=""01.02""/></CompSchema>")
+        Dim strRequest As String = WriteRequest("MMSGetServerInfo", "")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal({"http://localhost/MMSServer/", "MMSServer", Diagnostics.FileVersionInfo.GetVersionInfo(strModule).FileVersion, "01.02"},
+            {"ServerURI", "SiteName", "ServerFileVersion", "SchemaVersion"}.Select(Function(e) objReply.SelectSingleNode(e).InnerText).ToArray())
+    End Sub
+
 #End Region
 
 End Class
