@@ -83,8 +83,8 @@ Public Module modStart
             lintIndex += 1
         End While
 
-        ' The session of the run: the SessionID setting (a client's session going on), else a new one.
-        mstrSessionID = If(String.IsNullOrEmpty(mcolSettings("SessionID")), Guid.NewGuid().ToString("N"), mcolSettings("SessionID"))
+        ' The client's session (the SessionID setting), else a new one for this run.
+        mstrSessionID = If(pcolSettings("SessionID"), Guid.NewGuid().ToString("N"))
         mstrUserName = lstrUser
         mobjLoginUser = Nothing
         Try

@@ -653,6 +653,39 @@ Public Class Api002PartTwoTests
             {"ServerURI", "SiteName", "ServerFileVersion", "SchemaVersion"}.Select(Function(e) objReply.SelectSingleNode(e).InnerText).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub GetWorkflowsReportExpandsTheFactorysWorkflowsInProgress()
+        Dim strWorkflow As String = "<ISPFObjectWorkflow SPFWorkflowStatus=""{0}""/><ISPFWorkflow MMSWorkflowFactoryUID=""{1}""/>"
+        Dim strData As String = WriteData(Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"),
+            Obj("SPFWorkflow", "WF_1", "", String.Format(strWorkflow, "WF", "PL_A")), Obj("SPFWorkflow", "WF_Done", "", String.Format(strWorkflow, "WF-C", "PL_A")),
+            Obj("SPFWorkflow", "WF_B", "", String.Format(strWorkflow, "WF", "PL_B")), Obj("SPFWorkflowStep", "STP_1", ""),
+            Obj("MMSProgram", "PRG_1", "PL_A", "<IMMSProgram MMSProgramProdRevUID=""REV-1""/><ISPFWorkflowItem/>"),
+            Rel("SPFWorkflowWorkflowStep", "WF_1", "STP_1", ""), Rel("SPFItemWorkflow", "PRG_1", "WF_1", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSGetWorkflowsReport", "", "PL_A")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal("(WF_1(PRG_1,STP_1))", Tree(objReply))
+    End Sub
+
+    <Fact>
+    Public Sub WorkflowAPIGivesTheInterfacesTemplatesOpenToTheFactory()
+        Dim strScope As String = "<ISPFWorkflowTemplate/><IMMSAccessControl MMSScopeRestricted=""{0}""/>"
+        Dim strData As String = WriteData(Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"),
+            Obj("SPFWorkflow", "TPL_Open", "", "<ISPFWorkflowTemplate/>"), Obj("SPFWorkflow", "TPL_Free", "", String.Format(strScope, "False")),
+            Obj("SPFWorkflow", "TPL_A", "", String.Format(strScope, "True")), Obj("SPFWorkflow", "TPL_B", "", String.Format(strScope, "True")),
+            Obj("SPFWorkflow", "TPL_Other", "", "<ISPFWorkflowTemplate/>"),
+            Rel("SPFInterfaceDefWorkflowTemplate", "IMMSMachine", "TPL_Open", ""), Rel("SPFInterfaceDefWorkflowTemplate", "IMMSMachine", "TPL_Free", ""),
+            Rel("SPFInterfaceDefWorkflowTemplate", "IMMSMachine", "TPL_A", ""), Rel("SPFInterfaceDefWorkflowTemplate", "IMMSMachine", "TPL_B", ""),
+            Rel("SPFInterfaceDefWorkflowTemplate", "IMMSProgram", "TPL_Other", ""),
+            Rel("MMSAccessControlScope", "TPL_A", "PL_A", ""), Rel("MMSAccessControlScope", "TPL_B", "PL_B", ""))
+        Dim strRequest As String = WriteRequest("MMSWorkflowAPI", "<WorkflowAPI>GetWorkflowsForAttach</WorkflowAPI><InterfaceDef>IMMSMachine</InterfaceDef><FactoryUID>PL_A</FactoryUID>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal({"TPL_A", "TPL_Free", "TPL_Open"}, UIDs(objReply))
+    End Sub
+
 #End Region
 
 End Class
