@@ -686,6 +686,25 @@ Public Class Api002PartTwoTests
         Assert.Equal({"TPL_A", "TPL_Free", "TPL_Open"}, UIDs(objReply))
     End Sub
 
+    <Fact>
+    Public Sub SOIGetReportDataBySeriaNoAnswersTheReportsOfTheSerialWithTheirFiles()
+        Dim strData As String = WriteData(
+            Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSProgram", "PRG_1", "PL_A", "<IMMSProgram MMSProgramProdRevUID=""REV-1""/>"),
+            Obj("MMSProgram", "PRG_2", "PL_A", "<IMMSProgram MMSProgramProdRevUID=""REV-1""/>"),
+            Obj("MMSExecuteRecord", "EXE_1", "PL_A"), Obj("MMSExecuteRecord", "EXE_Other", "PL_A"), Obj("MMSFile", "FIL_1", "PL_A"),
+            Obj("MMSReport", "REP_SN1", "PL_A", "<IMMSReport MMSReportSerialNo=""SN1""/>"), Obj("MMSReport", "REP_SN2", "PL_A", "<IMMSReport MMSReportSerialNo=""SN2""/>"),
+            Obj("MMSReport", "REP_Other", "PL_A", "<IMMSReport MMSReportSerialNo=""SN1""/>"),
+            Rel("MMSExecuteMachine", "EXE_1", "MCH_1", "PL_A"), Rel("MMSExecuteProgram", "EXE_1", "PRG_1", "PL_A"),
+            Rel("MMSExecuteReport", "EXE_1", "REP_SN1", "PL_A"), Rel("MMSExecuteReport", "EXE_1", "REP_SN2", "PL_A"),
+            Rel("MMSExecuteMachine", "EXE_Other", "MCH_1", "PL_A"), Rel("MMSExecuteProgram", "EXE_Other", "PRG_2", "PL_A"),
+            Rel("MMSExecuteReport", "EXE_Other", "REP_Other", "PL_A"), Rel("SPFFileComposition", "FIL_1", "REP_SN1", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSSOIGetReportDataBySeriaNo", "<ProgramUID>PRG_1</ProgramUID><MachineUID>MCH_1</MachineUID><SerialNo>SN1</SerialNo>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal("(REP_SN1(FIL_1))", Tree(objReply))
+    End Sub
+
 #End Region
 
 End Class

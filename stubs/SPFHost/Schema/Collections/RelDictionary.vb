@@ -36,8 +36,10 @@ Namespace SPF.Server.Schema.Collections
             Return GetRels(pstrRelDefUID, False)
         End Function
 
-        ''' <summary>The relationships of the rel def named (all of them when it is empty).</summary>
+        ''' <summary>The relationships of the rel def named (all of them when it is empty), or along the edge def named.</summary>
         Public Function GetRels(ByVal pstrRelDefUID As String, ByVal pblnCacheOnly As Boolean) As IRelDictionary Implements IRelDictionary.GetRels
+            Dim lobjEdgeDef As SPF.Server.Schema.Interface.Default.IEdgeDefDefault = SPF.Server.Schema.Interface.Default.IEdgeDefDefault.Find(pstrRelDefUID)
+            If lobjEdgeDef IsNot Nothing Then Return lobjEdgeDef.RelsAlong(Me)
             Dim lcolRels As New RelDictionary()
             For Each lobjRel As IRel In Me
                 If String.IsNullOrEmpty(pstrRelDefUID) OrElse String.Equals(lobjRel.DefUID, pstrRelDefUID, StringComparison.Ordinal) Then lcolRels.Add(lobjRel)

@@ -98,7 +98,10 @@ Namespace SPF.Server.Schema.Interface.Default
             End Set
         End Property
 
-        ''' <summary>The rel defs walked, each after + (End 1 to End 2) or - (End 2 to End 1).</summary>
+        ''' <summary>The edge defs given a path in this process, by UID: relationships are asked for by an edge def's UID (GetRels).</summary>
+        Private Shared ReadOnly mcolEdgeDefs As New System.Collections.Concurrent.ConcurrentDictionary(Of String, IEdgeDefDefault)(StringComparer.Ordinal)
+
+        ''' <summary>The rel defs walked, each after + or # (End 1 to End 2) or - (End 2 to End 1).</summary>
         Public Property PathDefn As String Implements IEdgeDef.PathDefn
             Get
                 Dim lobjProperty As IProperty = Properties.Item("PathDefn", False)
@@ -106,8 +109,53 @@ Namespace SPF.Server.Schema.Interface.Default
             End Get
             Set(value As String)
                 Properties.Item("PathDefn").SetValue(value)
+                mcolEdgeDefs(UID) = Me
             End Set
         End Property
+
+        ''' <summary>The edge def of the UID, when one was given a path.</summary>
+        Friend Shared Function Find(ByVal pstrUID As String) As IEdgeDefDefault
+            Dim lobjEdgeDef As IEdgeDefDefault = Nothing
+            If pstrUID IsNot Nothing Then mcolEdgeDefs.TryGetValue(pstrUID, lobjEdgeDef)
+            Return lobjEdgeDef
+        End Function
+
+        ''' <summary>
+        ''' The relationships of the set (those of which its objects are End 1) along this edge: those of the
+        ''' path's rel def whose End 2 meets the comparisons. Only a path of one step from End 1 to End 2 is walked.
+        ''' </summary>
+        Friend Function RelsAlong(ByVal pcolRels As IRelDictionary) As IRelDictionary
+            Dim lobjStep As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(If(PathDefn, String.Empty), "^[+#]([^+#-]+)$")
+            If Not lobjStep.Success Then Throw New NotImplementedException("IEdgeDef: path " & PathDefn & " (a path of more steps, or from End 2, is walked by no caller)")
+            Dim lcolRels As New RelDictionary()
+            For Each lobjRel As IRel In pcolRels
+                If String.Equals(lobjRel.DefUID, lobjStep.Groups(1).Value, StringComparison.Ordinal) AndAlso Meets(lobjRel.GetEnd2()) Then lcolRels.Add(lobjRel)
+            Next
+            Return lcolRels
+        End Function
+
+        ''' <summary>Whether the object meets every comparison (Interface~Property~Operator~Value); text compares without case, as the store does.</summary>
+        Private Function Meets(ByVal pobjObject As IObject) As Boolean
+            Dim larrParts As String() = If(PropComparisons, String.Empty).Split("~"c)
+            For lintIndex As Integer = 0 To larrParts.Length - 4 Step 4
+                Dim lobjLayer As IInterface = If(pobjObject Is Nothing, Nothing, pobjObject.Interfaces(larrParts(lintIndex)))
+                Dim lobjProperty As IProperty = If(lobjLayer Is Nothing, Nothing, lobjLayer.Properties.Item(larrParts(lintIndex + 1), False))
+                If lobjProperty Is Nothing Then Return False
+                Dim lintOrder As Integer = String.Compare(lobjProperty.ToDisplayValue(), larrParts(lintIndex + 3), StringComparison.OrdinalIgnoreCase)
+                Dim lblnMet As Boolean
+                Select Case larrParts(lintIndex + 2).Trim()
+                    Case "=" : lblnMet = lintOrder = 0
+                    Case "!=", "<>" : lblnMet = lintOrder <> 0
+                    Case "<" : lblnMet = lintOrder < 0
+                    Case "<=" : lblnMet = lintOrder <= 0
+                    Case ">" : lblnMet = lintOrder > 0
+                    Case ">=" : lblnMet = lintOrder >= 0
+                    Case Else : Throw New NotImplementedException("IEdgeDef: operator " & larrParts(lintIndex + 2))
+                End Select
+                If Not lblnMet Then Return False
+            Next
+            Return True
+        End Function
 
         ''' <summary>Conditions on the objects reached: Interface~Property~Operator~Value, joined by ~.</summary>
         Public Property PropComparisons As String Implements IEdgeDef.PropComparisons
