@@ -705,6 +705,23 @@ Public Class Api002PartTwoTests
         Assert.Equal("(REP_SN1(FIL_1))", Tree(objReply))
     End Sub
 
+    <Fact>
+    Public Sub RaiseEventRecordsTheEventOnTheObjectBeforeTheWorkflowIsAttached()
+        Dim strData As String = WriteData(Obj("MMSMachine", "MCH_1", "PL_A"), Obj("SQRaisedEvent", "EVT_Overheat", ""), Obj("SPFWorkflow", "TPL_1", "", "<ISPFWorkflowTemplate/>"),
+            Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"), Rel("SQEventWorkflowTemplate", "EVT_Overheat", "TPL_1", ""), Rel("SPFInterfaceDefWorkflowTemplate", "IMMSMachine", "TPL_1", ""))
+        Dim strRequest As String = WriteRequest("MMSRaiseEvent", "<EventName>EVT_Overheat</EventName><ObjectUID>MCH_1</ObjectUID>", "PL_A")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        ' The workflow service is the host's (not in the stand-in): attaching fails, and the API swallows it.
+        Assert.Equal("False", objReply.SelectSingleNode("HasAction").InnerText)
+        Dim colRaised As String() = RelsInStore("MMSMachineRaisesEvent")
+        Assert.Single(colRaised)
+        Dim objEvent As XmlElement = ObjectInStore(colRaised(0).Substring("MCH_1>".Length), "DATA")
+        Assert.StartsWith("EVT_Overheat-", DirectCast(objEvent.SelectSingleNode("IObject"), XmlElement).GetAttribute("Name"))
+        Assert.NotNull(ObjectInStore("MCH_1", "MMSCore").SelectSingleNode("ISPFWorkflowItem"))
+    End Sub
+
 #End Region
 
 End Class

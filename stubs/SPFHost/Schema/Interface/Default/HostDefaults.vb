@@ -350,4 +350,14 @@ Namespace SPF.Server.Schema.Interface.Default
         End Function
     End Class
 
+    ''' <summary>The ISPFWorkflowTemplate layer of a workflow template (what a template does is the workflow service's, not here).</summary>
+    Public Class ISPFWorkflowTemplateDefault
+        Inherits InterfaceBase
+        Implements ISPFWorkflowTemplate
+
+        Public Sub New(ByVal pblnInstantiateRequiredItems As Boolean)
+            MyBase.New("ISPFWorkflowTemplate", pblnInstantiateRequiredItems)
+        End Sub
+    End Class
+
 End Namespace
