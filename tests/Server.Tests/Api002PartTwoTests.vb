@@ -722,6 +722,31 @@ Public Class Api002PartTwoTests
         Assert.NotNull(ObjectInStore("MCH_1", "MMSCore").SelectSingleNode("ISPFWorkflowItem"))
     End Sub
 
+    <Fact>
+    Public Sub MoveMachineIntoASubFactoryOfItsFactoryOnlyRehangsIt()
+        Dim strData As String = WriteData(
+            Obj("MMSSubFactory", "SUB_1", "PL_A"), Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSExecuteRecord", "EXE_1", "PL_A"),
+            Rel("MMSFactorySubFactories", "PL_A", "SUB_1", "PL_A"), Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"), Rel("MMSExecuteMachine", "EXE_1", "MCH_1", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSMoveMachine", "<NewFactoryUID>SUB_1</NewFactoryUID><MachineUID>MCH_1</MachineUID><NewMachineName>CMM 1</NewMachineName>")
+
+        RunStart(0, strData, strRequest)
+
+        Assert.Empty(RelsInStore("MMSFactoryMachines"))
+        Assert.Equal({"SUB_1>MCH_1"}, RelsInStore("MMSSubFactoryMachines"))
+        Dim objMachine As XmlElement = DirectCast(ObjectInStore("MCH_1", "MMSCore").SelectSingleNode("IObject"), XmlElement)
+        Assert.Equal({"PL_A", "MCH_1"}, {objMachine.GetAttribute("Config"), objMachine.GetAttribute("Name")})
+    End Sub
+
+    <Fact>
+    Public Sub ProcessExpiredDataLogsOutTheLinkedInsOfAnUnknownSession()
+        Dim strRequest As String = WriteRequest("MMSProcessExpiredData", "<MMSLinkedInSessionID>S_1</MMSLinkedInSessionID>")
+
+        RunStart(0, WriteLinkedInData(), strRequest)
+
+        Assert.Null(ObjectInStore("LI_1", "MMSCore"))
+        Assert.NotEqual(SPF.SPFDate.TerminationDateServerString, DirectCast(ObjectInStore("LR_1", "MMSCore").SelectSingleNode("IMMSLoginKindRecord"), XmlElement).GetAttribute("MMSLoginKindRecordEndTime"))
+    End Sub
+
 #End Region
 
 End Class
