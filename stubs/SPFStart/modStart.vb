@@ -83,7 +83,8 @@ Public Module modStart
             lintIndex += 1
         End While
 
-        mstrSessionID = Guid.NewGuid().ToString("N")
+        ' The client's session (the SessionID setting), else a new one for this run.
+        mstrSessionID = If(pcolSettings("SessionID"), Guid.NewGuid().ToString("N"))
         mstrUserName = lstrUser
         mobjLoginUser = Nothing
         Try

@@ -1,0 +1,193 @@
+Imports System.Collections.Specialized
+Imports System.Configuration
+Imports System.IO
+Imports System.Xml
+Imports SPF.Server.Utilities
+Imports Xunit
+
+''' <summary>
+''' The APIs of 002 (the first part of the list) run through the server stand-in's start as the
+''' server runs them: the test writes the data and request files, the start loads the data into a
+''' new store and runs the requests in order, and the test reads the printed replies.
+''' </summary>
+Public Class Api002PartOneTests
+    Implements IDisposable
+
+    Private ReadOnly mstrFolder As String = Path.Combine(Path.GetTempPath(), "Api002PartOneTests", Guid.NewGuid().ToString("N"))
+    Private ReadOnly mstrSessionID As String = Guid.NewGuid().ToString("N")
+
+    Public Sub New()
+        Directory.CreateDirectory(mstrFolder)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Directory.Delete(mstrFolder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+#Region "Helpers"
+
+    ''' <summary>An object as the serializer writes it.</summary>
+    Private Shared Function Obj(ByVal pstrClassDefUID As String, ByVal pstrUID As String, ByVal pstrConfig As String, Optional ByVal pstrMore As String = "", Optional ByVal pstrIObject As String = "") As String
+        Return "<" & pstrClassDefUID & "><IObject UID=""" & pstrUID & """ Name=""" & pstrUID & """ Config=""" & pstrConfig & """ " & pstrIObject & "/>" & pstrMore & "</" & pstrClassDefUID & ">"
+    End Function
+
+    ''' <summary>A measurement routine (it needs its product revision).</summary>
+    Private Shared Function Prg(ByVal pstrUID As String, ByVal pstrConfig As String, Optional ByVal pstrMore As String = "", Optional ByVal pstrIObject As String = "") As String
+        Return Obj("MMSProgram", pstrUID, pstrConfig, "<IMMSProgram MMSProgramProdRevUID=""PR_1""/>" & pstrMore, pstrIObject)
+    End Function
+
+    Private Shared Function Rel(ByVal pstrRelDefUID As String, ByVal pstrUID1 As String, ByVal pstrUID2 As String, Optional ByVal pstrConfig As String = "CF_ConfigurationTop") As String
+        Return "<Rel><IObject UID=""" & pstrUID1 & "." & pstrUID2 & """ Config=""" & pstrConfig & """/><IRel DefUID=""" & pstrRelDefUID & """ UID1=""" & pstrUID1 & """ UID2=""" & pstrUID2 & """/></Rel>"
+    End Function
+
+    ''' <summary>The top configuration, the login user anna and the plant PL_A; the items given follow.</summary>
+    Private Function WriteData(ByVal ParamArray parrItems As String()) As String
+        Dim strFile As String = Path.Combine(mstrFolder, "data.xml")
+        File.WriteAllText(strFile, "<Container>" &
+            Obj("SPFConfiguration", "CF_ConfigurationTop", "") &
+            Obj("SPFLoginUser", "USR_anna", "", "<ISPFLoginUser SPFLoginName=""anna""/><IMMSOrg MMSOrgID=""ORG1""/>") &
+            Obj("SPFPlant", "PL_A", "CF_ConfigurationTop") &
+            String.Join("", parrItems) & "</Container>")
+        Return strFile
+    End Function
+
+    ''' <summary>A request file for the API with the elements given.</summary>
+    Private Function WriteRequest(ByVal pstrApi As String, ByVal pstrElements As String, Optional ByVal pstrConfig As String = "") As String
+        Dim strFile As String = Path.Combine(mstrFolder, pstrApi & Guid.NewGuid().ToString("N").Substring(0, 6) & ".xml")
+        File.WriteAllText(strFile, "<Query API=""" & pstrApi & """" & If(pstrConfig = "", "", " Config=""" & pstrConfig & """") & ">" & pstrElements & "</Query>")
+        Return strFile
+    End Function
+
+    ''' <summary>Runs the start on the store of the test folder; asserts that every request succeeded.</summary>
+    Private Function RunStart(ByVal ParamArray parrArguments As String()) As String
+        Return RunFailing(0, parrArguments)
+    End Function
+
+    ''' <summary>Runs the start (in the session of the test) on the store of the test folder; asserts the number of failed requests.</summary>
+    Private Function RunFailing(ByVal pintFailures As Integer, ByVal ParamArray parrArguments As String()) As String
+        Dim colSettings As New NameValueCollection From {
+            {"StoreFile", Path.Combine(mstrFolder, "store.db")}, {"PlugInFolder", "."},
+            {"PlugIns", "MMSServerModule.dll;TCIntServerModule.dll"}, {"SchemaFiles", "MMSSchema.xml;TCIntSchema.xml"},
+            {"LoginUser", "anna"}, {"SessionID", mstrSessionID}, {"ServerURL", "http://localhost/MMSServer/ServerRequest.asmx"}}
+        Using objOut As New StringWriter()
+            Dim intExit As Integer = SPFStart.modStart.Run(parrArguments, colSettings, objOut)
+            Assert.True(intExit = pintFailures, "Exit code " & intExit & ":" & Environment.NewLine & objOut.ToString())
+            Return objOut.ToString()
+        End Using
+    End Function
+
+    ''' <summary>Runs the one request on the data and returns its reply.</summary>
+    Private Function Reply(ByVal pstrData As String, ByVal pstrRequest As String) As XmlElement
+        Return ReplyOf(RunStart("-data", pstrData, pstrRequest), pstrRequest)
+    End Function
+
+    ''' <summary>What the start printed for the request file: the XML after its "== file" line.</summary>
+    Private Shared Function ReplyOf(ByVal pstrOutput As String, ByVal pstrRequestFile As String) As XmlElement
+        Dim intStart As Integer = pstrOutput.IndexOf("== " & pstrRequestFile & ":", StringComparison.Ordinal)
+        Assert.True(intStart >= 0, "No reply of " & pstrRequestFile & " in:" & Environment.NewLine & pstrOutput)
+        intStart = pstrOutput.IndexOf(ControlChars.Lf, intStart) + 1
+        Dim intEnd As Integer = pstrOutput.IndexOf(ControlChars.Lf & "== ", intStart, StringComparison.Ordinal)
+        Dim objDocument As New XmlDocument()
+        objDocument.LoadXml(If(intEnd < 0, pstrOutput.Substring(intStart), pstrOutput.Substring(intStart, intEnd - intStart)))
+        Return objDocument.DocumentElement
+    End Function
+
+    ''' <summary>The UIDs of the objects of the reply's container (class def given, else all), sorted.</summary>
+    Private Shared Function UIDs(ByVal pobjReply As XmlNode, Optional ByVal pstrClassDefUID As String = "*") As String()
+        Return pobjReply.SelectNodes(".//Container/" & pstrClassDefUID & "/IObject/@UID").Cast(Of XmlNode)().Select(Function(n) n.Value).OrderBy(Function(u) u, StringComparer.Ordinal).ToArray()
+    End Function
+
+    ''' <summary>The relationships of the reply's container as "UID1>UID2", sorted.</summary>
+    Private Shared Function Rels(ByVal pobjReply As XmlNode) As String()
+        Return pobjReply.SelectNodes(".//Container/Rel/IRel").Cast(Of XmlElement)().Select(Function(r) r.GetAttribute("UID1") & ">" & r.GetAttribute("UID2")).OrderBy(Function(r) r, StringComparer.Ordinal).ToArray()
+    End Function
+
+    ''' <summary>The tree of the reply's structure as "UID(child,child)" text, children sorted.</summary>
+    Private Shared Function Tree(ByVal pobjReply As XmlNode) As String
+        Dim colUIDs As New Dictionary(Of String, String)
+        For Each objIdentity As XmlElement In pobjReply.SelectNodes(".//Container/*/IObject")
+            colUIDs(objIdentity.GetAttribute("OBID")) = objIdentity.GetAttribute("UID")
+        Next
+        Return String.Join(";", pobjReply.SelectNodes(".//Container/Structure").Cast(Of XmlElement)().Select(Function(s) TreeOf(s, colUIDs)))
+    End Function
+
+    Private Shared Function TreeOf(ByVal pobjNode As XmlElement, ByVal pcolUIDs As Dictionary(Of String, String)) As String
+        Dim colChildren As List(Of String) = pobjNode.SelectNodes("obj").Cast(Of XmlElement)().Select(Function(c) TreeOf(c, pcolUIDs)).OrderBy(Function(c) c, StringComparer.Ordinal).ToList()
+        Dim strUID As String = If(pobjNode.Name = "obj", pcolUIDs(pobjNode.GetAttribute("obid")), "")
+        Return strUID & If(colChildren.Count = 0, "", "(" & String.Join(",", colChildren) & ")")
+    End Function
+
+#End Region
+
+    <Fact>
+    Public Sub DisconnectUserDropsTheSessionAndItsUploadFolder()
+        Dim strData As String = WriteData()
+        Dim objSession As MMSSession = MMSSessionManager.CreateAndAddUserLoginSession("anna", "CMM-PC1", "MMSThickClient", mstrSessionID)
+        Dim strUploads As String = Path.Combine(If(Environment.GetEnvironmentVariable("TEMP"), Path.GetTempPath()), mstrSessionID)
+        Directory.CreateDirectory(strUploads)
+        Dim strRequest As String = WriteRequest("DisconnectUser", "<SessionInfo><HostName>CMM-PC1</HostName><CalledFrom>x</CalledFrom></SessionInfo>")
+
+        Assert.Equal("Reply", Reply(strData, strRequest).Name)
+
+        Assert.Null(MMSSessionManager.FindSessionBySessionID(mstrSessionID))
+        Assert.False(Directory.Exists(strUploads))
+    End Sub
+
+    <Fact>
+    Public Sub GetObjByUIDAndDomainAnswersAnEmptyContainerForAnUnknownUID()
+        Dim strData As String = WriteData(Obj("MMSMachine", "MCH_1", "CF_ConfigurationTop"))
+        Dim strKnown As String = WriteRequest("GetObjByUIDAndDomain", "<UID>MCH_1</UID><DomainUID>MMSCore</DomainUID>")
+        Dim strUnknown As String = WriteRequest("GetObjByUIDAndDomain", "<UID>MCH_9</UID><DomainUID>MMSCore</DomainUID>")
+
+        Dim strOutput As String = RunStart("-data", strData, strKnown, strUnknown)
+
+        Assert.Equal({"MCH_1"}, UIDs(ReplyOf(strOutput, strKnown)))
+        Assert.Equal("<Reply><Container /></Reply>", ReplyOf(strOutput, strUnknown).OuterXml)
+    End Sub
+
+    <Fact>
+    Public Sub AssetDataLoaderRecordsAUserLoginOfTheFactory()
+        Dim strData As String = WriteData()
+        Dim strRequest As String = WriteRequest("MMSAssetDataLoader", "<FactoryName>PL_A</FactoryName><MachineName>MCH_1</MachineName>" &
+            "<MachineStatusRecord StatusType=""UserLogin""><GUID Value=""LOG_1""/><StartRecord Time=""2024/03/05-08:00:00:000""/><User Name=""anna""/></MachineStatusRecord>")
+        Dim strCheck As String = WriteRequest("MMSGetRels", "<DefUID>MMSLoginRecordUser</DefUID>")
+
+        Dim strOutput As String = RunStart("-data", strData, strRequest, strCheck)
+
+        Assert.Equal({"LOG_1>USR_anna"}, Rels(ReplyOf(strOutput, strCheck)))
+    End Sub
+
+    <Fact>
+    Public Sub FactoryGetRoutinesAnswersTheFactorysProgramsTheUserMaySee()
+        Dim strData As String = WriteData(Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"),
+            Prg("PRG_Open", "PL_A"), Prg("PRG_Other", "PL_B"),
+            Prg("PRG_Hidden", "PL_A", "<IMMSAccessControl MMSPublicAccessRestricted=""True""/>", "CreationUser=""ben"""),
+            Rel("MMSFactoryPrograms", "PL_A", "PRG_Open"), Rel("MMSFactoryPrograms", "PL_A", "PRG_Hidden"), Rel("MMSFactoryPrograms", "PL_B", "PRG_Other"))
+        Dim strRequest As String = WriteRequest("MMSFactoryGetRoutines", "<FactoryUID>PL_A</FactoryUID>")
+
+        Assert.Equal({"PRG_Open"}, UIDs(Reply(strData, strRequest)))
+    End Sub
+
+    <Fact>
+    Public Sub FeatureLicenseCheckoutIsRefusedByTheLicenceServer()
+        Dim strData As String = WriteData()
+        Dim strRequest As String = WriteRequest("MMSFeatureLicenseCheck", "<LicenseFunction>checkout</LicenseFunction><LicenseFeature>232</LicenseFeature>")
+
+        Dim objError As XmlElement = ReplyOf(RunFailing(1, "-data", strData, strRequest), strRequest)
+
+        Assert.Equal("Error", objError.Name)
+        Assert.Equal("1568", objError.GetAttribute("Number"))
+    End Sub
+
+    <Fact>
+    Public Sub MMSViewURLIsTheViewFolderOfTheFileService()
+        Dim strData As String = WriteData()
+        Dim strRequest As String = WriteRequest("MMSGetMMSViewURL", "")
+
+        Assert.Equal("/MMSViewDir/" & ConfigurationManager.AppSettings("FileServiceDirectory") & "/", Reply(strData, strRequest).SelectSingleNode("ViewURL").InnerText)
+    End Sub
+
+End Class
