@@ -95,6 +95,12 @@ Public Class Api002PartOneTests
         Return objDocument.DocumentElement
     End Function
 
+    ''' <summary>Which of the UIDs name a live object of the store (after a run), sorted.</summary>
+    Private Shared Function Live(ByVal ParamArray parrUIDs As String()) As String()
+        SPF.Server.Context.SPFRequestContext.BeginRequest(New SPF.Server.Context.RequestDocument()).IgnoreConfiguration = True
+        Return parrUIDs.Where(Function(u) SPF.Server.Context.SPFRequestContext.Instance.QueryRequest.RunByUID(u).Count > 0).OrderBy(Function(u) u, StringComparer.Ordinal).ToArray()
+    End Function
+
     ''' <summary>The UIDs of the objects of the reply's container (class def given, else all), sorted.</summary>
     Private Shared Function UIDs(ByVal pobjReply As XmlNode, Optional ByVal pstrClassDefUID As String = "*") As String()
         Return pobjReply.SelectNodes(".//Container/" & pstrClassDefUID & "/IObject/@UID").Cast(Of XmlNode)().Select(Function(n) n.Value).OrderBy(Function(u) u, StringComparer.Ordinal).ToArray()
@@ -188,6 +194,46 @@ Public Class Api002PartOneTests
         Dim strRequest As String = WriteRequest("MMSGetMMSViewURL", "")
 
         Assert.Equal("/MMSViewDir/" & ConfigurationManager.AppSettings("FileServiceDirectory") & "/", Reply(strData, strRequest).SelectSingleNode("ViewURL").InnerText)
+    End Sub
+
+    <Fact>
+    Public Sub AssetManagementStartLoginLogsTheUserInOnTheMachine()
+        Dim strData As String = WriteData(Obj("MMSMachine", "MCH_1", "PL_A"), Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSAssetManagement", "<FactoryUID>PL_A</FactoryUID><StatusType>StartLogin</StatusType>" &
+            "<MachineUID>MCH_1</MachineUID><UID>LOG_1</UID><UserUID>USR_anna</UserUID>")
+        Dim strCheck As String = WriteRequest("MMSGetRels", "<DefUID>MMSLoginRecordMachine</DefUID>")
+
+        Dim strOutput As String = RunStart("-data", strData, strRequest, strCheck)
+
+        Assert.Equal("Successful", ReplyOf(strOutput, strRequest).SelectSingleNode("LoginStatus").InnerText)
+        Assert.Equal({"LOG_1>MCH_1"}, Rels(ReplyOf(strOutput, strCheck)))
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseUpdateGivesEachRoutineWithoutVersionsItsVersions()
+        Dim strData As String = WriteData(Prg("PRG_1", "PL_A"), Prg("PRG_2", "PL_A"),
+            Obj("MMSProgramVersions", "PV_1", "PL_A"), Rel("MMSProgramVersionsProgram", "PV_1", "PRG_1", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSDatabaseUpdate", "<ExecuteFunction>MMSDatabaseUpdateUtils</ExecuteFunction>", "PL_A")
+        Dim strCheck As String = WriteRequest("MMSGetRels", "<DefUID>MMSProgramVersionsProgram</DefUID>")
+
+        Dim colRels As String() = Rels(ReplyOf(RunStart("-data", strData, strRequest, strCheck), strCheck))
+
+        Assert.Equal(2, colRels.Length)
+        Assert.Equal("PV_1>PRG_1", colRels.Single(Function(r) r.EndsWith(">PRG_1")))
+        Assert.Single(colRels.Where(Function(r) r.EndsWith(">PRG_2")))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteFactoryWithDataDeletesTheFactoryItsMachinesAndRoutines()
+        Dim strData As String = WriteData(Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"),
+            Obj("MMSMachine", "MCH_A", "PL_A"), Obj("MMSMachine", "MCH_B", "PL_B"), Prg("PRG_A", "PL_A"), Prg("PRG_B", "PL_B"),
+            Rel("MMSFactoryMachines", "PL_A", "MCH_A", "PL_A"), Rel("MMSFactoryPrograms", "PL_A", "PRG_A", "PL_A"),
+            Rel("MMSFactoryMachines", "PL_B", "MCH_B", "PL_B"), Rel("MMSFactoryPrograms", "PL_B", "PRG_B", "PL_B"))
+        Dim strRequest As String = WriteRequest("MMSDeleteFactoryWithData", "<FactoryUID>PL_A</FactoryUID><DeleteTransition>Delete</DeleteTransition>", "PL_A")
+
+        Assert.Equal("Reply", Reply(strData, strRequest).Name)
+
+        Assert.Equal({"MCH_B", "PL_B", "PRG_B"}, Live("PL_A", "MCH_A", "PRG_A", "PL_B", "MCH_B", "PRG_B"))
     End Sub
 
 End Class
