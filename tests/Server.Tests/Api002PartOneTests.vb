@@ -39,8 +39,8 @@ Public Class Api002PartOneTests
         Return Obj("MMSProgram", pstrUID, pstrConfig, "<IMMSProgram MMSProgramProdRevUID=""PR_1""/>" & pstrMore, pstrIObject)
     End Function
 
-    Private Shared Function Rel(ByVal pstrRelDefUID As String, ByVal pstrUID1 As String, ByVal pstrUID2 As String, Optional ByVal pstrConfig As String = "CF_ConfigurationTop") As String
-        Return "<Rel><IObject UID=""" & pstrUID1 & "." & pstrUID2 & """ Config=""" & pstrConfig & """/><IRel DefUID=""" & pstrRelDefUID & """ UID1=""" & pstrUID1 & """ UID2=""" & pstrUID2 & """/></Rel>"
+    Private Shared Function Rel(ByVal pstrRelDefUID As String, ByVal pstrUID1 As String, ByVal pstrUID2 As String, Optional ByVal pstrConfig As String = "CF_ConfigurationTop", Optional ByVal pstrIObject As String = "") As String
+        Return "<Rel><IObject UID=""" & pstrUID1 & "." & pstrUID2 & """ Config=""" & pstrConfig & """ " & pstrIObject & "/><IRel DefUID=""" & pstrRelDefUID & """ UID1=""" & pstrUID1 & """ UID2=""" & pstrUID2 & """/></Rel>"
     End Function
 
     ''' <summary>The top configuration, the login user anna and the plant PL_A; the items given follow.</summary>
@@ -234,6 +234,74 @@ Public Class Api002PartOneTests
         Assert.Equal("Reply", Reply(strData, strRequest).Name)
 
         Assert.Equal({"MCH_B", "PL_B", "PRG_B"}, Live("PL_A", "MCH_A", "PRG_A", "PL_B", "MCH_B", "PRG_B"))
+    End Sub
+
+    <Fact>
+    Public Sub ActivitiesAreWhatTheUserDidBetweenTheDates()
+        Dim strData As String = WriteData(Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben""/><IMMSOrg MMSOrgID=""ORG1""/>"),
+            Obj("MMSMachine", "MCH_1", "PL_A", "", "CreationDate=""2024/03/05-10:00:00:000"" CreationUser=""anna"""),
+            Obj("MMSMachine", "MCH_2", "PL_A", "", "CreationDate=""2024/03/05-10:00:00:000"" CreationUser=""ben"""),
+            Obj("MMSMachine", "MCH_3", "PL_A", "", "CreationDate=""2024/04/05-10:00:00:000"" CreationUser=""anna"""))
+        Dim strRequest As String = WriteRequest("MMSGetActivities", "<UserName>anna</UserName><StartDate>2024/03/01-00:00:00:000</StartDate><EndDate>2024/03/31-00:00:00:000</EndDate>", "PL_A")
+
+        Dim objActivities As XmlNode = Reply(strData, strRequest).SelectSingleNode("MMSActivities[@User='anna']")
+
+        Assert.Equal({"Create Machine: 'MCH_1'"}, objActivities.SelectNodes("MMSActivity/@OPERATION").Cast(Of XmlNode)().Select(Function(n) n.Value).ToArray())
+    End Sub
+
+    ''' <summary>PL_A holds MCH_1, its sub-factory SUB_1 holds MCH_2 and the sub-factory SUB_2 with MCH_3; PL_B holds MCH_4.</summary>
+    Private Function WriteFactoryTrees(ByVal ParamArray parrItems As String()) As String
+        Return WriteData({Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"), Obj("MMSSubFactory", "SUB_1", "PL_A"), Obj("MMSSubFactory", "SUB_2", "PL_A"),
+            Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSMachine", "MCH_2", "PL_A"), Obj("MMSMachine", "MCH_3", "PL_A"), Obj("MMSMachine", "MCH_4", "PL_B"),
+            Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"), Rel("MMSFactorySubFactories", "PL_A", "SUB_1", "PL_A"),
+            Rel("MMSSubFactoryMachines", "SUB_1", "MCH_2", "PL_A"), Rel("MMSSubFactorySubFactories", "SUB_1", "SUB_2", "PL_A"),
+            Rel("MMSSubFactoryMachines", "SUB_2", "MCH_3", "PL_A"), Rel("MMSFactoryMachines", "PL_B", "MCH_4", "PL_B")}.Concat(parrItems).ToArray())
+    End Function
+
+    <Fact>
+    Public Sub AllMachinesInFactoryTreesFlatFollowsEverySubFactory()
+        Dim strRequest As String = WriteRequest("MMSGetAllMachinesInFactoryTrees", "<FactoryUID>PL_A</FactoryUID><ResultFormat>Flat</ResultFormat>")
+
+        Assert.Equal({"MCH_1", "MCH_2", "MCH_3"}, UIDs(Reply(WriteFactoryTrees(), strRequest)))
+    End Sub
+
+    <Fact>
+    Public Sub CalibrationResultIsTheFilesOfTheMachinesCalibrationsBetweenTheDates()
+        Dim strData As String = WriteData(Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSMachine", "MCH_2", "PL_A"),
+            Obj("MMSCalibrationRecord", "REC_1", "PL_A", "<ISPFFileComposition/>"), Obj("MMSCalibrationRecord", "REC_2", "PL_A", "<ISPFFileComposition/>"),
+            Obj("MMSFile", "FIL_In", "PL_A"), Obj("MMSFile", "FIL_Late", "PL_A"), Obj("MMSFile", "FIL_Other", "PL_A"),
+            Rel("MMSMachineCalibrationRecords", "MCH_1", "REC_1", "PL_A"), Rel("MMSMachineCalibrationRecords", "MCH_2", "REC_2", "PL_A"),
+            Rel("SPFFileComposition", "FIL_In", "REC_1", "PL_A", "CreationDate=""2024/03/05-10:00:00:000"""),
+            Rel("SPFFileComposition", "FIL_Late", "REC_1", "PL_A", "CreationDate=""2024/04/05-10:00:00:000"""),
+            Rel("SPFFileComposition", "FIL_Other", "REC_2", "PL_A", "CreationDate=""2024/03/05-10:00:00:000"""))
+        Dim strRequest As String = WriteRequest("MMSGetCalibrationResult", "<MachineUID>MCH_1</MachineUID><StartDate>2024/03/01-00:00:00:000</StartDate><EndDate>2024/03/31-00:00:00:000</EndDate>")
+
+        Assert.Equal({"FIL_In"}, UIDs(Reply(strData, strRequest)))
+    End Sub
+
+    <Fact>
+    Public Sub FactoryDataListsEachFactoryWithWhatItHolds()
+        Dim strData As String = WriteData(Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"), Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSMachine", "MCH_4", "PL_B"),
+            Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"), Rel("MMSFactoryMachines", "PL_B", "MCH_4", "PL_B"))
+        Dim strRequest As String = WriteRequest("MMSGetFactoryData", "")
+
+        Dim colFactories As IEnumerable(Of String) = Reply(strData, strRequest).SelectNodes("Factories/Factory").Cast(Of XmlElement)().Select(
+            Function(f) f.GetAttribute("UID") & "(" & String.Join(",", f.SelectNodes("Machine/@UID").Cast(Of XmlNode)().Select(Function(m) m.Value)) & ")")
+        Assert.Equal({"PL_A(MCH_1)", "PL_B(MCH_4)"}, colFactories.OrderBy(Function(f) f, StringComparer.Ordinal).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub MachineStatusDataHangsEveryMachineOfTheFactoryTreeUnderIt()
+        Dim strRequest As String = WriteRequest("MMSGetMachineStatusData", "<FactoryUID>PL_A</FactoryUID><Purpose>MANAGE</Purpose>")
+
+        Assert.Equal("(PL_A(MCH_1,MCH_2,MCH_3))", Tree(Reply(WriteFactoryTrees(), strRequest)))
+    End Sub
+
+    <Fact>
+    Public Sub MachineStatusDataForFactoriesHangsEachFactorysMachinesUnderIt()
+        Dim strRequest As String = WriteRequest("MMSGetMachineStatusDataForFactories", "")
+
+        Assert.Equal("(PL_A(MCH_1,MCH_2,MCH_3),PL_B(MCH_4))", Tree(Reply(WriteFactoryTrees(), strRequest)))
     End Sub
 
 End Class
