@@ -304,4 +304,20 @@ Public Class Api002PartOneTests
         Assert.Equal("(PL_A(MCH_1,MCH_2,MCH_3),PL_B(MCH_4))", Tree(Reply(WriteFactoryTrees(), strRequest)))
     End Sub
 
+    <Fact>
+    Public Sub MachineActivitiesAreTheRunsOnTheMachineBetweenTheDates()
+        Dim strTimes As String = "<IMMSExecuteRecord MMSExecuteRecordStartTime=""{0}-10:00:00:000"" MMSExecuteRecordEndTime=""{0}-11:00:00:000""/>"
+        Dim strData As String = WriteData(Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSMachine", "MCH_2", "PL_A"), Prg("PRG_1", "PL_A"),
+            Obj("MMSExecuteRecord", "EXE_In", "PL_A", String.Format(strTimes, "2024/03/05")), Obj("MMSExecuteRecord", "EXE_Late", "PL_A", String.Format(strTimes, "2024/04/05")),
+            Obj("MMSExecuteRecord", "EXE_Other", "PL_A", String.Format(strTimes, "2024/03/05")),
+            Rel("MMSExecuteMachine", "EXE_In", "MCH_1", "PL_A"), Rel("MMSExecuteMachine", "EXE_Late", "MCH_1", "PL_A"), Rel("MMSExecuteMachine", "EXE_Other", "MCH_2", "PL_A"),
+            Rel("MMSExecuteProgram", "EXE_In", "PRG_1", "PL_A"), Rel("MMSExecuteProgram", "EXE_Late", "PRG_1", "PL_A"), Rel("MMSExecuteProgram", "EXE_Other", "PRG_1", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSGetMachineActivities", "<UserName>*</UserName><MachineUID>MCH_1</MachineUID>" &
+            "<StartDate>2024/03/01-00:00:00:000</StartDate><EndDate>2024/03/31-00:00:00:000</EndDate>", "PL_A")
+
+        Dim objActivities As XmlNode = Reply(strData, strRequest).SelectSingleNode("MMSActivities[@Machine='MCH_1']")
+
+        Assert.Equal({"2024/03/05-10:00:00:000", "2024/03/05-11:00:00:000"}, objActivities.SelectNodes("MMSActivity/@DATE").Cast(Of XmlNode)().Select(Function(n) n.Value).ToArray())
+    End Sub
+
 End Class
