@@ -320,4 +320,38 @@ Public Class Api002PartOneTests
         Assert.Equal({"2024/03/05-10:00:00:000", "2024/03/05-11:00:00:000"}, objActivities.SelectNodes("MMSActivity/@DATE").Cast(Of XmlNode)().Select(Function(n) n.Value).ToArray())
     End Sub
 
+    ''' <summary>PL_A holds MCH_U1 (used on the 5th, 6th and 10th of March 2024) and MCH_U2 (on the 5th); PL_B holds MCH_U3.</summary>
+    Private Function WriteUtilizations() As String
+        Return WriteData(Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"),
+            Obj("MMSMachine", "MCH_U1", "PL_A"), Obj("MMSMachine", "MCH_U2", "PL_A"), Obj("MMSMachine", "MCH_U3", "PL_B"),
+            Rel("MMSFactoryMachines", "PL_A", "MCH_U1", "PL_A"), Rel("MMSFactoryMachines", "PL_A", "MCH_U2", "PL_A"), Rel("MMSFactoryMachines", "PL_B", "MCH_U3", "PL_B"),
+            Obj("MMSUtilization", "UT_1", "PL_A", "<IMMSUtilization MMSUtilizationDateID=""20240305""/>"),
+            Obj("MMSUtilization", "UT_2", "PL_A", "<IMMSUtilization MMSUtilizationDateID=""20240306""/>"),
+            Obj("MMSUtilization", "UT_3", "PL_A", "<IMMSUtilization MMSUtilizationDateID=""20240310""/>"),
+            Obj("MMSUtilization", "UT_4", "PL_A", "<IMMSUtilization MMSUtilizationDateID=""20240305""/>"),
+            Rel("MMSMachineUtilization", "MCH_U1", "UT_1", "PL_A"), Rel("MMSMachineUtilization", "MCH_U1", "UT_2", "PL_A"),
+            Rel("MMSMachineUtilization", "MCH_U1", "UT_3", "PL_A"), Rel("MMSMachineUtilization", "MCH_U2", "UT_4", "PL_A"))
+    End Function
+
+    <Fact>
+    Public Sub MachinesUtilizationHangsTheMachinesDaysOfTheReportUnderIt()
+        Dim strRequest As String = WriteRequest("MMSGetMachinesUtilization", "<MachineUID>MCH_U1</MachineUID><StartDate>20240305</StartDate><ReportDays>3</ReportDays>")
+
+        Assert.Equal("(MCH_U1(UT_1,UT_2))", Tree(Reply(WriteUtilizations(), strRequest)))
+    End Sub
+
+    <Fact>
+    Public Sub MachinesUtilizationForFactoriesHangsEachMachinesDaysUnderItsFactory()
+        Dim strRequest As String = WriteRequest("MMSGetMachinesUtilizationForFactories", "<StartDate>20240305</StartDate><ReportDays>3</ReportDays>")
+
+        Assert.Equal("(PL_A(MCH_U1(UT_1,UT_2),MCH_U2(UT_4)),PL_B(MCH_U3))", Tree(Reply(WriteUtilizations(), strRequest)))
+    End Sub
+
+    <Fact>
+    Public Sub MachinesUtilizationOldTakesOnlyTheStartDayForOneReportDay()
+        Dim strRequest As String = WriteRequest("MMSGetMachinesUtilizationOld", "<MachineUID>MCH_U1</MachineUID><StartDate>20240305</StartDate><ReportDays>1</ReportDays>")
+
+        Assert.Equal("(MCH_U1(UT_1))", Tree(Reply(WriteUtilizations(), strRequest)))
+    End Sub
+
 End Class
