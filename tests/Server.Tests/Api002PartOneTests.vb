@@ -354,4 +354,46 @@ Public Class Api002PartOneTests
         Assert.Equal("(MCH_U1(UT_1))", Tree(Reply(WriteUtilizations(), strRequest)))
     End Sub
 
+    <Fact>
+    Public Sub MachinesUsingReportDataNestsEachMachinesLoginsOfTheDatesUnderIt()
+        Dim strTimes As String = "<IMMSLoginKindRecord MMSLoginKindRecordStartTime=""{0}-10:00:00:000"" MMSLoginKindRecordEndTime=""{0}-11:00:00:000""/>"
+        Dim strData As String = WriteData(Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSMachine", "MCH_2", "PL_A"), Obj("MMSMachine", "MCH_3", "PL_A"),
+            Obj("MMSLoginKindRecord", "LOG_1", "PL_A", String.Format(strTimes, "2024/03/05")), Obj("MMSLoginKindRecord", "LOG_2", "PL_A", String.Format(strTimes, "2024/03/06")),
+            Obj("MMSLoginKindRecord", "LOG_3", "PL_A", String.Format(strTimes, "2024/03/06")), Obj("MMSLoginKindRecord", "LOG_Late", "PL_A", String.Format(strTimes, "2024/05/06")),
+            Rel("MMSLoginRecordMachine", "LOG_1", "MCH_1", "PL_A"), Rel("MMSLoginRecordMachine", "LOG_2", "MCH_2", "PL_A"),
+            Rel("MMSLoginRecordMachine", "LOG_3", "MCH_3", "PL_A"), Rel("MMSLoginRecordMachine", "LOG_Late", "MCH_1", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSGetMachinesUsingReportData", "<MachineUID>MCH_1</MachineUID><MachineUID>MCH_2</MachineUID><MMSModel>MMSLoginKindRecord</MMSModel>" &
+            "<StartDate>2024/03/01-00:00:00:000</StartDate><EndDate>2024/03/31-00:00:00:000</EndDate>", "PL_A")
+
+        Assert.Equal("(MCH_1(LOG_1),MCH_2(LOG_2))", Tree(Reply(strData, strRequest)))
+    End Sub
+
+    <Fact>
+    Public Sub ManagePageDataExpandsTheFactoryAndTheCategories()
+        Dim strData As String = WriteData(Obj("MMSMachine", "MCH_1", "PL_A"), Prg("PRG_1", "PL_A"), Prg("PRG_2", "PL_A"), Obj("MMSCategory", "CAT_1", "PL_A"),
+            Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"), Rel("MMSMachinePrograms", "MCH_1", "PRG_1", "PL_A"),
+            Rel("MMSFactoryPrograms", "PL_A", "PRG_2", "PL_A"), Rel("MMSCategoryPrograms", "CAT_1", "PRG_2", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSGetManagePageData", "<FactoryUID>PL_A</FactoryUID><IncludeCategoryData>true</IncludeCategoryData>", "PL_A")
+
+        Assert.Equal("(PL_A(MCH_1(PRG_1),PRG_2));(CAT_1(PRG_2))", Tree(Reply(strData, strRequest)))
+    End Sub
+
+    <Fact>
+    Public Sub ObjectsByKeywordsAreTheObjectsOfTheClassNamedWithEveryKeyword()
+        Dim strData As String = WriteData(Obj("MMSMachine", "LAB_3", "PL_A"), Obj("MMSMachine", "LAB_4", "PL_A"), Obj("MMSMachine", "SHOP_3", "PL_A"),
+            Obj("MMSSubFactory", "LAB_33", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSGetObjectsByKeywords", "<ClassDefUID>MMSMachine</ClassDefUID><Keyword>LAB</Keyword><Keyword>3</Keyword>", "PL_A")
+
+        Assert.Equal({"LAB_3"}, UIDs(Reply(strData, strRequest)))
+    End Sub
+
+    <Fact>
+    Public Sub ProgramDataHangsEachRoutinesFilesUnderIt()
+        Dim strData As String = WriteData(Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"), Prg("PRG_1", "PL_A", "<ISPFFileComposition/>"), Prg("PRG_2", "PL_B"),
+            Obj("MMSFile", "FIL_1", "PL_A"), Rel("SPFFileComposition", "FIL_1", "PRG_1", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSGetProgramData", "")
+
+        Assert.Equal("(PRG_1(FIL_1),PRG_2)", Tree(Reply(strData, strRequest)))
+    End Sub
+
 End Class
