@@ -396,4 +396,79 @@ Public Class Api002PartOneTests
         Assert.Equal("(PRG_1(FIL_1),PRG_2)", Tree(Reply(strData, strRequest)))
     End Sub
 
+    <Fact>
+    Public Sub ReportDataBySerialNumberAreTheReportsOfExactlyThatSerialSorted()
+        Dim strReport As String = "<IMMSReport MMSReportReportFile=""anna--MCH_1--PRG_1--0--5--1--{0}--D--1--40.csv""/>"
+        Dim strData As String = WriteData(
+            Obj("MMSReport", "REP_Later", "PL_A", String.Format(strReport, "S9"), "CreationDate=""2024/03/06-10:00:00:000"""),
+            Obj("MMSReport", "REP_First", "PL_A", String.Format(strReport, "s9"), "CreationDate=""2024/03/05-10:00:00:000"""),
+            Obj("MMSReport", "REP_Longer", "PL_A", String.Format(strReport, "S99"), "CreationDate=""2024/03/05-10:00:00:000"""),
+            Obj("MMSReport", "REP_April", "PL_A", String.Format(strReport, "S9"), "CreationDate=""2024/04/05-10:00:00:000"""))
+        Dim strRequest As String = WriteRequest("MMSGetReportDataBySerialNumber", "<StartDate>2024/03/01-00:00:00:000</StartDate><EndDate>2024/03/31-00:00:00:000</EndDate>" &
+            "<SerialNumber>S9</SerialNumber><SortOrder>ASC</SortOrder>")
+
+        Assert.Equal({"REP_First", "REP_Later"}, Reply(strData, strRequest).SelectNodes("Container/*/IObject/@UID").Cast(Of XmlNode)().Select(Function(n) n.Value).ToArray())
+    End Sub
+
+    ''' <summary>The role assignment RA_x of the user to the role in the configuration item.</summary>
+    Private Shared Function Assignment(ByVal pstrUID As String, ByVal pstrUserUID As String, ByVal pstrRoleUID As String, ByVal pstrConfigUID As String) As String
+        Return Obj("SPFRoleAssignment", pstrUID, "") & Rel("SPFRoleAssignmentUser", pstrUID, pstrUserUID, "") &
+            Rel("SPFRoleAssignmentRole", pstrUID, pstrRoleUID, "") & Rel("SPFRoleAssignmentConfigItem", pstrUID, pstrConfigUID, "")
+    End Function
+
+    ''' <summary>anna holds ROLE_MMS and ROLE_Plain (no MMS role) in PL_A; ben holds ROLE_MMS and ROLE_Other in PL_B and ROLE_Plain in PL_A.</summary>
+    Private Function WriteRoles() As String
+        Return WriteData(Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"), Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben""/><IMMSOrg MMSOrgID=""ORG1""/>"),
+            Obj("SPFRole", "ROLE_MMS", "", "<IMMSRole/>"), Obj("SPFRole", "ROLE_Other", "", "<IMMSRole/>"), Obj("SPFRole", "ROLE_Plain", ""),
+            Assignment("RA_1", "USR_anna", "ROLE_MMS", "PL_A"), Assignment("RA_2", "USR_anna", "ROLE_Plain", "PL_A"),
+            Assignment("RA_3", "USR_ben", "ROLE_MMS", "PL_B"), Assignment("RA_4", "USR_ben", "ROLE_Other", "PL_B"), Assignment("RA_5", "USR_ben", "ROLE_Plain", "PL_A"))
+    End Function
+
+    <Fact>
+    Public Sub RolesForUserInFactoriesTimesTheRolesOfEachFactory()
+        Dim strRequest As String = WriteRequest("MMSGetRolesForUserInFactories", "<UserUID>USR_ben</UserUID><Objects><SPFPlant><IObject UID=""PL_A""/></SPFPlant><SPFPlant><IObject UID=""PL_B""/></SPFPlant></Objects>")
+        Dim lngTraced As Long = If(File.Exists(SPF.Diagnostics.Tracing.TraceFile), New FileInfo(SPF.Diagnostics.Tracing.TraceFile).Length, 0)
+
+        Assert.Equal("<Reply />", Reply(WriteRoles(), strRequest).OuterXml)
+
+        Using objTrace As New FileStream(SPF.Diagnostics.Tracing.TraceFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+            objTrace.Seek(lngTraced, SeekOrigin.Begin)
+            Assert.Contains("Time to run MMSGetRolesForUserInFactories: ", New StreamReader(objTrace).ReadToEnd())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RolesForUserInFactoryAreTheUsersRolesInThatFactory()
+        Dim strRequest As String = WriteRequest("MMSGetRolesForUserInFactory", "<UserUID>USR_ben</UserUID><ConfigUID>PL_B</ConfigUID>")
+
+        Assert.Equal({"ROLE_MMS", "ROLE_Other"}, UIDs(Reply(WriteRoles(), strRequest)))
+    End Sub
+
+    <Fact>
+    Public Sub UserRolesAreTheUsersMMSRoles()
+        Dim strRequest As String = WriteRequest("MMSGetUserRoles", "<UserUID>USR_anna</UserUID>")
+
+        Assert.Equal({"ROLE_MMS"}, UIDs(Reply(WriteRoles(), strRequest)))
+    End Sub
+
+    <Fact>
+    Public Sub UsersForRoleInConfigAreTheUsersHoldingTheRoleInTheFactory()
+        Dim strRequest As String = WriteRequest("MMSGetUsersForRoleInConfig", "<FactoryUID>PL_B</FactoryUID><Object><SPFRole><IObject UID=""ROLE_MMS""/></SPFRole></Object>")
+
+        Assert.Equal({"USR_ben"}, UIDs(Reply(WriteRoles(), strRequest)))
+    End Sub
+
+    <Fact>
+    Public Sub UsersReportDataNestsEachUsersLoginsOfTheDatesUnderIt()
+        Dim strTimes As String = "<IMMSLoginKindRecord MMSLoginKindRecordStartTime=""{0}-10:00:00:000"" MMSLoginKindRecordEndTime=""{0}-11:00:00:000""/>"
+        Dim strData As String = WriteData(Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben""/><IMMSOrg MMSOrgID=""ORG1""/>"),
+            Obj("MMSLoginKindRecord", "LOG_1", "PL_A", String.Format(strTimes, "2024/03/05")), Obj("MMSLoginKindRecord", "LOG_2", "PL_A", String.Format(strTimes, "2024/03/06")),
+            Obj("MMSLoginKindRecord", "LOG_Late", "PL_A", String.Format(strTimes, "2024/05/06")),
+            Rel("MMSLoginRecordUser", "LOG_1", "USR_anna", "PL_A"), Rel("MMSLoginRecordUser", "LOG_2", "USR_ben", "PL_A"), Rel("MMSLoginRecordUser", "LOG_Late", "USR_anna", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSGetUsersReportData", "<UserUID>USR_anna</UserUID><UserUID>USR_ben</UserUID>" &
+            "<StartDate>2024/03/01-00:00:00:000</StartDate><EndDate>2024/03/31-00:00:00:000</EndDate>", "PL_A")
+
+        Assert.Equal("(USR_anna(LOG_1),USR_ben(LOG_2))", Tree(Reply(strData, strRequest)))
+    End Sub
+
 End Class
