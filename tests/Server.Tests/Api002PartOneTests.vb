@@ -410,10 +410,10 @@ Public Class Api002PartOneTests
         Assert.Equal({"REP_First", "REP_Later"}, Reply(strData, strRequest).SelectNodes("Container/*/IObject/@UID").Cast(Of XmlNode)().Select(Function(n) n.Value).ToArray())
     End Sub
 
-    ''' <summary>The role assignment RA_x of the user to the role in the configuration item.</summary>
+    ''' <summary>The role assignment of the user to the role in the configuration item (all in the schema tables, as the server keeps them).</summary>
     Private Shared Function Assignment(ByVal pstrUID As String, ByVal pstrUserUID As String, ByVal pstrRoleUID As String, ByVal pstrConfigUID As String) As String
         Return Obj("SPFRoleAssignment", pstrUID, "") & Rel("SPFRoleAssignmentUser", pstrUID, pstrUserUID, "") &
-            Rel("SPFRoleAssignmentRole", pstrUID, pstrRoleUID, "") & Rel("SPFRoleAssignmentConfigItem", pstrUID, pstrConfigUID, "")
+            Rel("SPFRoleAssignmentRole", pstrUID, pstrRoleUID, "") & Rel("SPFRoleAssignmentConfigItem", pstrUID, pstrConfigUID, "", "DomainUID=""ADMIN""")
     End Function
 
     ''' <summary>anna holds ROLE_MMS and ROLE_Plain (no MMS role) in PL_A; ben holds ROLE_MMS and ROLE_Other in PL_B and ROLE_Plain in PL_A.</summary>
@@ -469,6 +469,31 @@ Public Class Api002PartOneTests
             "<StartDate>2024/03/01-00:00:00:000</StartDate><EndDate>2024/03/31-00:00:00:000</EndDate>", "PL_A")
 
         Assert.Equal("(USR_anna(LOG_1),USR_ben(LOG_2))", Tree(Reply(strData, strRequest)))
+    End Sub
+
+    ''' <summary>anna holds ROLE_MMS at the top, whose access group reaches M_Client and M_Other; the MMS client lists M_Client and M_Unreached.</summary>
+    Private Function WriteClientMethods() As String
+        Dim strMethod As String = "<ISPFMethod SPFArgument1=""Machine"" SPFArgument3=""View""/>"
+        Return WriteData(Obj("SPFRole", "ROLE_MMS", "", "<IMMSRole/>"), Assignment("RA_1", "USR_anna", "ROLE_MMS", "CF_ConfigurationTop"),
+            Obj("SPFAccessGroup", "AG_1", ""), Obj("SPFClientAPI", "C_MMSClientAPI", ""),
+            Obj("SPFMethod", "M_Client", "", strMethod), Obj("SPFMethod", "M_Other", "", strMethod), Obj("SPFMethod", "M_Unreached", "", strMethod),
+            Rel("SPFRoleAccessGroup", "ROLE_MMS", "AG_1", ""), Rel("SPFAccessGroupMethod", "AG_1", "M_Client", ""), Rel("SPFAccessGroupMethod", "AG_1", "M_Other", ""),
+            Rel("SPFClientAPIMethods", "C_MMSClientAPI", "M_Client", ""), Rel("SPFClientAPIMethods", "C_MMSClientAPI", "M_Unreached", ""))
+    End Function
+
+    <Fact>
+    Public Sub ClientMethodsAreTheClientsMethodsTheUsersRolesReach()
+        Dim strRequest As String = WriteRequest("MMSGetClientMethods", "")
+
+        Assert.Equal({"M_Client"}, UIDs(Reply(WriteClientMethods(), strRequest)))
+    End Sub
+
+    <Fact>
+    Public Sub ClientMethodsOfAThickClientNeedItsLicence()
+        MMSSessionManager.CreateAndAddUserLoginSession("anna", "CMM-PC1", "MMSThickClient", mstrSessionID)
+        Dim strRequest As String = WriteRequest("MMSGetClientMethods", "")
+
+        Assert.Empty(UIDs(Reply(WriteClientMethods(), strRequest)))
     End Sub
 
 End Class

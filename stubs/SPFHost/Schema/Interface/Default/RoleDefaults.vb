@@ -1,5 +1,5 @@
-' Stand-in for the engineering-data server: the server's layers of users and roles (ISPFUser,
-' ISPFRole). A role is held in a configuration through a role assignment (SPFRoleAssignment) that
+' Stand-in for the engineering-data server: the server's layers of users, roles and the methods
+' roles reach (ISPFUser, ISPFRole, ISPFMethod). A role is held in a configuration through a role assignment (SPFRoleAssignment) that
 ' names the user (SPFRoleAssignmentUser), the role (SPFRoleAssignmentRole) and the configuration item
 ' (SPFRoleAssignmentConfigItem); an assignment made for the item or one of the items above it counts,
 ' by the same rule as the request's own roles (SPFRequestContext.ValidRoles).
@@ -45,6 +45,34 @@ Namespace SPF.Server.Schema.Interface.Default
             Next
             Return lcolUsers
         End Function
+    End Class
+
+    ''' <summary>The ISPFMethod layer of a client method: what it acts on (SPFArgument1) and how (SPFArgument3).</summary>
+    Public Class ISPFMethodDefault
+        Inherits InterfaceBase
+        Implements ISPFMethod
+
+        Public Sub New(ByVal pblnInstantiateRequiredItems As Boolean)
+            MyBase.New("ISPFMethod", pblnInstantiateRequiredItems)
+        End Sub
+
+        Private Function GetText(ByVal pstrPropertyDefUID As String) As String
+            Dim lobjProperty As IProperty = Properties.Item(pstrPropertyDefUID, False)
+            If lobjProperty Is Nothing OrElse lobjProperty.Value Is Nothing Then Return Nothing
+            Return lobjProperty.Value.ToString()
+        End Function
+
+        Public ReadOnly Property SPFArgument1 As String Implements ISPFMethod.SPFArgument1
+            Get
+                Return GetText("SPFArgument1")
+            End Get
+        End Property
+
+        Public ReadOnly Property SPFArgument3 As String Implements ISPFMethod.SPFArgument3
+            Get
+                Return GetText("SPFArgument3")
+            End Get
+        End Property
     End Class
 
     Friend Module RoleAssignments
