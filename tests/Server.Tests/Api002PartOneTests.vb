@@ -496,4 +496,14 @@ Public Class Api002PartOneTests
         Assert.Empty(UIDs(Reply(WriteClientMethods(), strRequest)))
     End Sub
 
+    <Fact>
+    Public Sub MachineStatusDataForFactoriesIsEmptyForAUserRestrictedToNoFactory()
+        Dim strData As String = WriteFactoryTrees(Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben""/><IMMSOrg MMSOrgID=""ORG1""/><IMMSUser MMSUserFactoryRestriction=""True""/>"))
+        Dim strRequest As String = WriteRequest("MMSGetMachineStatusDataForFactories", "")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart("-user", "ben", "-data", strData, strRequest), strRequest)
+
+        Assert.Empty(objReply.SelectNodes("Container/*[IObject]").Cast(Of XmlNode)())
+    End Sub
+
 End Class

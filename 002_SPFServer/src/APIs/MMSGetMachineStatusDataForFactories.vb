@@ -35,8 +35,8 @@ Public Class MMSGetMachineStatusDataForFactories
             Dim objMMSDBQueryUtilities As New MMSDBQueryUtilities()
 
             Dim objMachineDic As SPF.Server.Schema.Collections.IObjectDictionary = objMMSDBQueryUtilities.GetAllMachinesInFactories(objStr)
-            Dim objDicRel As SPF.Server.Schema.Collections.IObjectDictionary = objMachineDic.GetEnd2Relationships().GetRels("MMSLinkedInMachine").GetEnd1s()
             If objMachineDic IsNot Nothing AndAlso objMachineDic.Count > 0 Then
+                Dim objDicRel As SPF.Server.Schema.Collections.IObjectDictionary = objMachineDic.GetEnd2Relationships().GetRels("MMSLinkedInMachine").GetEnd1s()
                 For Each objStructuredObject As StructuredObject In mcolMachineStatusResult
                     Dim objObjEnum2 As SPF.Server.Schema.Collections.IObjectEnumerator = objMachineDic.GetEnumerator()
                     While objObjEnum2.MoveNext()
