@@ -506,4 +506,43 @@ Public Class Api002PartOneTests
         Assert.Empty(objReply.SelectNodes("Container/*[IObject]").Cast(Of XmlNode)())
     End Sub
 
+    <Fact>
+    Public Sub RegeneratingMachineUtilizationRebuildsTheDayFromItsLogins()
+        Dim strData As String = WriteData(Obj("MMSMachine", "MCH_R", "PL_A"), Rel("MMSFactoryMachines", "PL_A", "MCH_R", "PL_A"),
+            Obj("MMSLoginKindRecord", "LOG_1", "PL_A", "<IMMSLoginKindRecord MMSLoginKindRecordStartTime=""2024/03/05-10:00:00:000"" MMSLoginKindRecordEndTime=""2024/03/05-12:00:00:000""/>"),
+            Rel("MMSLoginRecordMachine", "LOG_1", "MCH_R", "PL_A"),
+            Obj("MMSUtilization", "UT_Old", "PL_A", "<IMMSUtilization MMSUtilizationDateID=""20240305"" TotalLoginTime=""60""/>"), Rel("MMSMachineUtilization", "MCH_R", "UT_Old", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSDatabaseUpdate", "<ExecuteFunction>RegenerateMachineUtilization</ExecuteFunction><FactoryUID>PL_A</FactoryUID>", "PL_A")
+        Dim strCheck As String = WriteRequest("MMSGetMachinesUtilization", "<MachineUID>MCH_R</MachineUID><StartDate>20240305</StartDate><ReportDays>1</ReportDays>")
+
+        Dim objDays As XmlNodeList = ReplyOf(RunStart("-data", strData, strRequest, strCheck), strCheck).SelectNodes("Container/MMSUtilization")
+
+        Assert.Equal(1, objDays.Count)
+        Assert.NotEqual("UT_Old", objDays(0).SelectSingleNode("IObject/@UID").Value)
+        Assert.Equal("7200", objDays(0).SelectSingleNode("IMMSUtilization/@TotalLoginTime").Value)
+    End Sub
+
+    ''' <summary>The session's state may be marked expired (and not yet cleaned up): it still holds the machine.</summary>
+    <Theory>
+    <InlineData("")>
+    <InlineData("EXPIRED")>
+    Public Sub AssetManagementStartLoginIsRefusedWhileAnotherSessionHoldsTheMachine(ByVal pstrMark As String)
+        Dim strOtherSession As String = Guid.NewGuid().ToString("N")
+        SPF.Server.Context.SPFApplicationContext.Instance.SessionStateService.AddSessionState(strOtherSession, pstrMark &
+            "<Session><SPFLoginUser><ISPFLoginUser SPFLoginName=""ben""/></SPFLoginUser><ClientHostName>CMM-PC7</ClientHostName><CalledFrom>MMSThickClient</CalledFrom></Session>")
+        Dim strData As String = WriteData(Obj("MMSMachine", "MCH_L", "PL_A"), Rel("MMSFactoryMachines", "PL_A", "MCH_L", "PL_A"),
+            Obj("MMSLinkedIn", "LI_1", "PL_A", "<IMMSLinkedIn MMSLinkedInSessionID=""" & strOtherSession & """/>"), Rel("MMSLinkedInMachine", "LI_1", "MCH_L", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSAssetManagement", "<FactoryUID>PL_A</FactoryUID><StatusType>StartLogin</StatusType>" &
+            "<MachineUID>MCH_L</MachineUID><UID>LOG_2</UID><UserUID>USR_anna</UserUID>")
+        Dim strCheck As String = WriteRequest("MMSGetRels", "<DefUID>MMSLoginRecordMachine</DefUID>")
+
+        Dim strOutput As String = RunStart("-data", strData, strRequest, strCheck)
+
+        Dim objStatus As XmlNode = ReplyOf(strOutput, strRequest).SelectSingleNode("LoginStatus")
+        Assert.Equal("Failed", objStatus.FirstChild.Value)
+        Assert.Equal({"There is an existing active login session", "MMSThickClient", "ben", "CMM-PC7"}, objStatus.SelectNodes("*").Cast(Of XmlNode)().Select(Function(n) n.InnerText).ToArray())
+        Assert.Equal({"LI_1"}, UIDs(ReplyOf(strOutput, strRequest)))
+        Assert.Empty(Rels(ReplyOf(strOutput, strCheck)))
+    End Sub
+
 End Class

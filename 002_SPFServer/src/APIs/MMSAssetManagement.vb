@@ -153,7 +153,7 @@ Namespace APIs
                     objStatus.InnerText = "Successful"
                 Else
                     Dim objXMLDoc As New XmlDocument
-                    objXMLDoc.LoadXml(mstrSessionStateValue)
+                    objXMLDoc.LoadXml(If(mstrSessionStateValue.StartsWith("EXPIRED"), mstrSessionStateValue.Substring(7), mstrSessionStateValue))
                     objStatus.InnerText = "Failed"
                     Dim objMessage As XmlNode = objStatus.AppendChild(SPFRequestContext.Instance.Response.CreateElement("Message"))
                     objMessage.InnerText = "There is an existing active login session"
