@@ -472,13 +472,13 @@ Public Class Api002PartOneTests
     End Sub
 
     ''' <summary>anna holds ROLE_MMS at the top, whose access group reaches M_Client and M_Other; the MMS client lists M_Client and M_Unreached.</summary>
-    Private Function WriteClientMethods() As String
+    Private Function WriteClientMethods(ByVal ParamArray parrItems As String()) As String
         Dim strMethod As String = "<ISPFMethod SPFArgument1=""Machine"" SPFArgument3=""View""/>"
-        Return WriteData(Obj("SPFRole", "ROLE_MMS", "", "<IMMSRole/>"), Assignment("RA_1", "USR_anna", "ROLE_MMS", "CF_ConfigurationTop"),
+        Return WriteData(parrItems.Concat({Obj("SPFRole", "ROLE_MMS", "", "<IMMSRole/>"), Assignment("RA_1", "USR_anna", "ROLE_MMS", "CF_ConfigurationTop"),
             Obj("SPFAccessGroup", "AG_1", ""), Obj("SPFClientAPI", "C_MMSClientAPI", ""),
             Obj("SPFMethod", "M_Client", "", strMethod), Obj("SPFMethod", "M_Other", "", strMethod), Obj("SPFMethod", "M_Unreached", "", strMethod),
             Rel("SPFRoleAccessGroup", "ROLE_MMS", "AG_1", ""), Rel("SPFAccessGroupMethod", "AG_1", "M_Client", ""), Rel("SPFAccessGroupMethod", "AG_1", "M_Other", ""),
-            Rel("SPFClientAPIMethods", "C_MMSClientAPI", "M_Client", ""), Rel("SPFClientAPIMethods", "C_MMSClientAPI", "M_Unreached", ""))
+            Rel("SPFClientAPIMethods", "C_MMSClientAPI", "M_Client", ""), Rel("SPFClientAPIMethods", "C_MMSClientAPI", "M_Unreached", "")}).ToArray())
     End Function
 
     <Fact>
@@ -543,6 +543,16 @@ Public Class Api002PartOneTests
         Assert.Equal({"There is an existing active login session", "MMSThickClient", "ben", "CMM-PC7"}, objStatus.SelectNodes("*").Cast(Of XmlNode)().Select(Function(n) n.InnerText).ToArray())
         Assert.Equal({"LI_1"}, UIDs(ReplyOf(strOutput, strRequest)))
         Assert.Empty(Rels(ReplyOf(strOutput, strCheck)))
+    End Sub
+
+    <Fact>
+    Public Sub ClientMethodsOfTheWebCreateNoFactoryPastTheLicensedCount()
+        MMSSessionManager.CreateAndAddUserLoginSession("anna", "WEB-PC1", "MMSWeb", mstrSessionID)
+        Dim strRequest As String = WriteRequest("MMSGetClientMethods", "")
+        Dim strData As String = WriteClientMethods(Obj("SPFMethod", "M_CreateFactory", "", "<ISPFMethod SPFArgument1=""Factory"" SPFArgument3=""Create""/>"),
+            Rel("SPFAccessGroupMethod", "AG_1", "M_CreateFactory", ""), Rel("SPFClientAPIMethods", "C_MMSClientAPI", "M_CreateFactory", ""))
+
+        Assert.Equal({"M_Client"}, UIDs(Reply(strData, strRequest)))
     End Sub
 
 End Class

@@ -142,6 +142,7 @@ Namespace APIs
                             'since factory count should not be greater than licensed count.
                             Tracing.Info(TracingTypes.MMS, "Factory count has reached the licensed count.")
                         End If
+                        Continue For
                     End If
 
                     ' A method is kept only when the checkout hands back exactly the type that was
