@@ -555,4 +555,20 @@ Public Class Api002PartOneTests
         Assert.Equal({"M_Client"}, UIDs(Reply(strData, strRequest)))
     End Sub
 
+    <Fact>
+    Public Sub DeleteFactoryWithDataKeepsWhatAnotherFactoryShares()
+        Dim strData As String = WriteData(Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"),
+            Prg("PRG_Own", "PL_A", "<ISPFFileComposition/>"), Obj("MMSFile", "FIL_Own", "PL_A"), Rel("SPFFileComposition", "FIL_Own", "PRG_Own", "PL_A"),
+            Prg("PRG_Shared", "PL_A"), Rel("MMSFactoryPrograms", "PL_A", "PRG_Own", "PL_A"), Rel("MMSFactoryPrograms", "PL_A", "PRG_Shared", "PL_A"),
+            Rel("MMSFactoryPrograms", "PL_B", "PRG_Shared", "PL_B"),
+            Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben""/><IMMSOrg MMSOrgID=""ORG1""/>"),
+            Obj("SPFLoginUser", "USR_cleo", "", "<ISPFLoginUser SPFLoginName=""cleo""/><IMMSOrg MMSOrgID=""ORG1""/>"),
+            Rel("MMSUserFactory", "USR_ben", "PL_A", ""), Rel("MMSUserFactory", "USR_cleo", "PL_A", ""), Rel("MMSUserFactory", "USR_cleo", "PL_B", ""))
+        Dim strRequest As String = WriteRequest("MMSDeleteFactoryWithData", "<FactoryUID>PL_A</FactoryUID><DeleteTransition>Delete</DeleteTransition>", "PL_A")
+
+        RunStart("-data", strData, strRequest)
+
+        Assert.Equal({"PRG_Shared", "USR_cleo"}, Live("PL_A", "PRG_Own", "FIL_Own", "PRG_Shared", "USR_ben", "USR_cleo"))
+    End Sub
+
 End Class
