@@ -571,4 +571,17 @@ Public Class Api002PartOneTests
         Assert.Equal({"PRG_Shared", "USR_cleo"}, Live("PL_A", "PRG_Own", "FIL_Own", "PRG_Shared", "USR_ben", "USR_cleo"))
     End Sub
 
+    <Fact>
+    Public Sub NotificationsAreWhatHappenedInTheRequestsFactory()
+        Dim strData As String = WriteData(Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"),
+            Obj("MMSMachine", "MCH_1", "PL_A", "", "CreationDate=""2024/03/05-10:00:00:000"""),
+            Obj("MMSMachine", "MCH_4", "PL_B", "", "CreationDate=""2024/03/05-10:00:00:000"""))
+        Dim strRequest As String = WriteRequest("MMSGetActivities", "<UserName>*</UserName><StartDate>2024/03/01-00:00:00:000</StartDate><EndDate>2024/03/31-00:00:00:000</EndDate>" &
+            "<ActivityKeyWords>Notification</ActivityKeyWords>", "PL_A")
+
+        Dim objActivities As XmlNode = Reply(strData, strRequest).SelectSingleNode("MMSActivities")
+
+        Assert.Equal({"Create Machine: 'MCH_1'"}, objActivities.SelectNodes("MMSActivity/@OPERATION").Cast(Of XmlNode)().Select(Function(n) n.Value).ToArray())
+    End Sub
+
 End Class
