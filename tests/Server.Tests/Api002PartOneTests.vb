@@ -584,4 +584,29 @@ Public Class Api002PartOneTests
         Assert.Equal({"Create Machine: 'MCH_1'"}, objActivities.SelectNodes("MMSActivity/@OPERATION").Cast(Of XmlNode)().Select(Function(n) n.Value).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub AssetDataLoaderFindsTheMachineByNameInTheNamedFactory()
+        Dim strData As String = WriteData(Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"),
+            "<MMSMachine><IObject UID=""MCH_A"" Name=""CMM1"" Config=""PL_A""/></MMSMachine>", "<MMSMachine><IObject UID=""MCH_B"" Name=""CMM1"" Config=""PL_B""/></MMSMachine>",
+            Rel("MMSFactoryMachines", "PL_A", "MCH_A", "PL_A"), Rel("MMSFactoryMachines", "PL_B", "MCH_B", "PL_B"))
+        Dim strRequest As String = WriteRequest("MMSAssetDataLoader", "<FactoryName>PL_B</FactoryName><MachineName>CMM1</MachineName>" &
+            "<MachineStatusRecord StatusType=""LOGIN""><GUID Value=""LOG_9""/><StartRecord Time=""2024/03/05-08:00:00:000""/><User Name=""anna""/></MachineStatusRecord>")
+        Dim strCheck As String = WriteRequest("MMSGetRels", "<DefUID>MMSLoginRecordMachine</DefUID>")
+
+        Assert.Equal({"LOG_9>MCH_B"}, Rels(ReplyOf(RunStart("-data", strData, strRequest, strCheck), strCheck)))
+    End Sub
+
+    <Fact>
+    Public Sub AssetDataLoaderRefusesAnUnknownFactory()
+        Dim strData As String = WriteData()
+        Dim strRequest As String = WriteRequest("MMSAssetDataLoader", "<FactoryName>PL_X</FactoryName><MachineName>CMM1</MachineName>" &
+            "<MachineStatusRecord StatusType=""UserLogin""><GUID Value=""LOG_1""/><StartRecord Time=""2024/03/05-08:00:00:000""/><User Name=""anna""/></MachineStatusRecord>")
+        Dim strCheck As String = WriteRequest("MMSGetRels", "<DefUID>MMSLoginRecordUser</DefUID>")
+
+        Dim strOutput As String = RunFailing(1, "-data", strData, strRequest, strCheck)
+
+        Assert.Equal("Either factory name is not provided, or factory not found in database. Factory Name: PL_X", ReplyOf(strOutput, strRequest).InnerText)
+        Assert.Empty(Rels(ReplyOf(strOutput, strCheck)))
+    End Sub
+
 End Class
