@@ -609,4 +609,16 @@ Public Class Api002PartOneTests
         Assert.Empty(Rels(ReplyOf(strOutput, strCheck)))
     End Sub
 
+    <Fact>
+    Public Sub MachinesUtilizationForFactoriesKeepsSameNamedMachinesApart()
+        Dim strData As String = WriteData(Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"),
+            "<MMSMachine><IObject UID=""MCH_A"" Name=""CMM1"" Config=""PL_A""/></MMSMachine>", "<MMSMachine><IObject UID=""MCH_B"" Name=""CMM1"" Config=""PL_B""/></MMSMachine>",
+            Rel("MMSFactoryMachines", "PL_A", "MCH_A", "PL_A"), Rel("MMSFactoryMachines", "PL_B", "MCH_B", "PL_B"),
+            Obj("MMSUtilization", "UT_A", "PL_A", "<IMMSUtilization MMSUtilizationDateID=""20240305""/>"), Rel("MMSMachineUtilization", "MCH_A", "UT_A", "PL_A"),
+            Obj("MMSUtilization", "UT_B", "PL_B", "<IMMSUtilization MMSUtilizationDateID=""20240305""/>"), Rel("MMSMachineUtilization", "MCH_B", "UT_B", "PL_B"))
+        Dim strRequest As String = WriteRequest("MMSGetMachinesUtilizationForFactories", "<StartDate>20240305</StartDate><ReportDays>1</ReportDays>")
+
+        Assert.Equal("(PL_A(MCH_A(UT_A)),PL_B(MCH_B(UT_B)))", Tree(Reply(strData, strRequest)))
+    End Sub
+
 End Class

@@ -1896,7 +1896,7 @@ Public Class MMSCommonUtilities
             SPFRequestContext.Instance.QueryRequest.AddQueryProperty("IMMSUtilization", "MMSUtilizationDateID", ">=" & pstrStartDate)
             SPFRequestContext.Instance.QueryRequest.AddQueryProperty("IMMSUtilization", "MMSUtilizationDateID", "<=" & pstrEndDate, "", CriteriaJoinType.AND_)
         End If
-        SPFRequestContext.Instance.QueryRequest.AddQueryPropComparisons("MMSMachineUtilization", ExpandRelationDirection.Start2End1, "IObject~Name~=~" & pobjMachine.Name)
+        SPFRequestContext.Instance.QueryRequest.AddQueryPropComparisons("MMSMachineUtilization", ExpandRelationDirection.Start2End1, "IObject~UID~=~" & pobjMachine.UID)
         lcolUtilizationList = SPFRequestContext.Instance.QueryRequest.RunByAdvancedQuery()
         Return lcolUtilizationList
     End Function
