@@ -621,4 +621,13 @@ Public Class Api002PartOneTests
         Assert.Equal("(PL_A(MCH_A(UT_A)),PL_B(MCH_B(UT_B)))", Tree(Reply(strData, strRequest)))
     End Sub
 
+    <Fact>
+    Public Sub AUserRestrictedToFactoriesSeesOnlyTheirMachines()
+        Dim strData As String = WriteFactoryTrees(Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben""/><IMMSOrg MMSOrgID=""ORG1""/><IMMSUser MMSUserFactoryRestriction=""True""/>"),
+            Rel("MMSUserFactory", "USR_ben", "PL_B", ""))
+        Dim strRequest As String = WriteRequest("MMSGetAllMachinesInFactoryTrees", "")
+
+        Assert.Equal("(PL_B(MCH_4))", Tree(ReplyOf(RunStart("-user", "ben", "-data", strData, strRequest), strRequest)))
+    End Sub
+
 End Class
