@@ -630,4 +630,16 @@ Public Class Api002PartOneTests
         Assert.Equal("(PL_B(MCH_4))", Tree(ReplyOf(RunStart("-user", "ben", "-data", strData, strRequest), strRequest)))
     End Sub
 
+    <Fact>
+    Public Sub UsersReportDataOfAllFactoriesTakesLoginsOutsideTheRequestsFactory()
+        Dim strTimes As String = "<IMMSLoginKindRecord MMSLoginKindRecordStartTime=""{0}-10:00:00:000"" MMSLoginKindRecordEndTime=""{0}-11:00:00:000""/>"
+        Dim strData As String = WriteData(Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"),
+            Obj("MMSLoginKindRecord", "LOG_A", "PL_A", String.Format(strTimes, "2024/03/05")), Obj("MMSLoginKindRecord", "LOG_B", "PL_B", String.Format(strTimes, "2024/03/06")),
+            Rel("MMSLoginRecordUser", "LOG_A", "USR_anna", "PL_A"), Rel("MMSLoginRecordUser", "LOG_B", "USR_anna", "PL_B"))
+        Dim strRequest As String = WriteRequest("MMSGetUsersReportData", "<UserUID>USR_anna</UserUID><StartDate>2024/03/01-00:00:00:000</StartDate>" &
+            "<EndDate>2024/03/31-00:00:00:000</EndDate><CurrentFactoryOnly>false</CurrentFactoryOnly>", "PL_A")
+
+        Assert.Equal("(USR_anna(LOG_A,LOG_B))", Tree(Reply(strData, strRequest)))
+    End Sub
+
 End Class
