@@ -101,9 +101,9 @@ Public Class Api002PartOneTests
         Return parrUIDs.Where(Function(u) SPF.Server.Context.SPFRequestContext.Instance.QueryRequest.RunByUID(u).Count > 0).OrderBy(Function(u) u, StringComparer.Ordinal).ToArray()
     End Function
 
-    ''' <summary>The UIDs of the objects of the reply's container (class def given, else all), sorted.</summary>
-    Private Shared Function UIDs(ByVal pobjReply As XmlNode, Optional ByVal pstrClassDefUID As String = "*") As String()
-        Return pobjReply.SelectNodes(".//Container/" & pstrClassDefUID & "/IObject/@UID").Cast(Of XmlNode)().Select(Function(n) n.Value).OrderBy(Function(u) u, StringComparer.Ordinal).ToArray()
+    ''' <summary>The UIDs of the objects of the reply's container, sorted.</summary>
+    Private Shared Function UIDs(ByVal pobjReply As XmlNode) As String()
+        Return pobjReply.SelectNodes(".//Container/*/IObject/@UID").Cast(Of XmlNode)().Select(Function(n) n.Value).OrderBy(Function(u) u, StringComparer.Ordinal).ToArray()
     End Function
 
     ''' <summary>The relationships of the reply's container as "UID1>UID2", sorted.</summary>
@@ -131,7 +131,7 @@ Public Class Api002PartOneTests
     <Fact>
     Public Sub DisconnectUserDropsTheSessionAndItsUploadFolder()
         Dim strData As String = WriteData()
-        Dim objSession As MMSSession = MMSSessionManager.CreateAndAddUserLoginSession("anna", "CMM-PC1", "MMSThickClient", mstrSessionID)
+        MMSSessionManager.CreateAndAddUserLoginSession("anna", "CMM-PC1", "MMSThickClient", mstrSessionID)
         Dim strUploads As String = Path.Combine(If(Environment.GetEnvironmentVariable("TEMP"), Path.GetTempPath()), mstrSessionID)
         Directory.CreateDirectory(strUploads)
         Dim strRequest As String = WriteRequest("DisconnectUser", "<SessionInfo><HostName>CMM-PC1</HostName><CalledFrom>x</CalledFrom></SessionInfo>")
