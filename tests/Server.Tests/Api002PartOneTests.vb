@@ -642,4 +642,14 @@ Public Class Api002PartOneTests
         Assert.Equal("(USR_anna(LOG_A,LOG_B))", Tree(Reply(strData, strRequest)))
     End Sub
 
+    <Fact>
+    Public Sub MachinesUtilizationShowsTheMachinesOpenLogin()
+        Dim strData As String = WriteData(Obj("MMSMachine", "MCH_Open", "PL_A"), Rel("MMSFactoryMachines", "PL_A", "MCH_Open", "PL_A"))
+        Dim strLogin As String = WriteRequest("MMSAssetManagement", "<FactoryUID>PL_A</FactoryUID><StatusType>StartLogin</StatusType>" &
+            "<MachineUID>MCH_Open</MachineUID><UID>LOG_Open</UID><UserUID>USR_anna</UserUID>")
+        Dim strRequest As String = WriteRequest("MMSGetMachinesUtilization", "<MachineUID>MCH_Open</MachineUID><StartDate>20240305</StartDate><ReportDays>1</ReportDays>")
+
+        Assert.Equal("(MCH_Open(LOG_Open))", Tree(ReplyOf(RunStart("-data", strData, strLogin, strRequest), strRequest)))
+    End Sub
+
 End Class
