@@ -29,18 +29,9 @@ Public Class Api002PartOneTests
 
 #Region "Helpers"
 
-    ''' <summary>An object as the serializer writes it.</summary>
-    Private Shared Function Obj(ByVal pstrClassDefUID As String, ByVal pstrUID As String, ByVal pstrConfig As String, Optional ByVal pstrMore As String = "", Optional ByVal pstrIObject As String = "") As String
-        Return "<" & pstrClassDefUID & "><IObject UID=""" & pstrUID & """ Name=""" & pstrUID & """ Config=""" & pstrConfig & """ " & pstrIObject & "/>" & pstrMore & "</" & pstrClassDefUID & ">"
-    End Function
-
     ''' <summary>A measurement routine (it needs its product revision).</summary>
     Private Shared Function Prg(ByVal pstrUID As String, ByVal pstrConfig As String, Optional ByVal pstrMore As String = "", Optional ByVal pstrIObject As String = "") As String
         Return Obj("MMSProgram", pstrUID, pstrConfig, "<IMMSProgram MMSProgramProdRevUID=""PR_1""/>" & pstrMore, pstrIObject)
-    End Function
-
-    Private Shared Function Rel(ByVal pstrRelDefUID As String, ByVal pstrUID1 As String, ByVal pstrUID2 As String, Optional ByVal pstrConfig As String = "CF_ConfigurationTop", Optional ByVal pstrIObject As String = "") As String
-        Return "<Rel><IObject UID=""" & pstrUID1 & "." & pstrUID2 & """ Config=""" & pstrConfig & """ " & pstrIObject & "/><IRel DefUID=""" & pstrRelDefUID & """ UID1=""" & pstrUID1 & """ UID2=""" & pstrUID2 & """/></Rel>"
     End Function
 
     ''' <summary>The top configuration, the login user anna and the plant PL_A; the items given follow.</summary>

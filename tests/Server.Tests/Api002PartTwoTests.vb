@@ -29,15 +29,6 @@ Public Class Api002PartTwoTests
 
 #Region "Helpers"
 
-    ''' <summary>An object as the serializer writes it.</summary>
-    Private Shared Function Obj(ByVal pstrClassDefUID As String, ByVal pstrUID As String, ByVal pstrConfig As String, Optional ByVal pstrMore As String = "", Optional ByVal pstrIObject As String = "") As String
-        Return "<" & pstrClassDefUID & "><IObject UID=""" & pstrUID & """ Name=""" & pstrUID & """ Config=""" & pstrConfig & """ " & pstrIObject & "/>" & pstrMore & "</" & pstrClassDefUID & ">"
-    End Function
-
-    Private Shared Function Rel(ByVal pstrRelDefUID As String, ByVal pstrUID1 As String, ByVal pstrUID2 As String, Optional ByVal pstrConfig As String = "CF_ConfigurationTop") As String
-        Return "<Rel><IObject UID=""" & pstrUID1 & "." & pstrUID2 & """ Config=""" & pstrConfig & """/><IRel DefUID=""" & pstrRelDefUID & """ UID1=""" & pstrUID1 & """ UID2=""" & pstrUID2 & """/></Rel>"
-    End Function
-
     ''' <summary>The top configuration, the login user anna and a plant; the items given follow.</summary>
     Private Function WriteData(ByVal ParamArray parrItems As String()) As String
         Dim strFile As String = Path.Combine(mstrFolder, "data.xml")

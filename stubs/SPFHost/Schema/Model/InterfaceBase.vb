@@ -190,6 +190,13 @@ Namespace SPF.Server.Schema.Model
             End Set
         End Property
 
+        ''' <summary>The value of the property as text; Nothing when the property or its value is missing.</summary>
+        Protected Function GetText(ByVal pstrPropertyDefUID As String) As String
+            Dim lobjProperty As IProperty = Properties.Item(pstrPropertyDefUID, False)
+            If lobjProperty Is Nothing OrElse lobjProperty.Value Is Nothing Then Return Nothing
+            Return lobjProperty.Value.ToString()
+        End Function
+
         Public Overridable ReadOnly Property Properties As PropertyDictionary Implements IObject.Properties
             Get
                 Return Core.Properties

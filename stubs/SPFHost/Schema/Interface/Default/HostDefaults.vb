@@ -18,12 +18,6 @@ Namespace SPF.Server.Schema.Interface.Default
             MyBase.New("IRel", pblnInstantiateRequiredItems)
         End Sub
 
-        Private Function GetText(ByVal pstrPropertyDefUID As String) As String
-            Dim lobjProperty As IProperty = Properties.Item(pstrPropertyDefUID, False)
-            If lobjProperty Is Nothing OrElse lobjProperty.Value Is Nothing Then Return Nothing
-            Return lobjProperty.Value.ToString()
-        End Function
-
         Public Property DefUID As String Implements IRel.DefUID
             Get
                 Return GetText("DefUID")
@@ -120,12 +114,6 @@ Namespace SPF.Server.Schema.Interface.Default
         Public Sub New(ByVal pblnInstantiateRequiredItems As Boolean)
             MyBase.New("ISPFFile", pblnInstantiateRequiredItems)
         End Sub
-
-        Private Function GetText(ByVal pstrPropertyDefUID As String) As String
-            Dim lobjProperty As IProperty = Properties.Item(pstrPropertyDefUID, False)
-            If lobjProperty Is Nothing OrElse lobjProperty.Value Is Nothing Then Return Nothing
-            Return lobjProperty.Value.ToString()
-        End Function
 
         Public Property SPFLocalFileName As String Implements ISPFFile.SPFLocalFileName
             Get
@@ -231,12 +219,6 @@ Namespace SPF.Server.Schema.Interface.Default
         Public Sub New(ByVal pblnInstantiateRequiredItems As Boolean)
             MyBase.New("ISPFLoginUser", pblnInstantiateRequiredItems)
         End Sub
-
-        Private Function GetText(ByVal pstrPropertyDefUID As String) As String
-            Dim lobjProperty As IProperty = Properties.Item(pstrPropertyDefUID, False)
-            If lobjProperty Is Nothing OrElse lobjProperty.Value Is Nothing Then Return Nothing
-            Return lobjProperty.Value.ToString()
-        End Function
 
         Public Property SPFLoginName As String Implements ISPFLoginUser.SPFLoginName
             Get

@@ -54,12 +54,6 @@ Namespace SPF.Server.Schema.Interface.Default
 
 #Region "Identity and content"
 
-        Private Function GetText(ByVal pstrPropertyDefUID As String) As String
-            Dim lobjProperty As IProperty = mcolProperties.Item(pstrPropertyDefUID, False)
-            If lobjProperty Is Nothing OrElse lobjProperty.Value Is Nothing Then Return Nothing
-            Return lobjProperty.Value.ToString()
-        End Function
-
         ''' <summary>A date property: held as DateTimeType, or as server-date text.</summary>
         Private Function GetDate(ByVal pstrPropertyDefUID As String) As DateTimeType
             Dim lobjProperty As IProperty = mcolProperties.Item(pstrPropertyDefUID, False)

@@ -56,12 +56,6 @@ Namespace SPF.Server.Schema.Interface.Default
             MyBase.New("ISPFMethod", pblnInstantiateRequiredItems)
         End Sub
 
-        Private Function GetText(ByVal pstrPropertyDefUID As String) As String
-            Dim lobjProperty As IProperty = Properties.Item(pstrPropertyDefUID, False)
-            If lobjProperty Is Nothing OrElse lobjProperty.Value Is Nothing Then Return Nothing
-            Return lobjProperty.Value.ToString()
-        End Function
-
         Public ReadOnly Property SPFArgument1 As String Implements ISPFMethod.SPFArgument1
             Get
                 Return GetText("SPFArgument1")
