@@ -142,11 +142,7 @@ Public Module modStart
     Private Sub OpenServer()
         ' What the server's process has: TEMP (a Windows process always does) and the web site's folder (HttpRuntime.AppDomainAppPath).
         If String.IsNullOrEmpty(Environment.GetEnvironmentVariable("TEMP")) Then Environment.SetEnvironmentVariable("TEMP", Path.GetTempPath())
-        If Not String.IsNullOrEmpty(mcolSettings("AppPath")) Then
-            Dim lstrAppPath As String = SettingPath("AppPath")
-            Directory.CreateDirectory(lstrAppPath)
-            AppDomain.CurrentDomain.SetData(".appPath", lstrAppPath.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar)
-        End If
+        If Not String.IsNullOrEmpty(mcolSettings("AppPath")) Then OpenSite(SettingPath("AppPath"))
         Dim lstrStoreFile As String = SettingPath("StoreFile")
         Directory.CreateDirectory(Path.GetDirectoryName(lstrStoreFile))
         Dim lstrPlugInFolder As String = SettingPath("PlugInFolder")
@@ -168,6 +164,26 @@ Public Module modStart
             mobjEmailServer = New SPFEmailServer(mcolSettings("SMTPServer"), CInt(If(mcolSettings("SMTPPort"), "25")), mcolSettings("SMTPFrom"))
         End If
         mobjComposition = New CompositionContainer(New AssemblyCatalog(GetType(ServerAPI).Assembly))
+    End Sub
+
+    ''' <summary>
+    ''' Makes this process the server's web site of the folder, as its host does: the folder is
+    ''' HttpRuntime.AppDomainAppPath, and its web.config, written anew from the start's settings, holds
+    ''' the appSettings the plug-ins read (ConfigurationManager.AppSettings). Mono's System.Web puts its
+    ''' own configuration in place of the process's the first time anything touches HttpRuntime, and
+    ''' that one reads the site's web.config only in a hosted application: so the site is marked as
+    ''' hosted and HttpRuntime touched here, before any request, and the settings never change
+    ''' part-way through a run (in a test runner's AppDomain they were lost at that moment).
+    ''' </summary>
+    Private Sub OpenSite(ByVal pstrAppPath As String)
+        Directory.CreateDirectory(pstrAppPath)
+        Dim lobjConfig As New XElement("configuration", New XElement("appSettings",
+            mcolSettings.AllKeys.Select(Function(k) New XElement("add", New XAttribute("key", k), New XAttribute("value", mcolSettings(k))))))
+        lobjConfig.Save(Path.Combine(pstrAppPath, "web.config"))
+        AppDomain.CurrentDomain.SetData(".appPath", pstrAppPath.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar)
+        AppDomain.CurrentDomain.SetData(".appVPath", "/")
+        AppDomain.CurrentDomain.SetData(".:!MonoAspNetHostedApp!:.", "yes")
+        System.Web.HttpRuntime.AppDomainAppPath.ToString()
     End Sub
 
     ''' <summary>The types of the assembly that load (a type whose references are missing is left out).</summary>

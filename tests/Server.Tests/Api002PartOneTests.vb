@@ -59,10 +59,8 @@ Public Class Api002PartOneTests
 
     ''' <summary>Runs the start (in the session of the test) on the store of the test folder; asserts the number of failed requests.</summary>
     Private Function RunFailing(ByVal pintFailures As Integer, ByVal ParamArray parrArguments As String()) As String
-        Dim colSettings As New NameValueCollection From {
-            {"StoreFile", Path.Combine(mstrFolder, "store.db")}, {"PlugInFolder", "."},
-            {"PlugIns", "MMSServerModule.dll;TCIntServerModule.dll"}, {"SchemaFiles", "MMSSchema.xml;TCIntSchema.xml"},
-            {"LoginUser", "anna"}, {"SessionID", mstrSessionID}, {"ServerURL", "http://localhost/MMSServer/ServerRequest.asmx"}}
+        Dim colSettings As NameValueCollection = StartSettings(mstrFolder)
+        colSettings("SessionID") = mstrSessionID
         Using objOut As New StringWriter()
             Dim intExit As Integer = SPFStart.modStart.Run(parrArguments, colSettings, objOut)
             Assert.True(intExit = pintFailures, "Exit code " & intExit & ":" & Environment.NewLine & objOut.ToString())
@@ -177,14 +175,6 @@ Public Class Api002PartOneTests
 
         Assert.Equal("Error", objError.Name)
         Assert.Equal("1568", objError.GetAttribute("Number"))
-    End Sub
-
-    <Fact>
-    Public Sub MMSViewURLIsTheViewFolderOfTheFileService()
-        Dim strData As String = WriteData()
-        Dim strRequest As String = WriteRequest("MMSGetMMSViewURL", "")
-
-        Assert.Equal("/MMSViewDir/" & ConfigurationManager.AppSettings("FileServiceDirectory") & "/", Reply(strData, strRequest).SelectSingleNode("ViewURL").InnerText)
     End Sub
 
     <Fact>

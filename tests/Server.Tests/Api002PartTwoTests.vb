@@ -49,10 +49,8 @@ Public Class Api002PartTwoTests
 
     ''' <summary>Runs the start on the test's store with the data file and the requests; returns what it printed.</summary>
     Private Function RunStart(ByVal pintFailures As Integer, ByVal pstrData As String, ByVal ParamArray parrRequests As String()) As String
-        Dim colSettings As New NameValueCollection From {
-            {"StoreFile", Path.Combine(mstrFolder, "store.db")}, {"PlugInFolder", "."},
-            {"PlugIns", "MMSServerModule.dll;TCIntServerModule.dll"}, {"SchemaFiles", "MMSSchema.xml;TCIntSchema.xml"},
-            {"LoginUser", "anna"}, {"ServerURL", "http://localhost/MMSServer/ServerRequest.asmx"}, {"SessionID", mstrSessionID}, {"AppPath", Path.Combine(mstrFolder, "SPFFiles", "Web", "Sites", "MMSServer")}}
+        Dim colSettings As NameValueCollection = StartSettings(mstrFolder)
+        colSettings("SessionID") = mstrSessionID
         Dim colArguments As New List(Of String)
         If pstrData IsNot Nothing Then colArguments.AddRange({"-data", pstrData})
         colArguments.AddRange(parrRequests)
@@ -629,6 +627,7 @@ Public Class Api002PartTwoTests
         Assert.Equal("(RL_Admin(RL_Author,RL_Viewer),RL_Author(RL_Viewer),RL_Viewer)", Tree(objReply))
     End Sub
 
+    ''' <summary>MMSGetServerInfo reads the site's folder (HttpRuntime); the settings of the site stay for the requests after it (MMSGetMMSViewURL).</summary>
     <Fact>
     Public Sub GetServerInfoDescribesTheSitesModuleAndSchema()
         Dim strBin As String = Path.Combine(mstrFolder, "SPFFiles", "Web", "Sites", "MMSServer", "bin")
@@ -637,11 +636,14 @@ Public Class Api002PartTwoTests
         File.Copy(strModule, Path.Combine(strBin, "MMSServerModule.dll"))
         Dim strData As String = WriteData("<CompSchema><IObject UID=""MMSComponentCore"" Name=""MMSComponentCore""/><ICompSchema SchemaRevVer=""01.02""/></CompSchema>")
         Dim strRequest As String = WriteRequest("MMSGetServerInfo", "")
+        Dim strViewURL As String = WriteRequest("MMSGetMMSViewURL", "")
 
-        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+        Dim strOutput As String = RunStart(0, strData, strRequest, strViewURL)
+        Dim objReply As XmlElement = ReplyOf(strOutput, strRequest)
 
         Assert.Equal({"http://localhost/MMSServer/", "MMSServer", Diagnostics.FileVersionInfo.GetVersionInfo(strModule).FileVersion, "01.02"},
             {"ServerURI", "SiteName", "ServerFileVersion", "SchemaVersion"}.Select(Function(e) objReply.SelectSingleNode(e).InnerText).ToArray())
+        Assert.Equal("/MMSViewDir/FileService/", ReplyOf(strOutput, strViewURL).SelectSingleNode("ViewURL").InnerText)
     End Sub
 
     <Fact>

@@ -45,10 +45,7 @@ Public Class SPFStartTests
 
     ''' <summary>Runs the start on a new store in the test folder; returns its exit code.</summary>
     Private Function RunStart(ByRef pstrOutput As String, ByVal ParamArray parrArguments As String()) As Integer
-        Dim colSettings As New NameValueCollection From {
-            {"StoreFile", Path.Combine(mstrFolder, "store.db")}, {"PlugInFolder", "."},
-            {"PlugIns", "MMSServerModule.dll;TCIntServerModule.dll"}, {"SchemaFiles", "MMSSchema.xml;TCIntSchema.xml"},
-            {"LoginUser", "anna"}, {"ServerURL", "http://localhost/MMSServer/ServerRequest.asmx"}}
+        Dim colSettings As NameValueCollection = StartSettings(mstrFolder)
         Using objOut As New StringWriter()
             Dim intExit As Integer = SPFStart.modStart.Run(parrArguments, colSettings, objOut)
             pstrOutput = objOut.ToString()

@@ -1,7 +1,27 @@
+Imports System.Collections.Specialized
+Imports System.IO
+
 ''' <summary>
 ''' Items of a data file for the start, in the form the serializer writes (the form the start loads).
 ''' </summary>
 Friend Module StartData
+
+    ''' <summary>
+    ''' The start's settings for a test folder: the tests' App.config (the server's settings the project
+    ''' reads, which the start writes into the site's web.config), the test's store and site, the plug-ins,
+    ''' the login user anna and the server's URL.
+    ''' </summary>
+    Friend Function StartSettings(ByVal pstrFolder As String) As NameValueCollection
+        Dim colSettings As New NameValueCollection(Configuration.ConfigurationManager.AppSettings)
+        colSettings("StoreFile") = Path.Combine(pstrFolder, "store.db")
+        colSettings("PlugInFolder") = "."
+        colSettings("PlugIns") = "MMSServerModule.dll;TCIntServerModule.dll"
+        colSettings("SchemaFiles") = "MMSSchema.xml;TCIntSchema.xml"
+        colSettings("LoginUser") = "anna"
+        colSettings("ServerURL") = "http://localhost/MMSServer/ServerRequest.asmx"
+        colSettings("AppPath") = Path.Combine(pstrFolder, "SPFFiles", "Web", "Sites", "MMSServer")
+        Return colSettings
+    End Function
 
     ''' <summary>An object as the serializer writes it.</summary>
     Friend Function Obj(ByVal pstrClassDefUID As String, ByVal pstrUID As String, ByVal pstrConfig As String, Optional ByVal pstrMore As String = "", Optional ByVal pstrIObject As String = "") As String
