@@ -61,6 +61,11 @@ Public Class Api002PartTwoTests
         End Using
     End Function
 
+    ''' <summary>The server's view folder as the project makes it: the MMSViewDir setting and the file service's folder in it.</summary>
+    Private Shared Function ViewDir() As String
+        Return Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), Configuration.ConfigurationManager.AppSettings("FileServiceDirectory"))
+    End Function
+
     ''' <summary>What the start printed for the request file: the XML after its "== file" line.</summary>
     Private Shared Function ReplyOf(ByVal pstrOutput As String, ByVal pstrRequestFile As String) As XmlElement
         Dim intStart As Integer = pstrOutput.IndexOf("== " & pstrRequestFile, StringComparison.Ordinal)
@@ -439,7 +444,7 @@ Public Class Api002PartTwoTests
         Dim strUploads As String = Path.Combine(Path.GetTempPath(), mstrSessionID)
         Directory.CreateDirectory(strUploads)
         File.WriteAllText(Path.Combine(strUploads, "plan.txt"), "new plan")
-        Dim strTarget As String = Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), "Uploads" & mstrSessionID)
+        Dim strTarget As String = Path.Combine(ViewDir(), "Uploads" & mstrSessionID)
         Directory.CreateDirectory(strTarget)
         File.WriteAllText(Path.Combine(strTarget, "plan.txt"), "old plan")
         Dim strRequest As String = WriteRequest("MMSMoveUploadedFileToFolder", "<FileName>plan.txt</FileName><TargetFolder>Uploads" & mstrSessionID & "</TargetFolder>")
@@ -462,7 +467,7 @@ Public Class Api002PartTwoTests
         Directory.CreateDirectory(strUploads)
         File.WriteAllText(Path.Combine(strUploads, "front.png"), "front")
         File.WriteAllText(Path.Combine(strUploads, "side.png"), "side")
-        Dim strProducts As String = Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), "Products")
+        Dim strProducts As String = Path.Combine(ViewDir(), "Products")
         Directory.CreateDirectory(strProducts)
         File.WriteAllText(Path.Combine(strProducts, mstrSessionID & ".png"), "old")
         Dim strData As String = WriteData(Obj("SPFDesignDocMaster", "DOC_1", "CF_ConfigurationTop", "<IMMSExternalProduct MMSProductProductID=""P1"" MMSProductPictureFile3=""" & mstrSessionID & ".png""/>"))
@@ -503,7 +508,7 @@ Public Class Api002PartTwoTests
 
         RunStart(0, strData, strRequest)
 
-        Dim strPictures As String = Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), "Pictures")
+        Dim strPictures As String = Path.Combine(ViewDir(), "Pictures")
         Try
             Assert.Equal("photo", File.ReadAllText(Path.Combine(strPictures, strPicture & ".jpg")))
             Assert.False(File.Exists(Path.Combine(strPictures, "FIL_Doc.jpg")))
@@ -523,7 +528,7 @@ Public Class Api002PartTwoTests
 
         RunStart(0, strData, strRequest)
 
-        Dim strFactoryFolder As String = Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), "MMSPrograms", strPlant)
+        Dim strFactoryFolder As String = Path.Combine(ViewDir(), "MMSPrograms", strPlant)
         Try
             Dim objContent As New XmlDocument()
             objContent.Load(Path.Combine(strFactoryFolder, "MCH_1", "content.xml"))
