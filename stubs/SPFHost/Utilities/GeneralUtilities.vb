@@ -31,6 +31,7 @@ Namespace SPF.Server.Utilities
                 If(lobjIObject Is Nothing, String.Empty, lobjIObject.GetAttribute("DomainUID")), If(lobjIObject Is Nothing, String.Empty, lobjIObject.GetAttribute("UID")),
                 SPFRequestContext.Instance.CreateConfiguration())
             SetValues(lobjCore, pobjNode)
+            RememberInstantiated(lobjCore.Head)
             Return lobjCore.Head
         End Function
 
@@ -45,9 +46,14 @@ Namespace SPF.Server.Utilities
         Public Shared Function InstantiateRelation(ByVal pobjNode As XmlNode) As IObject
             Dim lobjRel As IObject = InstantiateObject(pobjNode)
             Dim lobjEnds As IRelDefault = TryCast(lobjRel.ToInterface("IRel"), IRelDefault)
-            If lobjEnds IsNot Nothing AndAlso lobjEnds.GetEnd1() IsNot Nothing AndAlso lobjEnds.GetEnd2() IsNot Nothing Then
-                lobjEnds.SetEnds(lobjEnds.GetEnd1(), lobjEnds.GetEnd2())
-                If String.IsNullOrEmpty(CType(pobjNode.SelectSingleNode("IObject/@DomainUID"), XmlNode)?.Value) Then lobjRel.DomainUID = IObjectDefault.RelDomainUID(lobjEnds.GetEnd1(), lobjEnds.GetEnd2())
+            If lobjEnds Is Nothing Then Return lobjRel
+            ' An end made from XML in this request and not yet created is joined in memory.
+            Dim lobjEnd1 As IObject = If(InstantiatedObject(lobjEnds.UID1), lobjEnds.GetEnd1())
+            Dim lobjEnd2 As IObject = If(InstantiatedObject(lobjEnds.UID2), lobjEnds.GetEnd2())
+            If lobjEnd1 IsNot Nothing AndAlso lobjEnd2 IsNot Nothing Then
+                lobjEnds.SetEnds(lobjEnd1, lobjEnd2)
+                IObjectDefault.CoreOf(lobjRel).JoinEnds(lobjEnd1, lobjEnd2)
+                If String.IsNullOrEmpty(CType(pobjNode.SelectSingleNode("IObject/@DomainUID"), XmlNode)?.Value) Then lobjRel.DomainUID = IObjectDefault.RelDomainUID(lobjEnd1, lobjEnd2)
             End If
             Return lobjRel
         End Function
@@ -58,6 +64,7 @@ Namespace SPF.Server.Utilities
                 If Not TypeOf lobjInterface Is XmlElement Then Continue For
                 Dim lobjLayer As IInterface = pobjCore.Interfaces.Item(lobjInterface.Name, True)
                 For Each lobjAttribute As XmlAttribute In lobjInterface.Attributes
+                    If IsHeldByItsInterface(pobjNode, lobjInterface.Name, lobjAttribute.Name) Then Continue For
                     lobjLayer.Properties.Item(lobjAttribute.Name).SetValue(lobjAttribute.Value)
                 Next
             Next

@@ -9,22 +9,20 @@ Namespace SPF.Server.Classes.Workflow
     Public Class AttachWorkflowSupport
         Implements IAttachWorkflowSupport
 
-        Private Const NotYet As String = "AttachWorkflowSupport: workflows (plan item 7, no issue yet)"
-
         Public Function AttachWorkflow(ByVal pobjNotification As IObject, ByVal pcolObjects As List(Of IObject), ByVal pobjTemplate As ISPFWorkflowTemplate, ByVal pblnAltered As Boolean, ByVal pobjUnalteredTemplate As IObject) As ISPFObjectWorkflow Implements IAttachWorkflowSupport.AttachWorkflow
-            Throw New NotImplementedException(NotYet)
+            Return WorkflowEngine.Attach(pobjNotification, pcolObjects, pobjTemplate)
         End Function
 
         Public Function GenerateNotificationName(ByVal pstrConfigName As String) As String Implements IAttachWorkflowSupport.GenerateNotificationName
-            Throw New NotImplementedException(NotYet)
+            Return WorkflowNotifications.NotificationName(pstrConfigName)
         End Function
 
         Public Function GenerateNotificationDescription(ByVal pstrConfigName As String) As String Implements IAttachWorkflowSupport.GenerateNotificationDescription
-            Throw New NotImplementedException(NotYet)
+            Return WorkflowNotifications.NotificationDescription(pstrConfigName)
         End Function
 
         Public Function CreateWorkflowNotification(ByVal pstrName As String, ByVal pstrDescription As String, ByVal plngCount As Long) As IObject Implements IAttachWorkflowSupport.CreateWorkflowNotification
-            Throw New NotImplementedException(NotYet)
+            Return WorkflowNotifications.Create(pstrName, pstrDescription, plngCount)
         End Function
     End Class
 

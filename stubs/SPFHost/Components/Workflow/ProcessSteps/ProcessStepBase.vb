@@ -5,7 +5,7 @@ Imports SPF.Server.Schema.Interface.Generated
 Namespace SPF.Server.Components.Workflow.ProcessSteps
 
     Public Class ProcessStepArgs
-        ''' <summary>The object the workflow runs on.</summary>
+        ''' <summary>The step that runs the process step.</summary>
         Friend Property StartingObj As IObject
     End Class
 
@@ -24,7 +24,7 @@ Namespace SPF.Server.Components.Workflow.ProcessSteps
             End Get
         End Property
 
-        ''' <summary>The object the workflow runs on.</summary>
+        ''' <summary>The step that runs the process step (the workflow's step that names the class).</summary>
         Public ReadOnly Property StartingObj As IObject
             Get
                 Return If(mobjArgs Is Nothing, Nothing, mobjArgs.StartingObj)

@@ -265,7 +265,7 @@ Namespace SPF.Server.Schema.Interface.Default
 
         ''' <summary>The workflow steps waiting on this user at the step status given.</summary>
         Public Overridable Function GetWorkflowStepsAtStatus(ByVal pstrStepStatus As String, ByVal pblnConfigFiltering As Boolean, ByVal pblnFilterOutOnHoldWorkflows As Boolean) As StructuredObjectCollection
-            Throw New NotImplementedException("ISPFLoginUser.GetWorkflowStepsAtStatus: workflows (plan item 7, no issue yet)")
+            Return SPF.Server.Classes.Workflow.WorkflowEngine.StepsOfUserAtStatus(Core.Head, pstrStepStatus)
         End Function
     End Class
 

@@ -21,7 +21,7 @@ Imports SPF.Server.Schema.Model.PropertyTypes
 
 Namespace SPF.Server.Schema.Interface.Default
 
-    Public Class IObjectDefault
+    Partial Public Class IObjectDefault
         Inherits InterfaceBase
 
         ''' <summary>The class def of relationships.</summary>
