@@ -699,15 +699,18 @@ Public Class Api002PartTwoTests
     End Sub
 
     <Fact>
-    Public Sub RaiseEventRecordsTheEventOnTheObjectBeforeTheWorkflowIsAttached()
+    Public Sub RaiseEventRecordsTheEventOnTheObjectAndAttachesTheEventsWorkflow()
         Dim strData As String = WriteData(Obj("MMSMachine", "MCH_1", "PL_A"), Obj("SQRaisedEvent", "EVT_Overheat", ""), Obj("SPFWorkflow", "TPL_1", "", "<ISPFWorkflowTemplate/>"),
+            Obj("SPFWorkflowStep", "STP_1", ""), Obj("SPFWorkflowStepRecipient", "RCP_1", ""),
+            Rel("SPFWorkflowFirstStep", "TPL_1", "STP_1", ""), Rel("SPFWorkflowStepStepRecipient", "STP_1", "RCP_1", ""), Rel("SPFRecipientUser", "RCP_1", "USR_anna", ""),
             Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"), Rel("SQEventWorkflowTemplate", "EVT_Overheat", "TPL_1", ""), Rel("SPFInterfaceDefWorkflowTemplate", "IMMSMachine", "TPL_1", ""))
         Dim strRequest As String = WriteRequest("MMSRaiseEvent", "<EventName>EVT_Overheat</EventName><ObjectUID>MCH_1</ObjectUID>", "PL_A")
 
         Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
 
-        ' The workflow service is the host's (not in the stand-in): attaching fails, and the API swallows it.
-        Assert.Equal("False", objReply.SelectSingleNode("HasAction").InnerText)
+        ' The template's first step waits on anna, the login user.
+        Assert.Equal("True", objReply.SelectSingleNode("HasAction").InnerText)
+        Assert.StartsWith("MCH_1>", Assert.Single(RelsInStore("SPFItemWorkflow")))
         Dim colRaised As String() = RelsInStore("MMSMachineRaisesEvent")
         Assert.Single(colRaised)
         Dim objEvent As XmlElement = ObjectInStore(colRaised(0).Substring("MCH_1>".Length), "DATA")
