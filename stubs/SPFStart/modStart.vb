@@ -160,8 +160,10 @@ Public Module modStart
             Next
         Next
 
-        If Not String.IsNullOrEmpty(mcolSettings("SMTPServer")) Then
-            mobjEmailServer = New SPFEmailServer(mcolSettings("SMTPServer"), CInt(If(mcolSettings("SMTPPort"), "25")), mcolSettings("SMTPFrom"))
+        mobjEmailServer = Nothing
+        If Not String.IsNullOrEmpty(mcolSettings("SMTPServer")) OrElse Not String.IsNullOrEmpty(mcolSettings("SMTPPickupFolder")) Then
+            mobjEmailServer = New SPFEmailServer(mcolSettings("SMTPServer"), CInt(If(mcolSettings("SMTPPort"), "25")), mcolSettings("SMTPFrom")) With {
+                .PickupFolder = If(String.IsNullOrEmpty(mcolSettings("SMTPPickupFolder")), Nothing, SettingPath("SMTPPickupFolder"))}
         End If
         mobjComposition = New CompositionContainer(New AssemblyCatalog(GetType(ServerAPI).Assembly))
     End Sub

@@ -8,8 +8,8 @@ Friend Module StartData
 
     ''' <summary>
     ''' The start's settings for a test folder: the tests' App.config (the server's settings the project
-    ''' reads, which the start writes into the site's web.config), the test's store and site, the plug-ins,
-    ''' the login user anna and the server's URL.
+    ''' reads, which the start writes into the site's web.config), the test's store, site and mail folder,
+    ''' the plug-ins, the login user anna and the server's URL.
     ''' </summary>
     Friend Function StartSettings(ByVal pstrFolder As String) As NameValueCollection
         Dim colSettings As New NameValueCollection(Configuration.ConfigurationManager.AppSettings)
@@ -20,6 +20,7 @@ Friend Module StartData
         colSettings("LoginUser") = "anna"
         colSettings("ServerURL") = "http://localhost/MMSServer/ServerRequest.asmx"
         colSettings("AppPath") = Path.Combine(pstrFolder, "SPFFiles", "Web", "Sites", "MMSServer")
+        colSettings("SMTPPickupFolder") = Path.Combine(pstrFolder, "Mail")
         Return colSettings
     End Function
 

@@ -1,5 +1,7 @@
 ' Stand-in for the engineering-data server: its mail service. A message goes by SMTP to the mail
-' server and port the start's settings name (a mail sink on this machine).
+' server and port the start's settings name, or, when a pick-up folder is given (the start's
+' SMTPPickupFolder setting), is written there as one .eml file by the mail client's own pick-up
+' folder delivery, where a run and a test read it.
 Imports System.Net.Mail
 Imports SPF.Server.Schema.Interface.Generated
 
@@ -19,6 +21,9 @@ Namespace SPF.Server.Components.Email
             mstrFrom = If(String.IsNullOrEmpty(pstrFrom), "mms@localhost", pstrFrom)
         End Sub
 
+        ''' <summary>The folder each message is written to as a .eml file instead of being sent by SMTP (none: SMTP).</summary>
+        Public Property PickupFolder As String
+
         Public Function NewMessage(ByVal pblnHtml As Boolean) As ISPFEmail Implements ISPFEmailServer.NewMessage
             Return New SPFEmail(pblnHtml)
         End Function
@@ -27,6 +32,11 @@ Namespace SPF.Server.Components.Email
             Using lobjMail As New MailMessage(mstrFrom, pstrTo, pobjMessage.SPFSubject, pobjMessage.SPFBody)
                 lobjMail.IsBodyHtml = DirectCast(pobjMessage, SPFEmail).IsHtml
                 Using lobjClient As New SmtpClient(mstrHost, mintPort)
+                    If Not String.IsNullOrEmpty(PickupFolder) Then
+                        IO.Directory.CreateDirectory(PickupFolder)
+                        lobjClient.DeliveryMethod = SmtpDeliveryMethod.SpecifiedPickupDirectory
+                        lobjClient.PickupDirectoryLocation = PickupFolder
+                    End If
                     lobjClient.Send(lobjMail)
                 End Using
             End Using
