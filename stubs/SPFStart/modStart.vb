@@ -148,6 +148,7 @@ Public Module modStart
         Dim lstrPlugInFolder As String = SettingPath("PlugInFolder")
         Dim lcolPlugInFiles As List(Of String) = ListSetting("PlugIns").Select(Function(f) Path.Combine(lstrPlugInFolder, f)).ToList()
         Dim lcolSchemaFiles As List(Of String) = ListSetting("SchemaFiles").Select(Function(f) FullPath(f)).ToList()
+        If Not String.IsNullOrEmpty(mcolSettings("AppPath")) Then PutModels(lstrPlugInFolder, SettingPath("AppPath"))
         SPFApplicationContext.Instance.Open(lstrStoreFile, lcolPlugInFiles, lcolSchemaFiles)
         mcolPlugIns = lcolPlugInFiles.Select(Function(f) Assembly.LoadFrom(f)).ToList()
 
@@ -186,6 +187,25 @@ Public Module modStart
         AppDomain.CurrentDomain.SetData(".appVPath", "/")
         AppDomain.CurrentDomain.SetData(".:!MonoAspNetHostedApp!:.", "yes")
         System.Web.HttpRuntime.AppDomainAppPath.ToString()
+    End Sub
+
+    ''' <summary>
+    ''' Puts the files the plug-ins ship under Models (the component schema) into the server's SPFFiles
+    ''' folder, three levels above the site's, where the plug-ins read them by their Windows paths
+    ''' (Models\MMS\...). Elsewhere than on Windows such a path is one file name to File.Exists and a
+    ''' path of folders to the XML readers, so each file is put under both.
+    ''' </summary>
+    Private Sub PutModels(ByVal pstrPlugInFolder As String, ByVal pstrAppPath As String)
+        Dim lstrModels As String = Path.Combine(pstrPlugInFolder, "Models")
+        If Not Directory.Exists(lstrModels) Then Return
+        Dim lstrSPFFiles As String = New DirectoryInfo(pstrAppPath).Parent.Parent.Parent.FullName
+        For Each lstrFile As String In Directory.GetFiles(lstrModels, "*", SearchOption.AllDirectories)
+            Dim lstrRelative As String = lstrFile.Substring(pstrPlugInFolder.Length).TrimStart(Path.DirectorySeparatorChar)
+            For Each lstrTarget As String In {lstrRelative, lstrRelative.Replace(Path.DirectorySeparatorChar, "\"c)}.Distinct()
+                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(lstrSPFFiles, lstrTarget)))
+                File.Copy(lstrFile, Path.Combine(lstrSPFFiles, lstrTarget), True)
+            Next
+        Next
     End Sub
 
     ''' <summary>The types of the assembly that load (a type whose references are missing is left out).</summary>

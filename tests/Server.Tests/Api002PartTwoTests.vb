@@ -550,14 +550,8 @@ Public Class Api002PartTwoTests
 
     <Fact>
     Public Sub ValidateUserRefusesALockedUserAndLeavesTheOthersToTheLicence()
-        ' The component schema of the site (SPFFiles\Models\MMS\Schema_MMSCore.xml) is as new as the store's. Under Mono the
-        ' code's Windows path is one file name to File.Exists and a path of folders to XmlDocument.Load: both are written.
-        Dim strSchema As String = "<Container><CompSchema><IObject UID=""MMSComponentCore""/><ISchemaObj SchemaRevVer=""01.02""/></CompSchema></Container>"
-        Directory.CreateDirectory(Path.Combine(mstrFolder, "SPFFiles", "Models", "MMS"))
-        File.WriteAllText(Path.Combine(mstrFolder, "SPFFiles", "Models\MMS\Schema_MMSCore.xml"), strSchema)
-        File.WriteAllText(Path.Combine(mstrFolder, "SPFFiles", "Models", "MMS", "Schema_MMSCore.xml"), strSchema)
-        Dim strData As String = WriteData("<CompSchema><IObject UID=""MMSComponentCore"" Name=""MMSComponentCore""/><ICompSchema SchemaRevVer=""01.02""/></CompSchema>",
-            Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben"" SPFPassword=""pw""/><IMMSOrg MMSOrgID=""ORG1""/><IMMSUser MMSUserIsLocked=""True""/>"),
+        ' The login first brings the new store up to the component schema the start put into the site's SPFFiles folder.
+        Dim strData As String = WriteData(Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben"" SPFPassword=""pw""/><IMMSOrg MMSOrgID=""ORG1""/><IMMSUser MMSUserIsLocked=""True""/>"),
             Obj("SPFLoginUser", "USR_carl", "", "<ISPFLoginUser SPFLoginName=""carl"" SPFPassword=""pw""/><IMMSOrg MMSOrgID=""ORG1""/>"))
         Dim strLogin As String = "<UserName>{0}</UserName><Password>pw</Password><SessionInfo><HostName>CMM-PC1</HostName><CalledFrom>MMSThickClient</CalledFrom></SessionInfo>"
         Dim strLocked As String = WriteRequest("ValidateUser", String.Format(strLogin, "ben"))
@@ -634,7 +628,7 @@ Public Class Api002PartTwoTests
         Directory.CreateDirectory(strBin)
         Dim strModule As String = Path.Combine(Path.GetDirectoryName(New Uri(GetType(Api002PartTwoTests).Assembly.CodeBase).LocalPath), "MMSServerModule.dll")
         File.Copy(strModule, Path.Combine(strBin, "MMSServerModule.dll"))
-        Dim strData As String = WriteData("<CompSchema><IObject UID=""MMSComponentCore"" Name=""MMSComponentCore""/><ICompSchema SchemaRevVer=""01.02""/></CompSchema>")
+        Dim strData As String = WriteData("<CompSchema><IObject UID=""MMSComponentCore"" Name=""MMSComponentCore""/><ISchemaObj SchemaRevVer=""01.02""/></CompSchema>")
         Dim strRequest As String = WriteRequest("MMSGetServerInfo", "")
         Dim strViewURL As String = WriteRequest("MMSGetMMSViewURL", "")
 

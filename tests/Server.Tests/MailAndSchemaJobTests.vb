@@ -44,13 +44,24 @@ Public Class MailAndSchemaJobTests
         Return strFile
     End Function
 
-    ''' <summary>Runs the start on the test's store (as the user given) with the data file and the requests; returns what it printed.</summary>
+    ''' <summary>Runs the start on the test's store with the data file and the requests; returns what it printed.</summary>
     Private Function RunStart(ByVal pintFailures As Integer, ByVal pstrData As String, ByVal ParamArray parrRequests As String()) As String
+        Return RunStartAs("anna", pintFailures, pstrData, parrRequests)
+    End Function
+
+    ''' <summary>
+    ''' Runs the start as the login user given, in a server process whose component schema check has not
+    ''' run yet (the check marks itself done for the process: each run of the start is a new one).
+    ''' </summary>
+    Private Function RunStartAs(ByVal pstrUser As String, ByVal pintFailures As Integer, ByVal pstrData As String, ByVal ParamArray parrRequests As String()) As String
+        GetType(SPF.Server.Utilities.MMSSchemaUtilities).GetField("mbSchemaChecked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, False)
+        Dim colSettings As NameValueCollection = StartSettings(mstrFolder)
+        colSettings("LoginUser") = pstrUser
         Dim colArguments As New List(Of String)
         If pstrData IsNot Nothing Then colArguments.AddRange({"-data", pstrData})
         colArguments.AddRange(parrRequests)
         Using objOut As New StringWriter()
-            Dim intExit As Integer = SPFStart.modStart.Run(colArguments.ToArray(), StartSettings(mstrFolder), objOut)
+            Dim intExit As Integer = SPFStart.modStart.Run(colArguments.ToArray(), colSettings, objOut)
             Assert.True(intExit = pintFailures, "Exit code " & intExit & ":" & Environment.NewLine & objOut.ToString())
             Return objOut.ToString()
         End Using
@@ -130,6 +141,40 @@ Public Class MailAndSchemaJobTests
         RunStart(0, strData)
 
         Assert.Equal({"ben@localhost", "Your account", "SMART Quality: User ben" & vbCrLf & "Password pw1" & vbCrLf & "At http://localhost/SmartQuality/"}, Mails().Single())
+    End Sub
+
+#End Region
+
+#Region "Component schema"
+
+    ''' <summary>The superuser and, when given, the store's component schema object of the version.</summary>
+    Private Function WriteSchemaData(Optional ByVal pstrStoreVersion As String = Nothing) As String
+        Return WriteData(Obj("SPFLoginUser", "USR_superuser", "", "<ISPFLoginUser SPFLoginName=""superuser""/><IMMSOrg MMSOrgID=""ORG1""/>"),
+            If(pstrStoreVersion Is Nothing, "", "<CompSchema><IObject UID=""MMSComponentCore"" Name=""MMSComponentCore""/><ISchemaObj SchemaRevVer=""" & pstrStoreVersion & """/></CompSchema>"))
+    End Function
+
+    ''' <summary>The store's component schema objects, each as "OBID SchemaRevVer", after MMSImportSchemas by the superuser.</summary>
+    Private Function SchemaAfterImport(ByVal pstrData As String) As String()
+        Dim strStored As String = WriteRequest("GetObjByUIDAndDomain", "<UID>MMSComponentCore</UID><DomainUID>SCHEMA</DomainUID>")
+        Dim objReply As XmlElement = ReplyOf(RunStartAs("superuser", 0, pstrData, WriteRequest("MMSImportSchemas", ""), strStored), strStored)
+        Return objReply.SelectNodes("Container/CompSchema").Cast(Of XmlNode)().Select(
+            Function(o) o.SelectSingleNode("IObject/@OBID").Value & " " & o.SelectSingleNode("ISchemaObj/@SchemaRevVer").Value).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub ImportSchemasLoadsTheComponentSchemaOnANewStoreAndFindsItUpToDateNext()
+        Dim colLoaded As String() = SchemaAfterImport(WriteSchemaData())
+
+        Assert.EndsWith(" 01.00", colLoaded.Single())
+        Assert.Equal(colLoaded, SchemaAfterImport(Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub ImportSchemasBringsAnOlderStoreUpToTheFileAndLeavesANewerOne()
+        Assert.EndsWith(" 01.00", SchemaAfterImport(WriteSchemaData("00.09")).Single())
+        File.Delete(Path.Combine(mstrFolder, "store.db"))
+
+        Assert.EndsWith(" 01.01", SchemaAfterImport(WriteSchemaData("01.01")).Single())
     End Sub
 
 #End Region

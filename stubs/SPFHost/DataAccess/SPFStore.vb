@@ -460,15 +460,16 @@ Namespace SPF.Server.DataAccess
 
         ''' <summary>
         ''' Replaces the schema's own rows (domain SCHEMA) by those of the schema loaded: class, interface,
-        ''' property, rel and graph defs as objects, joined by Realizes, Exposes and Implies.
+        ''' property, rel and graph defs as objects, joined by Realizes, Exposes and Implies. The component
+        ''' schemas (CompSchema, of the same domain) are the store's, brought up by their own update, and stay.
         ''' </summary>
         Friend Sub WriteSchema()
             BeginTransaction()
             Try
                 For Each lstrTable As String In {"OBJPR", "OBJIF"}
-                    Run("DELETE FROM SCHEMA" & lstrTable & " WHERE OBJOBID IN (SELECT OBID FROM SCHEMAOBJ WHERE DOMAINUID = 'SCHEMA')")
+                    Run("DELETE FROM SCHEMA" & lstrTable & " WHERE OBJOBID IN (SELECT OBID FROM SCHEMAOBJ WHERE DOMAINUID = 'SCHEMA' AND OBJDEFUID <> 'CompSchema')")
                 Next
-                Run("DELETE FROM SCHEMAOBJ WHERE DOMAINUID = 'SCHEMA'")
+                Run("DELETE FROM SCHEMAOBJ WHERE DOMAINUID = 'SCHEMA' AND OBJDEFUID <> 'CompSchema'")
                 Run("DELETE FROM SCHEMAREL WHERE DOMAINUID = 'SCHEMA'")
                 mcolObjects.Clear()
                 Dim lcolItems As New Dictionary(Of String, IObjectDefault)(StringComparer.Ordinal)
