@@ -550,7 +550,9 @@ Public Class Api002PartTwoTests
 
     <Fact>
     Public Sub ValidateUserRefusesALockedUserAndLeavesTheOthersToTheLicence()
-        ' The login first brings the new store up to the component schema the start put into the site's SPFFiles folder.
+        ' The login first brings the new store up to the component schema the start put into the site's SPFFiles folder,
+        ' in a new server process (the check marks itself done for the process).
+        GetType(SPF.Server.Utilities.MMSSchemaUtilities).GetField("mbSchemaChecked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, False)
         Dim strData As String = WriteData(Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben"" SPFPassword=""pw""/><IMMSOrg MMSOrgID=""ORG1""/><IMMSUser MMSUserIsLocked=""True""/>"),
             Obj("SPFLoginUser", "USR_carl", "", "<ISPFLoginUser SPFLoginName=""carl"" SPFPassword=""pw""/><IMMSOrg MMSOrgID=""ORG1""/>"))
         Dim strLogin As String = "<UserName>{0}</UserName><Password>pw</Password><SessionInfo><HostName>CMM-PC1</HostName><CalledFrom>MMSThickClient</CalledFrom></SessionInfo>"
@@ -561,6 +563,7 @@ Public Class Api002PartTwoTests
 
         Assert.Equal("MMS User ben is locked.", ReplyOf(strOutput, strLocked).InnerText)
         Assert.Equal("1568", ReplyOf(strOutput, strOpen).GetAttribute("Number"))
+        Assert.Equal("01.00", DirectCast(ObjectInStore("MMSComponentCore", "SCHEMA").SelectSingleNode("ISchemaObj"), XmlElement).GetAttribute("SchemaRevVer"))
     End Sub
 
     <Fact>
