@@ -149,6 +149,7 @@ Public Module modStart
         Dim lcolPlugInFiles As List(Of String) = ListSetting("PlugIns").Select(Function(f) Path.Combine(lstrPlugInFolder, f)).ToList()
         Dim lcolSchemaFiles As List(Of String) = ListSetting("SchemaFiles").Select(Function(f) FullPath(f)).ToList()
         SPFApplicationContext.Instance.Open(lstrStoreFile, lcolPlugInFiles, lcolSchemaFiles)
+        SPF.Server.Components.FileService.SPFVaults.Settings = mcolSettings
         mcolPlugIns = lcolPlugInFiles.Select(Function(f) Assembly.LoadFrom(f)).ToList()
 
         For Each lobjAssembly As Assembly In mcolPlugIns

@@ -1,5 +1,5 @@
 ' Stand-in for the engineering-data server: the file service. An upload puts the file in the file
-' service folder of the session (%TEMP%\SPFFileService\<session>), from where the file's
+' service folder of the session (<upload folder>\<session>, see SPFVaults), from where the file's
 ' MoveFileToVault takes it into the vault.
 Imports System.IO
 Imports SPF.Server.Context
@@ -11,7 +11,7 @@ Namespace SPF.Server.Components.FileService
         ''' <summary>The file service folder of the current session.</summary>
         Friend Shared ReadOnly Property SessionFolder As String
             Get
-                Return Path.Combine(Path.GetTempPath(), "SPFFileService", If(SPFRequestContext.Instance.SessionID, String.Empty))
+                Return Path.Combine(SPFVaults.UploadFolder, If(SPFRequestContext.Instance.SessionID, String.Empty))
             End Get
         End Property
 

@@ -177,11 +177,11 @@ Namespace SPF.Server.Schema.Interface.Default
         End Function
 
         Public Function GetNewVault(ByVal pobjAttachedObject As IObject) As ISPFVault Implements ISPFFile.GetNewVault
-            Throw New NotImplementedException("ISPFFile.GetNewVault: file vault and file service (plan item 7, no issue yet)")
+            Return SPF.Server.Components.FileService.SPFVaults.GetNewVault(pobjAttachedObject)
         End Function
 
         Public Sub MoveFileToVault(ByVal pobjVault As ISPFVault) Implements ISPFFile.MoveFileToVault
-            Throw New NotImplementedException("ISPFFile.MoveFileToVault: file vault and file service (plan item 7, no issue yet)")
+            SPF.Server.Components.FileService.SPFVaults.MoveFileToVault(Me, pobjVault)
         End Sub
 
         ''' <summary>The object holding the file (End 2 of its SPFFileComposition relationship).</summary>

@@ -184,7 +184,7 @@ Namespace SPF.Server.Schema.Interface.Default
         End Function
     End Class
 
-    ''' <summary>The ISPFVault layer of a vault: the folder holding its files.</summary>
+    ''' <summary>The ISPFVault layer of a vault: the folder holding its files, and its host (SPFVaults).</summary>
     Public Class ISPFVaultDefault
         Inherits InterfaceBase
         Implements ISPFVault
@@ -196,12 +196,12 @@ Namespace SPF.Server.Schema.Interface.Default
         Public ReadOnly Property SPFLocalPath As String Implements ISPFVault.SPFLocalPath
             Get
                 Dim lobjProperty As IProperty = Properties.Item("SPFLocalPath", False)
-                Return If(lobjProperty Is Nothing, Nothing, lobjProperty.ToDisplayValue())
+                Return SPF.Server.Components.FileService.SPFVaults.FolderOf(Me, If(lobjProperty Is Nothing, Nothing, lobjProperty.ToDisplayValue()))
             End Get
         End Property
 
         Public Function GetHost() As ISPFHost Implements ISPFVault.GetHost
-            Throw New NotImplementedException("ISPFVault.GetHost: file vault and file service (plan item 7, no issue yet)")
+            Return SPF.Server.Components.FileService.SPFVaults.GetHost()
         End Function
     End Class
 
