@@ -9,7 +9,7 @@ Friend Module StartData
     ''' <summary>
     ''' The start's settings for a test folder: the tests' App.config (the server's settings the project
     ''' reads, which the start writes into the site's web.config), the test's store and site, the plug-ins,
-    ''' the login user anna and the server's URL.
+    ''' the login user anna, the server's URL and the test's vaults.
     ''' </summary>
     Friend Function StartSettings(ByVal pstrFolder As String) As NameValueCollection
         Dim colSettings As New NameValueCollection(Configuration.ConfigurationManager.AppSettings)
@@ -20,6 +20,7 @@ Friend Module StartData
         colSettings("LoginUser") = "anna"
         colSettings("ServerURL") = "http://localhost/MMSServer/ServerRequest.asmx"
         colSettings("AppPath") = Path.Combine(pstrFolder, "SPFFiles", "Web", "Sites", "MMSServer")
+        colSettings("SPFVaultFolder") = Path.Combine(pstrFolder, "vaults")
         Return colSettings
     End Function
 

@@ -121,3 +121,23 @@ Namespace SPF.Server.Schema.Interface.Default
     End Class
 
 End Namespace
+
+Namespace SPF.Server.Schema.Interface.Default
+
+    ''' <summary>The ISPFFileType layer of a file type: the extension of its files.</summary>
+    Public Class ISPFFileTypeDefault
+        Inherits SPF.Server.Schema.Model.InterfaceBase
+        Implements ISPFFileType
+
+        Public Sub New(ByVal pblnInstantiateRequiredItems As Boolean)
+            MyBase.New("ISPFFileType", pblnInstantiateRequiredItems)
+        End Sub
+
+        Public ReadOnly Property SPFFileExtension As String Implements ISPFFileType.SPFFileExtension
+            Get
+                Return If(GetText("SPFFileExtension"), String.Empty)
+            End Get
+        End Property
+    End Class
+
+End Namespace
