@@ -492,14 +492,14 @@ Public Class Api002PartTwoTests
 
     <Fact>
     Public Sub PrepareMMSPictureFilesForViewPutsEachPictureFileInTheViewFolderForItsOwner()
-        Dim strVault As String = Path.Combine(mstrFolder, "vault")
+        Dim strVault As String = Path.Combine(mstrFolder, "vaults", "VLT_1")
         Directory.CreateDirectory(strVault)
         File.WriteAllText(Path.Combine(mstrFolder, "photo.jpg"), "photo")
         SPF.Utilities.FileUtilities.CompressFile(Path.Combine(mstrFolder, "photo.jpg"), Path.Combine(strVault, "v1.jpg"))
         File.Copy(Path.Combine(strVault, "v1.jpg"), Path.Combine(strVault, "v2.jpg"))
         Dim strPicture As String = "FIL_" & mstrSessionID
         Dim strData As String = WriteData(
-            Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSMachine", "MCH_2", "PL_A"), Obj("SPFVault", "VLT_1", "", "<ISPFVault SPFLocalPath=""" & strVault & """/>"),
+            Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSMachine", "MCH_2", "PL_A"), Obj("SPFVault", "VLT_1", ""),
             Obj("MMSFile", strPicture, "PL_A", "<IMMSFile MMSFileFileRole=""{5819E762-9376-42EC-A489-0DC77CDC0473}""/><ISPFFile SPFRemoteFileName=""v1.jpg""/>"),
             Obj("MMSFile", "FIL_Doc", "PL_A", "<IMMSFile MMSFileFileRole=""Document""/><ISPFFile SPFRemoteFileName=""v2.jpg""/>"),
             Rel("SPFFileComposition", strPicture, "MCH_1", "PL_A"), Rel("SPFFileVault", strPicture, "VLT_1", "PL_A"),
@@ -521,8 +521,14 @@ Public Class Api002PartTwoTests
     <Fact>
     Public Sub RunProgramDownloadTaskPublishesTheChosenProgramsOfEachMachineOfThem()
         Dim strPlant As String = "PL_" & mstrSessionID
+        Dim strVault As String = Path.Combine(mstrFolder, "vaults", "VLT_1")
+        Directory.CreateDirectory(strVault)
+        File.WriteAllText(Path.Combine(mstrFolder, "p1.prg"), "program 1")
+        SPF.Utilities.FileUtilities.CompressFile(Path.Combine(mstrFolder, "p1.prg"), Path.Combine(strVault, "v1.prg"))
         Dim strData As String = WriteData(Obj("SPFPlant", strPlant, "CF_ConfigurationTop"), Obj("MMSMachine", "MCH_1", strPlant),
-            Obj("MMSProgram", "PRG_1", strPlant, "<IMMSProgram MMSProgramProdRevUID=""REV-1""/>"), Obj("MMSProgram", "PRG_2", strPlant, "<IMMSProgram MMSProgramProdRevUID=""REV-1""/>"),
+            Obj("MMSProgram", "PRG_1", strPlant, "<IMMSProgram MMSProgramProdRevUID=""REV-1""/><ISPFFileComposition/>"), Obj("MMSProgram", "PRG_2", strPlant, "<IMMSProgram MMSProgramProdRevUID=""REV-1""/>"),
+            Obj("SPFVault", "VLT_1", ""), Obj("MMSFile", "FIL_1", strPlant, "<IMMSFile MMSFileFileRole=""Routine""/><ISPFFile SPFLocalFileName=""p1.prg"" SPFRemoteFileName=""v1.prg""/>"),
+            Rel("SPFFileComposition", "FIL_1", "PRG_1", strPlant), Rel("SPFFileVault", "FIL_1", "VLT_1", strPlant),
             Rel("MMSFactoryMachines", strPlant, "MCH_1", strPlant), Rel("MMSMachinePrograms", "MCH_1", "PRG_1", strPlant), Rel("MMSMachinePrograms", "MCH_1", "PRG_2", strPlant))
         Dim strRequest As String = WriteRequest("RunProgramDownloadTask", "<Object><MMSProgram><IObject UID=""PRG_1""/></MMSProgram></Object><FactoryUID>" & strPlant & "</FactoryUID>")
 
@@ -534,6 +540,7 @@ Public Class Api002PartTwoTests
             objContent.Load(Path.Combine(strFactoryFolder, "MCH_1", "content.xml"))
             Assert.Equal({"PRG_1"}, objContent.SelectNodes("PartPrograms/PartProgram/@Name").Cast(Of XmlNode)().Select(Function(n) n.Value).ToArray())
             Assert.Equal(strPlant, DirectCast(objContent.SelectSingleNode("PartPrograms/Machine"), XmlElement).GetAttribute("FactoryName"))
+            Assert.Equal("program 1", File.ReadAllText(Path.Combine(strFactoryFolder, "MCH_1", "PRG_1", "p1.prg")))
         Finally
             Directory.Delete(strFactoryFolder, True)
         End Try
@@ -589,11 +596,11 @@ Public Class Api002PartTwoTests
 
     <Fact>
     Public Sub GetFileInfoMeasuresTheFilesWithoutASizeFromTheVault()
-        Dim strVault As String = Path.Combine(mstrFolder, "vault")
+        Dim strVault As String = Path.Combine(mstrFolder, "vaults", "VLT_1")
         Directory.CreateDirectory(strVault)
         File.WriteAllText(Path.Combine(mstrFolder, "a.txt"), "hello world")
         SPF.Utilities.FileUtilities.CompressFile(Path.Combine(mstrFolder, "a.txt"), Path.Combine(strVault, "v1.zip"))
-        Dim strData As String = WriteData(Obj("SPFVault", "VLT_1", "", "<ISPFVault SPFLocalPath=""" & strVault & """/>"),
+        Dim strData As String = WriteData(Obj("SPFVault", "VLT_1", ""),
             Obj("MMSFile", "FIL_1", "PL_A", "<ISPFFile SPFLocalFileName=""a.txt"" SPFRemoteFileName=""v1.zip""/>"),
             Obj("MMSFile", "FIL_2", "PL_A", "<ISPFFile SPFLocalFileName=""b.txt"" SPFRemoteFileName=""v2.zip"" SPFFileSizeInByte=""99""/>"),
             Rel("SPFFileVault", "FIL_1", "VLT_1", "PL_A"), Rel("SPFFileVault", "FIL_2", "VLT_1", "PL_A"))
