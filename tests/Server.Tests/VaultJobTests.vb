@@ -264,4 +264,24 @@ Public Class VaultJobTests
 
 #End Region
 
+#Region "Files"
+
+    <Fact>
+    Public Sub ADeletedFileFindsItsVaultBeforeTheDeleteAndLeavesItsVault()
+        PutInVault("r_p1.prg", "program 1")
+        PutInVault("r_p2.prg", "program 2")
+        Dim strData As String = WriteData(Obj("SPFPlant", "PL_Other", "CF_ConfigurationTop"), RoutineWithFile("PRG_1", "FIL_1", "p1.prg"),
+            Rel("MMSFactoryPrograms", mstrPlant, "PRG_1", mstrPlant),
+            Obj("MMSFile", "FIL_2", "PL_Other", "<ISPFFile SPFLocalFileName=""p2.prg"" SPFRemoteFileName=""r_p2.prg""/>"), Rel("SPFFileVault", "FIL_2", "VLT_A", "PL_Other"))
+        Dim strRequest As String = WriteRequest("MMSDeleteFactoryWithData", "<FactoryUID>" & mstrPlant & "</FactoryUID><DeleteTransition>Delete</DeleteTransition>", mstrPlant)
+
+        RunStart(0, "-data", strData, strRequest)
+
+        ' FIL_1 recorded no vault folder: its layer (ISPFFileDefault1) took it from its vault as it was deleted.
+        Assert.Equal({"r_p2.prg"}, Directory.GetFiles(VaultFolder()).Select(Function(f) Path.GetFileName(f)).ToArray())
+        Assert.Equal({"FIL_2>VLT_A"}, RelsInStore("SPFFileVault"))
+    End Sub
+
+#End Region
+
 End Class

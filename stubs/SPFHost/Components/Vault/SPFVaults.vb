@@ -6,6 +6,7 @@
 ' A file moved into a vault leaves the upload folder of the session for the vault's folder,
 ' compressed, under the remote name its file object records (a new one when it records none), and
 ' the file records the vault's folder and host; the caller relates it to the vault (SPFFileVault).
+' A deleted file's copy goes from the vault folder it records once the delete is committed.
 ' A vault of an object is that of its configuration item (SPFConfigurationItemVault), else that of
 ' the top configuration. The settings are the start's (handed over when it opens the server), else
 ' the process's appSettings.
@@ -109,6 +110,18 @@ Namespace SPF.Server.Components.FileService
 End Namespace
 
 Namespace SPF.Server.Schema.Interface.Default
+
+    Partial Public Class ISPFFileDefault
+
+        ''' <summary>A deleted file leaves its vault too: the copy in the vault folder it records goes when the delete is committed.</summary>
+        Public Overrides Sub OnDeleted(ByVal e As SPF.Server.Schema.Model.SuppressibleEventArgs)
+            MyBase.OnDeleted(e)
+            If String.IsNullOrEmpty(SPFFileVaultLocalPath) OrElse String.IsNullOrEmpty(SPFRemoteFileName) Then Return
+            Dim lstrVaultFile As String = Path.Combine(SPFFileVaultLocalPath, SPFRemoteFileName)
+            SPFRequestContext.Instance.Transaction.AfterCommit(Sub() File.Delete(lstrVaultFile))
+        End Sub
+
+    End Class
 
     ''' <summary>The ISPFHost layer of a host: the file service of this machine (SPFVaults.GetHost).</summary>
     Public Class ISPFHostDefault
