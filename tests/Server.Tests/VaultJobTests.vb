@@ -164,20 +164,21 @@ Public Class VaultJobTests
     <Fact>
     Public Sub AssetDataLoaderStoresTheReportWithItsFileInTheVaultAndInTheFactorysReports()
         WriteFile(SessionFolder, "r1.csv", "part;1.0")
-        Dim strData As String = WriteData(Obj("MMSMachine", "MCH_2", mstrPlant), Rel("MMSFactoryMachines", mstrPlant, "MCH_2", mstrPlant))
-        Dim strCount As String = "<QueryCount>1</QueryCount><MachineUID>MCH_2</MachineUID>"
+        Dim strData As String = WriteData()
+        Dim strCount As String = "<QueryCount>2</QueryCount>"
         Dim strBefore As String = WriteRequest("MMSWebGetReportDataCount", strCount, mstrPlant)
         Dim strRequest As String = WriteRequest("MMSAssetDataLoader", "<FactoryName>" & mstrPlant & "</FactoryName><MachineName>MCH_1</MachineName>" &
             "<MachineStatusRecord StatusType=""Report""><User Name=""anna""/><Routine Name=""PRG_1""/>" &
-            "<Report Name=""r1.csv"" Time=""2024/03/05-10:30:00:000"" InTolCount=""5"" SerialNo=""S9""/></MachineStatusRecord>")
+            "<Report Name=""r1.csv"" Time=""2024/03/05-10:30:00:000"" InTolCount=""5"" SerialNo=""S9""/><Report Time=""2024/03/05-10:30:00:000""/></MachineStatusRecord>")
         Dim strAfter As String = WriteRequest("MMSWebGetReportDataCount", strCount, mstrPlant)
 
         Dim strOutput As String = RunStart(0, "-data", strData, strBefore, strRequest, strAfter)
 
-        ' The factory's reports of the cache: none before, then the new one (of MCH_1 too, as the cache keeps no machine).
+        ' The factory's reports kept by the cache: none before, then the two new ones (the one without a file too, which the store's query for reports with files would not find).
         Dim strReportName As String = "anna--MCH_1--PRG_1--0--5--0--S9--20240305103000--0.csv"
         Assert.Empty(ReplyOf(strOutput, strBefore).SelectNodes("Container/MMSReport"))
-        Assert.Equal({strReportName}, ReplyOf(strOutput, strAfter).SelectNodes("Container/MMSReport/IMMSReport/@MMSReportReportFile").Cast(Of XmlNode)().Select(Function(n) n.Value).ToArray())
+        Assert.Equal({"anna--MCH_1--PRG_1--0--0--0----20240305103000--1", strReportName},
+            ReplyOf(strOutput, strAfter).SelectNodes("Container/MMSReport/IMMSReport/@MMSReportReportFile").Cast(Of XmlNode)().Select(Function(n) n.Value).OrderBy(Function(n) n, StringComparer.Ordinal).ToArray())
         Dim colFiles As String() = RelsInStore("SPFFileComposition")
         Assert.Single(colFiles)
         Dim strFileUID As String = colFiles(0).Split(">"c)(0)
