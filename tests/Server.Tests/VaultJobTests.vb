@@ -24,7 +24,7 @@ Public Class VaultJobTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each strFolder As String In {mstrFolder, SessionFolder, ViewFolder("MMSData"), ViewFolder("MMSDataProcessed"), ViewFolder("MMSDataFailed"), ViewFolder("MMSPrograms")}
+        For Each strFolder As String In {mstrFolder, SessionFolder, Path.Combine(Path.GetTempPath(), "SPFFileService", mstrSessionID), ViewFolder("MMSData"), ViewFolder("MMSDataProcessed"), ViewFolder("MMSDataFailed"), ViewFolder("MMSPrograms")}
             Try
                 If Directory.Exists(strFolder) Then Directory.Delete(strFolder, True)
             Catch ex As IOException
