@@ -150,6 +150,7 @@ Public Module modStart
         Dim lcolSchemaFiles As List(Of String) = ListSetting("SchemaFiles").Select(Function(f) FullPath(f)).ToList()
         If Not String.IsNullOrEmpty(mcolSettings("AppPath")) Then PutModels(lstrPlugInFolder, SettingPath("AppPath"))
         SPFApplicationContext.Instance.Open(lstrStoreFile, lcolPlugInFiles, lcolSchemaFiles)
+        SPF.Server.Components.FileService.SPFVaults.Settings = mcolSettings
         mcolPlugIns = lcolPlugInFiles.Select(Function(f) Assembly.LoadFrom(f)).ToList()
 
         For Each lobjAssembly As Assembly In mcolPlugIns
