@@ -223,7 +223,10 @@ Public Class SPFStartTests
         Dim strRequest As String = WriteRequest("task.xml", "<Query API=""GetObjByUIDAndDomain""><UID>TSK_Due</UID><DomainUID>ADMIN</DomainUID></Query>")
         Dim strOutput As String = Nothing
 
-        Dim intExit As Integer = RunStart(strOutput, "-data", strData, "-poll", "CalibrationScheduler")
+        ' The poll comes in a later run than the data, as the scheduler polls a store loaded before.
+        Dim intExit As Integer = RunStart(strOutput, "-data", strData)
+        Assert.True(intExit = 0, "Exit code " & intExit & ":" & Environment.NewLine & strOutput)
+        intExit = RunStart(strOutput, "-poll", "CalibrationScheduler")
         Assert.True(intExit = 0, "Exit code " & intExit & ":" & Environment.NewLine & strOutput)
         Dim objPoll As XmlElement = ReplyOf(strOutput, "poll")
         Assert.Equal({"TSK_Due"}, objPoll.SelectNodes("Task/@UID").Cast(Of XmlNode)().Select(Function(n) n.Value).ToArray())

@@ -466,11 +466,16 @@ Namespace SPF.Server.DataAccess
         Friend Sub WriteSchema()
             BeginTransaction()
             Try
+                ' A schema item keeps the OBID it had, and only the relationships written here are written
+                ' anew, so that what the store relates to a schema item (a task's interface def's
+                ' SPFInterfaceDefScheduler relationship, which the scheduler's SQL joins) stays.
+                mcolSchemaOBIDs = Query("SELECT OBJDEFUID, OBJUID, OBID FROM SCHEMAOBJ WHERE DOMAINUID = 'SCHEMA' AND OBJDEFUID <> 'CompSchema'").Rows.Cast(Of DataRow)().
+                    GroupBy(Function(r) CStr(r("OBJDEFUID")) & "." & CStr(r("OBJUID"))).ToDictionary(Function(g) g.Key, Function(g) CStr(g.First()("OBID")))
                 For Each lstrTable As String In {"OBJPR", "OBJIF"}
                     Run("DELETE FROM SCHEMA" & lstrTable & " WHERE OBJOBID IN (SELECT OBID FROM SCHEMAOBJ WHERE DOMAINUID = 'SCHEMA' AND OBJDEFUID <> 'CompSchema')")
                 Next
                 Run("DELETE FROM SCHEMAOBJ WHERE DOMAINUID = 'SCHEMA' AND OBJDEFUID <> 'CompSchema'")
-                Run("DELETE FROM SCHEMAREL WHERE DOMAINUID = 'SCHEMA'")
+                Run("DELETE FROM SCHEMAREL WHERE DOMAINUID = 'SCHEMA' AND DEFUID IN ('Realizes', 'Exposes', 'Implies')")
                 mcolObjects.Clear()
                 Dim lcolItems As New Dictionary(Of String, IObjectDefault)(StringComparer.Ordinal)
                 For Each lobjClassDef As ClassDefInfo In SchemaDefinitions.ClassDefs
@@ -508,8 +513,13 @@ Namespace SPF.Server.DataAccess
             End Try
         End Sub
 
+        ''' <summary>The OBID of each schema item (by class def and UID) the store held when the schema was written anew.</summary>
+        Private mcolSchemaOBIDs As Dictionary(Of String, String)
+
         Private Function WriteSchemaItem(ByVal pstrClassDefUID As String, ByVal pstrUID As String, ByVal ParamArray parrValues As String()) As IObjectDefault
             Dim lobjCore As IObjectDefault = SchemaDefinitions.NewObject(pstrClassDefUID)
+            Dim lstrOBID As String = Nothing
+            If mcolSchemaOBIDs.TryGetValue(pstrClassDefUID & "." & pstrUID, lstrOBID) Then lobjCore.OBID = lstrOBID
             lobjCore.UID = pstrUID
             lobjCore.Name = pstrUID
             lobjCore.DomainUID = "SCHEMA"
