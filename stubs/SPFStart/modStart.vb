@@ -143,6 +143,7 @@ Public Module modStart
         ' What the server's process has: TEMP (a Windows process always does) and the web site's folder (HttpRuntime.AppDomainAppPath).
         If String.IsNullOrEmpty(Environment.GetEnvironmentVariable("TEMP")) Then Environment.SetEnvironmentVariable("TEMP", Path.GetTempPath())
         If Not String.IsNullOrEmpty(mcolSettings("AppPath")) Then OpenSite(SettingPath("AppPath"))
+        If String.Equals(mcolSettings("MMSWebService"), "True", StringComparison.OrdinalIgnoreCase) Then mobjOut.WriteLine(MMSWebServiceStandIn.Start(mcolSettings("FileServiceDirectory")))
         Dim lstrStoreFile As String = SettingPath("StoreFile")
         Directory.CreateDirectory(Path.GetDirectoryName(lstrStoreFile))
         Dim lstrPlugInFolder As String = SettingPath("PlugInFolder")

@@ -1,0 +1,132 @@
+Imports System.Collections.Specialized
+Imports System.IO
+Imports System.Xml
+Imports SPF.Server.Context
+Imports SPF.Server.Utilities
+Imports Xunit
+
+''' <summary>
+''' The machines' records (issue 13) run through the server stand-in's start as the server runs them:
+''' the pulses a machine sends to the file service's MMSWebService (its stand-in, run by the start),
+''' every record kind of the machine data loading (MMSAssetDataLoader) and of the asset management
+''' (MMSAssetManagement) with what they leave in the store, and the tasks of the MMS scheduler's poll.
+''' </summary>
+Public Class MachineRecordJobTests
+    Implements IDisposable
+
+    Private ReadOnly mstrFolder As String = Path.Combine(Path.GetTempPath(), "MachineRecordJobTests", Guid.NewGuid().ToString("N"))
+    Private ReadOnly mstrSessionID As String = Guid.NewGuid().ToString("N")
+    ''' <summary>The request URL of the runs: its host is the file service's host, on loopback.</summary>
+    Private Const ServerURL As String = "http://127.0.0.1/MMSServer/ServerRequest.asmx"
+
+    Public Sub New()
+        Directory.CreateDirectory(mstrFolder)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Directory.Delete(mstrFolder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+#Region "Helpers"
+
+    ''' <summary>The top configuration, the login user anna, the plant PL_A and its machine MCH_1 (named CMM1); the items given follow.</summary>
+    Private Function WriteData(ByVal ParamArray parrItems As String()) As String
+        Dim strFile As String = Path.Combine(mstrFolder, "data.xml")
+        File.WriteAllText(strFile, "<Container>" &
+            Obj("SPFConfiguration", "CF_ConfigurationTop", "") &
+            Obj("SPFLoginUser", "USR_anna", "", "<ISPFLoginUser SPFLoginName=""anna""/><IMMSOrg MMSOrgID=""ORG1""/>") &
+            Obj("SPFPlant", "PL_A", "CF_ConfigurationTop") &
+            "<MMSMachine><IObject UID=""MCH_1"" Name=""CMM1"" Config=""PL_A""/></MMSMachine>" & Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A") &
+            String.Join("", parrItems) & "</Container>")
+        Return strFile
+    End Function
+
+    ''' <summary>A request file for the API with the elements given.</summary>
+    Private Function WriteRequest(ByVal pstrApi As String, ByVal pstrElements As String, Optional ByVal pstrConfig As String = "") As String
+        Dim strFile As String = Path.Combine(mstrFolder, pstrApi & Guid.NewGuid().ToString("N").Substring(0, 6) & ".xml")
+        File.WriteAllText(strFile, "<Query API=""" & pstrApi & """" & If(pstrConfig = "", "", " Config=""" & pstrConfig & """") & ">" & pstrElements & "</Query>")
+        Return strFile
+    End Function
+
+    ''' <summary>A record of the machine data loader for CMM1 of PL_A.</summary>
+    Private Function WriteRecord(ByVal pstrStatusType As String, ByVal pstrContent As String) As String
+        Return WriteRequest("MMSAssetDataLoader", "<FactoryName>PL_A</FactoryName><MachineName>CMM1</MachineName>" &
+            "<MachineStatusRecord StatusType=""" & pstrStatusType & """>" & pstrContent & "</MachineStatusRecord>")
+    End Function
+
+    ''' <summary>A status of the asset management for MCH_1 of PL_A by anna.</summary>
+    Private Function WriteStatus(ByVal pstrStatusType As String, ByVal pstrUID As String, Optional ByVal pstrMore As String = "") As String
+        Return WriteRequest("MMSAssetManagement", "<FactoryUID>PL_A</FactoryUID><StatusType>" & pstrStatusType & "</StatusType><MachineUID>MCH_1</MachineUID>" &
+            "<UID>" & pstrUID & "</UID><UserUID>USR_anna</UserUID>" & pstrMore)
+    End Function
+
+    ''' <summary>Runs the start (in the session of the test, its file service on) on the store of the test folder; asserts the number of failed requests.</summary>
+    Private Function RunStart(ByVal pintFailures As Integer, ByVal ParamArray parrArguments As String()) As String
+        Dim colSettings As NameValueCollection = StartSettings(mstrFolder)
+        colSettings("SessionID") = mstrSessionID
+        colSettings("ServerURL") = ServerURL
+        colSettings("MMSWebService") = "True"
+        Using objOut As New StringWriter()
+            Dim intExit As Integer = SPFStart.modStart.Run(parrArguments, colSettings, objOut)
+            Assert.True(intExit = pintFailures, "Exit code " & intExit & ":" & Environment.NewLine & objOut.ToString())
+            Return objOut.ToString()
+        End Using
+    End Function
+
+    ''' <summary>What the start printed for the request file: the XML after its "== file" line.</summary>
+    Private Shared Function ReplyOf(ByVal pstrOutput As String, ByVal pstrRequestFile As String) As XmlElement
+        Dim intStart As Integer = pstrOutput.IndexOf("== " & pstrRequestFile & ":", StringComparison.Ordinal)
+        Assert.True(intStart >= 0, "No reply of " & pstrRequestFile & " in:" & Environment.NewLine & pstrOutput)
+        intStart = pstrOutput.IndexOf(ControlChars.Lf, intStart) + 1
+        Dim intEnd As Integer = pstrOutput.IndexOf(ControlChars.Lf & "== ", intStart, StringComparison.Ordinal)
+        Dim objDocument As New XmlDocument()
+        objDocument.LoadXml(If(intEnd < 0, pstrOutput.Substring(intStart), pstrOutput.Substring(intStart, intEnd - intStart)))
+        Return objDocument.DocumentElement
+    End Function
+
+    ''' <summary>A new request context on the store after a run (configuration ignored, the runs' request URL).</summary>
+    Private Shared Sub BeginCheck()
+        Dim objContext As SPFRequestContext = SPFRequestContext.BeginRequest(New RequestDocument())
+        objContext.IgnoreConfiguration = True
+        objContext.RequestUrl = New Uri(ServerURL)
+    End Sub
+
+    ''' <summary>The stored object of the UID (after a run), or Nothing.</summary>
+    Private Shared Function Stored(ByVal pstrUID As String) As SPF.Server.Schema.Interface.Generated.IObject
+        BeginCheck()
+        Dim colFound As SPF.Server.Schema.Collections.IObjectDictionary = SPFRequestContext.Instance.QueryRequest.RunByUID(pstrUID)
+        Return If(colFound.Count = 0, Nothing, colFound(0))
+    End Function
+
+#End Region
+
+#Region "Pulses"
+
+    ''' <summary>
+    ''' A SERVERCONNECTION record and SendAliveMessage reach the file service at the URL the code
+    ''' builds; its MachinesStatus then answers each machine's last pulse (the record's time, or the
+    ''' time it came), and nothing for a machine that sent none.
+    ''' </summary>
+    <Fact>
+    Public Sub PulsesReachTheFileServiceWhichAnswersEachMachinesLastPulse()
+        Dim strData As String = WriteData("<MMSMachine><IObject UID=""MCH_2"" Name=""CMM2"" Config=""PL_A""/></MMSMachine>", Rel("MMSFactoryMachines", "PL_A", "MCH_2", "PL_A"),
+            "<MMSMachine><IObject UID=""MCH_3"" Name=""CMM3"" Config=""PL_A""/></MMSMachine>", Rel("MMSFactoryMachines", "PL_A", "MCH_3", "PL_A"))
+        Dim strPulse As String = WriteRecord("SERVERCONNECTION", "<Connect Time=""2024/03/05-08:00:00:000""/>")
+        Dim strAlive As String = WriteRequest("MMSAssetManagement", "<FactoryUID>PL_A</FactoryUID><StatusType>SendAliveMessage</StatusType><MachineUID>MCH_2</MachineUID><UserUID>USR_anna</UserUID>")
+        Dim datBefore As DateTime = DateTime.Now.AddSeconds(-1)
+
+        RunStart(0, "-data", strData, strPulse, strAlive)
+
+        Dim objStatus As New MMSMachineStatusUtilities()
+        Assert.Equal("2024/03/05-08:00:00:000", objStatus.GetMachineLastPulse(Stored("MCH_1")))
+        Dim datAlive As DateTime = DateTime.ParseExact(objStatus.GetMachineLastPulse(Stored("MCH_2")), "yyyy/MM/dd-HH:mm:ss:fff", Globalization.CultureInfo.InvariantCulture)
+        Assert.InRange(datAlive, datBefore, DateTime.Now)
+        Assert.Equal("", objStatus.GetMachineLastPulse(Stored("MCH_3")))
+    End Sub
+
+#End Region
+
+End Class
