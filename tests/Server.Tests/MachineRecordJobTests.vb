@@ -101,6 +101,26 @@ Public Class MachineRecordJobTests
         Return If(colFound.Count = 0, Nothing, colFound(0))
     End Function
 
+    ''' <summary>Whether the stored record has a real end time (the rule the records go by).</summary>
+    Private Shared Function Ended(ByVal pstrUID As String) As Boolean
+        Return MMSCommonUtilities.RecordHasEndingTime(Stored(pstrUID))
+    End Function
+
+    ''' <summary>The UIDs at End 2 of the stored object's relationships of the rel def, sorted.</summary>
+    Private Shared Function Ends(ByVal pstrUID As String, ByVal pstrRelDefUID As String) As String()
+        Return Stored(pstrUID).GetEnd1Relationships().GetRels(pstrRelDefUID).GetEnd2s().Cast(Of SPF.Server.Schema.Interface.Generated.IObject)().Select(Function(o) o.UID).OrderBy(Function(u) u, StringComparer.Ordinal).ToArray()
+    End Function
+
+    ''' <summary>The UIDs at End 1 of the stored object's relationships of the rel def, sorted.</summary>
+    Private Shared Function Starts(ByVal pstrUID As String, ByVal pstrRelDefUID As String) As String()
+        Return Stored(pstrUID).GetEnd2Relationships().GetRels(pstrRelDefUID).GetEnd1s().Cast(Of SPF.Server.Schema.Interface.Generated.IObject)().Select(Function(o) o.UID).OrderBy(Function(u) u, StringComparer.Ordinal).ToArray()
+    End Function
+
+    ''' <summary>The display value of the stored object's property.</summary>
+    Private Shared Function Value(ByVal pstrUID As String, ByVal pstrInterfaceDefUID As String, ByVal pstrPropertyDefUID As String) As String
+        Return Stored(pstrUID).Interfaces(pstrInterfaceDefUID).Properties(pstrPropertyDefUID)?.ToDisplayValue()
+    End Function
+
 #End Region
 
 #Region "Pulses"
@@ -125,6 +145,101 @@ Public Class MachineRecordJobTests
         Dim datAlive As DateTime = DateTime.ParseExact(objStatus.GetMachineLastPulse(Stored("MCH_2")), "yyyy/MM/dd-HH:mm:ss:fff", Globalization.CultureInfo.InvariantCulture)
         Assert.InRange(datAlive, datBefore, DateTime.Now)
         Assert.Equal("", objStatus.GetMachineLastPulse(Stored("MCH_3")))
+    End Sub
+
+#End Region
+
+#Region "Asset management"
+
+    ''' <summary>
+    ''' The logins of the asset management: a user login, a machine login under it (the machine's
+    ''' linked-in), a login; each end closes its record, and the machine login's and the login's end
+    ''' log the machine out.
+    ''' </summary>
+    <Fact>
+    Public Sub AssetManagementLoginsOpenAndCloseTheirRecordsAndTheMachinesLinkedIn()
+        Dim arrRequests As String() = {
+            WriteStatus("StartUserLogin", "ULOG"),
+            WriteStatus("StartMachineLogin", "MLOG", "<LoginUID>ULOG</LoginUID><LoginRecordType>Machine</LoginRecordType>"),
+            WriteStatus("EndMachineLogin", "MLOG"), WriteStatus("EndUserLogin", "ULOG"),
+            WriteStatus("StartLogin", "LOG"), WriteStatus("EndLogin", "LOG")}
+
+        RunStart(0, {"-data", WriteData()}.Concat(arrRequests.Take(2)).ToArray())
+        Dim arrLinkedIn As String() = Starts("MCH_1", "MMSLinkedInMachine")
+        Assert.Equal(1, arrLinkedIn.Length)
+        Assert.Equal({"MLOG"}, Ends(arrLinkedIn(0), "MMSLinkedInLoginRecord"))
+        Assert.Equal({"MLOG"}, Ends("ULOG", "MMSUserLoginMachineLogins"))
+        Assert.Equal({"USR_anna"}, Ends("ULOG", "MMSLoginRecordUser"))
+        Assert.False(Ended("ULOG") OrElse Ended("MLOG"))
+        RunStart(0, arrRequests.Skip(2).ToArray())
+
+        Assert.True(Ended("ULOG") AndAlso Ended("MLOG") AndAlso Ended("LOG"))
+        Assert.Equal({"MCH_1"}, Ends("LOG", "MMSLoginRecordMachine"))
+        Assert.Null(Stored(arrLinkedIn(0)))
+        Assert.Empty(Starts("MCH_1", "MMSLinkedInMachine"))
+        Dim strToday As String = DateTime.Now.ToString("yyyyMMdd")
+        Assert.Equal({strToday}, Ends("MCH_1", "MMSMachineUtilization").Select(Function(u) Value(u, "IMMSUtilization", "MMSUtilizationDateID")).ToArray())
+        Assert.Equal({strToday}, Ends("USR_anna", "MMSUserUserUtilization").Select(Function(u) Value(u, "IMMSUserUtilization", "MMSUserUtilizationDateID")).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' The runs of a login: an execute of a routine with its idle time and an exception, then an
+    ''' execute of a local routine; each end closes its record, and the records hang under the execute
+    ''' and the login; the linked-in shows the running routine while it runs.
+    ''' </summary>
+    <Fact>
+    Public Sub AssetManagementExecutesOpenAndCloseTheirRecordsUnderTheLogin()
+        Dim strData As String = WriteData(Obj("MMSProgram", "PRG_1", "PL_A", "<IMMSProgram MMSProgramProdRevUID=""PR_1""/>"), Rel("MMSFactoryPrograms", "PL_A", "PRG_1", "PL_A"))
+        Dim arrStart As String() = {WriteStatus("StartLogin", "LOG"),
+            WriteStatus("StartExecute", "EXE_1", "<LoginUID>LOG</LoginUID><RoutineUID>PRG_1</RoutineUID>"),
+            WriteStatus("StartExecuteIdle", "IDL_1", "<ExecuteUID>EXE_1</ExecuteUID>"),
+            WriteStatus("StartExecuteException", "EXC_1", "<ExecuteUID>EXE_1</ExecuteUID><ExceptionMessage>Probe crash</ExceptionMessage>")}
+        Dim arrEnd As String() = {WriteStatus("EndExecuteIdle", "IDL_1"), WriteStatus("EndExecuteException", "EXC_1"), WriteStatus("EndExecute", "EXE_1"),
+            WriteStatus("StartExecuteLocal", "EXE_2", "<LoginUID>LOG</LoginUID><RoutineName>Local part</RoutineName>"), WriteStatus("EndExecute", "EXE_2")}
+
+        RunStart(0, {"-data", strData}.Concat(arrStart).ToArray())
+        Dim strLinkedIn As String = Starts("MCH_1", "MMSLinkedInMachine").Single()
+        Assert.Equal("PRG_1", Value(strLinkedIn, "IMMSLinkedIn", "MMSLinkedInRoutineName"))
+        Assert.False(Ended("EXE_1") OrElse Ended("IDL_1") OrElse Ended("EXC_1"))
+        RunStart(0, arrEnd)
+
+        Assert.True(Ended("EXE_1") AndAlso Ended("IDL_1") AndAlso Ended("EXC_1") AndAlso Ended("EXE_2"))
+        Assert.False(Ended("LOG"))
+        Assert.Equal({"PRG_1"}, Ends("EXE_1", "MMSExecuteProgram"))
+        Assert.Equal({"IDL_1"}, Ends("EXE_1", "MMSExecuteExecuteIdle"))
+        Assert.Equal({"EXC_1"}, Ends("EXE_1", "MMSExecuteException"))
+        Assert.Equal("Local part", Value("EXE_2", "IMMSExecuteRecord", "MMSExecuteRecordRoutineName"))
+        Assert.Equal({"EXE_1", "EXE_2"}, Ends("LOG", "MMSLoginRecordExecuteRecord"))
+    End Sub
+
+    ''' <summary>
+    ''' What a logged-in machine goes through besides runs: a general exception, a service and a use
+    ''' (each a record under the login and the machine, shown on the linked-in while it lasts);
+    ''' each end closes its record.
+    ''' </summary>
+    <Fact>
+    Public Sub AssetManagementExceptionServiceAndUseOpenAndCloseTheirRecords()
+        Dim arrStart As String() = {WriteStatus("StartLogin", "LOG"),
+            WriteStatus("StartGeneralException", "GEX", "<LoginUID>LOG</LoginUID><ExceptionMessage>Air pressure low</ExceptionMessage>"),
+            WriteStatus("StartService", "SRV", "<LoginUID>LOG</LoginUID><ServiceMessage>Filter change</ServiceMessage>"),
+            WriteStatus("StartUsing", "USE", "<LoginUID>LOG</LoginUID><UsingPurpose>Teaching</UsingPurpose>")}
+        Dim arrEnd As String() = {WriteStatus("EndGeneralException", "GEX"), WriteStatus("EndService", "SRV"), WriteStatus("EndUsing", "USE")}
+
+        RunStart(0, {"-data", WriteData()}.Concat(arrStart).ToArray())
+        Dim strLinkedIn As String = Starts("MCH_1", "MMSLinkedInMachine").Single()
+        Assert.Equal("Air pressure low", Value(strLinkedIn, "IMMSLinkedIn", "MMSLinkedInException"))
+        Assert.Equal("Teaching", Value(strLinkedIn, "IMMSLinkedIn", "MMSLinkedInUsingPurpose"))
+        Assert.False(Ended("GEX") OrElse Ended("SRV") OrElse Ended("USE"))
+        RunStart(0, arrEnd)
+
+        Assert.True(Ended("GEX") AndAlso Ended("SRV") AndAlso Ended("USE"))
+        Assert.Equal({"GEX"}, Ends("LOG", "MMSLoginRecordException"))
+        Assert.Equal({"SRV"}, Ends("LOG", "MMSLoginRecordService"))
+        Assert.Equal({"USE"}, Ends("LOG", "MMSLoginUsingRecord"))
+        Assert.Equal({"SRV"}, Ends("MCH_1", "MMSMachineInService"))
+        Assert.Equal({"USE"}, Ends("MCH_1", "MMSMachineUsingRecord"))
+        Assert.Equal("Filter change", Value("SRV", "IMMSInService", "MMSInServiceContent"))
+        Assert.Equal("", Value(strLinkedIn, "IMMSLinkedIn", "MMSLinkedInUsingPurpose"))
     End Sub
 
 #End Region
