@@ -242,6 +242,36 @@ Public Class MachineRecordJobTests
         Assert.Equal("", Value(strLinkedIn, "IMMSLinkedIn", "MMSLinkedInUsingPurpose"))
     End Sub
 
+    ''' <summary>
+    ''' A machine shut down ends the run and the login open on it and logs it out. A login forced
+    ''' onto a machine another live session holds first returns that session's licence, which the
+    ''' licence server refuses (it gave none out): the other session keeps the machine.
+    ''' </summary>
+    <Fact>
+    Public Sub ShutdownEndsWhatIsOpenOnTheMachineAndAForcedLoginNeedsTheOtherSessionsLicenceBack()
+        Dim strOtherSession As String = Guid.NewGuid().ToString("N")
+        SPFApplicationContext.Instance.SessionStateService.AddSessionState(strOtherSession,
+            "<Session><SPFLoginUser><ISPFLoginUser SPFLoginName=""ben""/></SPFLoginUser><ClientHostName>CMM-PC7</ClientHostName><CalledFrom>MMSThickClient</CalledFrom></Session>")
+        Dim strData As String = WriteData(Obj("MMSProgram", "PRG_1", "PL_A", "<IMMSProgram MMSProgramProdRevUID=""PR_1""/>"),
+            "<MMSMachine><IObject UID=""MCH_2"" Name=""CMM2"" Config=""PL_A""/></MMSMachine>", Rel("MMSFactoryMachines", "PL_A", "MCH_2", "PL_A"),
+            Obj("MMSLinkedIn", "LI_Other", "PL_A", "<IMMSLinkedIn MMSLinkedInSessionID=""" & strOtherSession & """/>"), Rel("MMSLinkedInMachine", "LI_Other", "MCH_2", "PL_A"),
+            Obj("MMSLoginKindRecord", "LOG_Other", "PL_A", "<IMMSLoginKindRecord MMSLoginKindRecordStartTime=""2024/03/05-08:00:00:000""/>"),
+            Rel("MMSLinkedInLoginRecord", "LI_Other", "LOG_Other", "PL_A"), Rel("MMSLoginRecordMachine", "LOG_Other", "MCH_2", "PL_A"))
+        Dim strShutdown As String = WriteRequest("MMSAssetManagement", "<StatusType>ShutdownMachines</StatusType><MachineUID>MCH_1</MachineUID>")
+        Dim strForced As String = WriteRequest("MMSAssetManagement", "<FactoryUID>PL_A</FactoryUID><StatusType>StartLogin</StatusType><MachineUID>MCH_2</MachineUID>" &
+            "<UID>LOG_2</UID><UserUID>USR_anna</UserUID><ForceLogout>True</ForceLogout>")
+
+        Dim strOutput As String = RunStart(1, "-data", strData, WriteStatus("StartLogin", "LOG_1"),
+            WriteStatus("StartExecute", "EXE_1", "<LoginUID>LOG_1</LoginUID><RoutineUID>PRG_1</RoutineUID>"), strShutdown, strForced)
+
+        Assert.True(Ended("EXE_1") AndAlso Ended("LOG_1"))
+        Assert.Empty(Starts("MCH_1", "MMSLinkedInMachine"))
+        Assert.Equal("1353", ReplyOf(strOutput, strForced).GetAttribute("Number"))
+        Assert.False(Ended("LOG_Other"))
+        Assert.Equal({"LI_Other"}, Starts("MCH_2", "MMSLinkedInMachine"))
+        Assert.Null(Stored("LOG_2"))
+    End Sub
+
 #End Region
 
 End Class
