@@ -274,4 +274,90 @@ Public Class MachineRecordJobTests
 
 #End Region
 
+#Region "Machine data loading"
+
+    ''' <summary>
+    ''' The login records a machine sends: a user login, a machine login under it (the machine's
+    ''' linked-in), their logouts; each record takes the times it brings.
+    ''' </summary>
+    <Fact>
+    Public Sub DataLoaderLoginRecordsOpenAndCloseTheLoginsAtTheirTimes()
+        Dim arrLogins As String() = {
+            WriteRecord("USERLOGIN", "<GUID Value=""ULOG""/><StartRecord Time=""2024/03/05-08:00:00:000""/><User Name=""anna""/><Source Type=""Client""/>"),
+            WriteRecord("LOGIN", "<GUID Value=""MLOG""/><StartRecord Time=""2024/03/05-08:01:00:000""/><UserLogin GUID=""ULOG""/>")}
+        Dim arrLogouts As String() = {
+            WriteRecord("LOGOUT", "<GUID Value=""MLOG""/><EndRecord Time=""2024/03/05-09:00:00:000""/>"),
+            WriteRecord("USERLOGOUT", "<GUID Value=""ULOG""/><EndRecord Time=""2024/03/05-09:01:00:000""/>")}
+
+        RunStart(0, {"-data", WriteData()}.Concat(arrLogins).ToArray())
+        Dim strLinkedIn As String = Starts("MCH_1", "MMSLinkedInMachine").Single()
+        Assert.Equal({"MLOG"}, Ends(strLinkedIn, "MMSLinkedInLoginRecord"))
+        Assert.Equal({"MCH_1"}, Ends("MLOG", "MMSLoginRecordMachine"))
+        Assert.Equal("ULOG", Value("MLOG", "IMMSLoginMachineGroup", "MMSUserLoginUID"))
+        Assert.Equal({"USR_anna"}, Ends("ULOG", "MMSLoginRecordUser"))
+        Assert.Equal("Client", Value("ULOG", "IMMSLoginKindRecord", "MMSLoginKindRecordSource"))
+        Assert.False(Ended("ULOG") OrElse Ended("MLOG"))
+        RunStart(0, arrLogouts)
+
+        Assert.Equal("2024/03/05-09:00:00:000", Value("MLOG", "IMMSLoginKindRecord", "MMSLoginKindRecordEndTime"))
+        Assert.Equal("2024/03/05-09:01:00:000", Value("ULOG", "IMMSLoginKindRecord", "MMSLoginKindRecordEndTime"))
+        Assert.Null(Stored(strLinkedIn))
+    End Sub
+
+    ''' <summary>
+    ''' The records of what a logged-in machine does: a run with an error in it, a service, a general
+    ''' error; each start record opens its record under the login (the run's error under the run),
+    ''' each end record closes it at its time.
+    ''' </summary>
+    <Fact>
+    Public Sub DataLoaderExecuteServiceAndErrorRecordsOpenAndCloseTheirRecords()
+        Dim arrStarts As String() = {
+            WriteRecord("LOGIN", "<GUID Value=""LOG""/><StartRecord Time=""2024/03/05-08:00:00:000""/><User Name=""anna""/>"),
+            WriteRecord("EXECUTE", "<GUID Value=""EXE""/><StartRecord Time=""2024/03/05-08:10:00:000""/><Routine Name=""Housing""/><Login GUID=""LOG""/>"),
+            WriteRecord("ERROR", "<GUID Value=""ERR""/><StartRecord Time=""2024/03/05-08:12:00:000"" Description=""Probe crash""/><Execute GUID=""EXE""/>"),
+            WriteRecord("SERVICE", "<GUID Value=""SRV""/><StartRecord Time=""2024/03/05-09:00:00:000"" Description=""Filter change""/><Login GUID=""LOG""/>"),
+            WriteRecord("ERROR", "<GUID Value=""GEX""/><StartRecord Time=""2024/03/05-09:30:00:000"" Description=""Air pressure low""/><Login GUID=""LOG""/>")}
+        Dim arrEnds As String() = {
+            WriteRecord("ERROR", "<GUID Value=""ERR""/><EndRecord Time=""2024/03/05-08:13:00:000""/>"),
+            WriteRecord("EXECUTE", "<GUID Value=""EXE""/><EndRecord Time=""2024/03/05-08:20:00:000""/>"),
+            WriteRecord("SERVICE", "<GUID Value=""SRV""/><EndRecord Time=""2024/03/05-09:10:00:000""/>"),
+            WriteRecord("ERROR", "<GUID Value=""GEX""/><EndRecord Time=""2024/03/05-09:40:00:000""/>")}
+
+        RunStart(0, {"-data", WriteData()}.Concat(arrStarts).ToArray())
+        Assert.False(Ended("EXE") OrElse Ended("ERR") OrElse Ended("SRV") OrElse Ended("GEX"))
+        RunStart(0, arrEnds)
+
+        Assert.Equal("Housing", Value("EXE", "IMMSExecuteRecord", "MMSExecuteRecordRoutineName"))
+        Assert.Equal({"MCH_1"}, Ends("EXE", "MMSExecuteMachine"))
+        Assert.Equal({"EXE"}, Ends("LOG", "MMSLoginRecordExecuteRecord"))
+        Assert.Equal({"ERR"}, Ends("EXE", "MMSExecuteException"))
+        Assert.Equal({"GEX"}, Ends("LOG", "MMSLoginRecordException"))
+        Assert.Equal({"SRV"}, Ends("LOG", "MMSLoginRecordService"))
+        Assert.Equal({"SRV"}, Ends("MCH_1", "MMSMachineInService"))
+        Assert.Equal({"2024/03/05-08:13:00:000", "2024/03/05-08:20:00:000", "2024/03/05-09:10:00:000", "2024/03/05-09:40:00:000"},
+            {Value("ERR", "IMMSException", "MMSExceptionEndTime"), Value("EXE", "IMMSExecuteRecord", "MMSExecuteRecordEndTime"),
+             Value("SRV", "IMMSInService", "MMSInServiceEndTime"), Value("GEX", "IMMSException", "MMSExceptionEndTime")})
+        Assert.False(Ended("LOG"))
+    End Sub
+
+    ''' <summary>
+    ''' Records with a mistake the loading checks for are refused with its message and store nothing:
+    ''' a user login without a user name, a login on a machine the factory doesn't have.
+    ''' </summary>
+    <Fact>
+    Public Sub DataLoaderRefusesARecordWithoutUserNameOrOfAnUnknownMachine()
+        Dim strNoUser As String = WriteRecord("USERLOGIN", "<GUID Value=""ULOG""/><StartRecord Time=""2024/03/05-08:00:00:000""/><User/>")
+        Dim strUnknown As String = WriteRequest("MMSAssetDataLoader", "<FactoryName>PL_A</FactoryName><MachineName>CMM9</MachineName>" &
+            "<MachineStatusRecord StatusType=""LOGIN""><GUID Value=""MLOG""/><StartRecord Time=""2024/03/05-08:00:00:000""/><User Name=""anna""/></MachineStatusRecord>")
+
+        Dim strOutput As String = RunStart(2, "-data", WriteData(), strNoUser, strUnknown)
+
+        Assert.Equal("User name is required but is not given for UserLogin record.", ReplyOf(strOutput, strNoUser).InnerText)
+        Assert.Equal("Unable to find MMS Machine with IP/Name CMM9 in database", ReplyOf(strOutput, strUnknown).InnerText)
+        Assert.Null(Stored("ULOG"))
+        Assert.Null(Stored("MLOG"))
+    End Sub
+
+#End Region
+
 End Class

@@ -21,6 +21,7 @@ Namespace SPF.Server.Context
 
         Public Sub Commit()
             If mintDepth = 0 Then Return
+            If mintDepth = 1 Then TransactionCreatedValues.WriteValuesSetAfterCreate()
             mintDepth -= 1
             If mintDepth = 0 AndAlso SPFStore.IsOpen Then SPFStore.Current.CommitTransaction()
         End Sub
