@@ -360,4 +360,46 @@ Public Class MachineRecordJobTests
 
 #End Region
 
+#Region "MMS scheduler"
+
+    ''' <summary>
+    ''' A poll of the MMS scheduler processes its due, ready tasks only: the machine status check
+    ''' logs out the machine of an expired session (its open login ended, its linked-in gone) and
+    ''' leaves a live session's machine; the virtual factory task runs. A repeating task locked for
+    ''' over two hours is unlocked and made ready again (not run in that poll), one locked lately stays.
+    ''' </summary>
+    <Fact>
+    Public Sub MMSSchedulerPollRunsTheDueTasksAndUnlocksAStuckOne()
+        Dim strLiveSession As String = Guid.NewGuid().ToString("N")
+        SPFApplicationContext.Instance.SessionStateService.AddSessionState(strLiveSession, "<Session/>")
+        Dim strTask As String = "<ISPFSchedulerTask SPFSchTskStatus=""{0}"" SPFSchTskLocked=""{1}"" SPFSchTskStartDate=""{2}-08:00:00:000"" SPFSchTskFrequency=""2"" SPFSchTskFailureMsg=""{3}""/>"
+        Dim strLately As String = DateTime.UtcNow.AddMinutes(-10).ToString("yyyy/MM/dd-HH:mm:ss:fff")
+        Dim strData As String = WriteData(Obj("SPFScheduler", "MMSScheduler", ""),
+            Rel("SPFInterfaceDefScheduler", "IMMSMachineStatusCheckingTask", "MMSScheduler", ""), Rel("SPFInterfaceDefScheduler", "IMMSVirtualFactoryRunningTask", "MMSScheduler", ""),
+            Obj("MMSMachineStatusCheckingTask", "TSK_Status", "", String.Format(strTask, "e1SchdReady", "False", "2024/03/05", "")),
+            Obj("MMSVirtualFactoryRunningTask", "TSK_Virtual", "", String.Format(strTask, "e1SchdProcessFailed", "False", "2024/03/05", "") & "<IMMSVirtualFactoryRunningTask MMSTaskFactoryUID=""PL_A""/>"),
+            Obj("MMSVirtualFactoryRunningTask", "TSK_Later", "", String.Format(strTask, "e1SchdReady", "False", "2999/03/05", "")),
+            Obj("MMSVirtualFactoryRunningTask", "TSK_Stuck", "", String.Format(strTask, "e1SchdProcessing", "True", "2024/03/05", "Killed"), "CreationDate=""2024/03/05-08:00:00:000"""),
+            Obj("MMSVirtualFactoryRunningTask", "TSK_Busy", "", String.Format(strTask, "e1SchdProcessing", "True", "2024/03/05", ""), "CreationDate=""" & strLately & """"),
+            "<MMSMachine><IObject UID=""MCH_2"" Name=""CMM2"" Config=""PL_A""/></MMSMachine>", Rel("MMSFactoryMachines", "PL_A", "MCH_2", "PL_A"),
+            Obj("MMSLinkedIn", "LI_Gone", "PL_A", "<IMMSLinkedIn MMSLinkedInSessionID=""S_Gone""/>"), Rel("MMSLinkedInMachine", "LI_Gone", "MCH_1", "PL_A"),
+            Obj("MMSLoginKindRecord", "LOG_Gone", "PL_A", "<IMMSLoginKindRecord MMSLoginKindRecordStartTime=""2024/03/05-08:00:00:000""/>"),
+            Rel("MMSLinkedInLoginRecord", "LI_Gone", "LOG_Gone", "PL_A"), Rel("MMSLoginRecordMachine", "LOG_Gone", "MCH_1", "PL_A"),
+            Obj("MMSLinkedIn", "LI_Live", "PL_A", "<IMMSLinkedIn MMSLinkedInSessionID=""" & strLiveSession & """/>"), Rel("MMSLinkedInMachine", "LI_Live", "MCH_2", "PL_A"),
+            Obj("MMSLoginKindRecord", "LOG_Live", "PL_A", "<IMMSLoginKindRecord MMSLoginKindRecordStartTime=""2024/03/05-08:00:00:000""/>"),
+            Rel("MMSLinkedInLoginRecord", "LI_Live", "LOG_Live", "PL_A"), Rel("MMSLoginRecordMachine", "LOG_Live", "MCH_2", "PL_A"))
+
+        Dim objPoll As XmlElement = ReplyOf(RunStart(0, "-data", strData, "-poll", "MMSScheduler").Replace("== poll: MMSScheduler", "== poll:"), "poll")
+
+        Assert.Equal({"TSK_Status", "TSK_Virtual"}, objPoll.SelectNodes("Task/@UID").Cast(Of XmlNode)().Select(Function(n) n.Value).OrderBy(Function(u) u, StringComparer.Ordinal).ToArray())
+        Assert.True(Ended("LOG_Gone"))
+        Assert.Null(Stored("LI_Gone"))
+        Assert.False(Ended("LOG_Live"))
+        Assert.Equal({"LI_Live"}, Starts("MCH_2", "MMSLinkedInMachine"))
+        Assert.Equal({"False", "e1SchdReady", ""}, {Value("TSK_Stuck", "ISPFSchedulerTask", "SPFSchTskLocked"), Value("TSK_Stuck", "ISPFSchedulerTask", "SPFSchTskStatus"), Value("TSK_Stuck", "ISPFSchedulerTask", "SPFSchTskFailureMsg")})
+        Assert.Equal("True", Value("TSK_Busy", "ISPFSchedulerTask", "SPFSchTskLocked"))
+    End Sub
+
+#End Region
+
 End Class
