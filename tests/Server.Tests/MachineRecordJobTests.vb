@@ -278,13 +278,15 @@ Public Class MachineRecordJobTests
 
     ''' <summary>
     ''' The login records a machine sends: a user login, a machine login under it (the machine's
-    ''' linked-in), their logouts; each record takes the times it brings.
+    ''' linked-in; a run under it hangs under the user login too), their logouts; each record takes
+    ''' the times it brings.
     ''' </summary>
     <Fact>
     Public Sub DataLoaderLoginRecordsOpenAndCloseTheLoginsAtTheirTimes()
         Dim arrLogins As String() = {
             WriteRecord("USERLOGIN", "<GUID Value=""ULOG""/><StartRecord Time=""2024/03/05-08:00:00:000""/><User Name=""anna""/><Source Type=""Client""/>"),
-            WriteRecord("LOGIN", "<GUID Value=""MLOG""/><StartRecord Time=""2024/03/05-08:01:00:000""/><UserLogin GUID=""ULOG""/>")}
+            WriteRecord("LOGIN", "<GUID Value=""MLOG""/><StartRecord Time=""2024/03/05-08:01:00:000""/><UserLogin GUID=""ULOG""/>"),
+            WriteRecord("EXECUTE", "<GUID Value=""EXE""/><StartRecord Time=""2024/03/05-08:10:00:000""/><Routine Name=""Housing""/><Login GUID=""MLOG""/>")}
         Dim arrLogouts As String() = {
             WriteRecord("LOGOUT", "<GUID Value=""MLOG""/><EndRecord Time=""2024/03/05-09:00:00:000""/>"),
             WriteRecord("USERLOGOUT", "<GUID Value=""ULOG""/><EndRecord Time=""2024/03/05-09:01:00:000""/>")}
@@ -294,6 +296,7 @@ Public Class MachineRecordJobTests
         Assert.Equal({"MLOG"}, Ends(strLinkedIn, "MMSLinkedInLoginRecord"))
         Assert.Equal({"MCH_1"}, Ends("MLOG", "MMSLoginRecordMachine"))
         Assert.Equal("ULOG", Value("MLOG", "IMMSLoginMachineGroup", "MMSUserLoginUID"))
+        Assert.Equal({"EXE"}, Ends("ULOG", "MMSLoginRecordExecuteRecord"))
         Assert.Equal({"USR_anna"}, Ends("ULOG", "MMSLoginRecordUser"))
         Assert.Equal("Client", Value("ULOG", "IMMSLoginKindRecord", "MMSLoginKindRecordSource"))
         Assert.False(Ended("ULOG") OrElse Ended("MLOG"))
