@@ -185,22 +185,29 @@ Public Class MachineRecordJobTests
     ''' <summary>
     ''' The runs of a login: an execute of a routine with its idle time and an exception, then an
     ''' execute of a local routine; each end closes its record, and the records hang under the execute
-    ''' and the login; the linked-in shows the running routine while it runs.
+    ''' and the login; the linked-in shows the running routine while it runs; the run's report
+    ''' (EndExecuteReport) hangs under the execute with its file in the factory's vault.
     ''' </summary>
     <Fact>
     Public Sub AssetManagementExecutesOpenAndCloseTheirRecordsUnderTheLogin()
-        Dim strData As String = WriteData(Obj("MMSProgram", "PRG_1", "PL_A", "<IMMSProgram MMSProgramProdRevUID=""PR_1""/>"), Rel("MMSFactoryPrograms", "PL_A", "PRG_1", "PL_A"))
+        Dim strData As String = WriteData(Obj("MMSProgram", "PRG_1", "PL_A", "<IMMSProgram MMSProgramProdRevUID=""PR_1""/>"), Rel("MMSFactoryPrograms", "PL_A", "PRG_1", "PL_A"),
+            Obj("SPFVault", "VLT_A", ""), Obj("SPFFileType", "FT_Default", ""), Rel("SPFConfigurationItemVault", "PL_A", "VLT_A"))
         Dim arrStart As String() = {WriteStatus("StartLogin", "LOG"),
             WriteStatus("StartExecute", "EXE_1", "<LoginUID>LOG</LoginUID><RoutineUID>PRG_1</RoutineUID>"),
             WriteStatus("StartExecuteIdle", "IDL_1", "<ExecuteUID>EXE_1</ExecuteUID>"),
             WriteStatus("StartExecuteException", "EXC_1", "<ExecuteUID>EXE_1</ExecuteUID><ExceptionMessage>Probe crash</ExceptionMessage>")}
         Dim arrEnd As String() = {WriteStatus("EndExecuteIdle", "IDL_1"), WriteStatus("EndExecuteException", "EXC_1"), WriteStatus("EndExecute", "EXE_1"),
+            WriteStatus("EndExecuteReport", "EXE_1", "<ReportFile>rep.csv</ReportFile><SerialNo>SN7</SerialNo>"),
             WriteStatus("StartExecuteLocal", "EXE_2", "<LoginUID>LOG</LoginUID><RoutineName>Local part</RoutineName>"), WriteStatus("EndExecute", "EXE_2")}
 
         RunStart(0, {"-data", strData}.Concat(arrStart).ToArray())
         Dim strLinkedIn As String = Starts("MCH_1", "MMSLinkedInMachine").Single()
         Assert.Equal("PRG_1", Value(strLinkedIn, "IMMSLinkedIn", "MMSLinkedInRoutineName"))
         Assert.False(Ended("EXE_1") OrElse Ended("IDL_1") OrElse Ended("EXC_1"))
+        ' The run's report, uploaded to the session's folder of the file service.
+        Dim strUpload As String = Path.Combine(Environment.GetEnvironmentVariable("TEMP"), mstrSessionID)
+        Directory.CreateDirectory(strUpload)
+        File.WriteAllText(Path.Combine(strUpload, "rep.csv"), "x;1.0")
         RunStart(0, arrEnd)
 
         Assert.True(Ended("EXE_1") AndAlso Ended("IDL_1") AndAlso Ended("EXC_1") AndAlso Ended("EXE_2"))
@@ -210,6 +217,10 @@ Public Class MachineRecordJobTests
         Assert.Equal({"EXC_1"}, Ends("EXE_1", "MMSExecuteException"))
         Assert.Equal("Local part", Value("EXE_2", "IMMSExecuteRecord", "MMSExecuteRecordRoutineName"))
         Assert.Equal({"EXE_1", "EXE_2"}, Ends("LOG", "MMSLoginRecordExecuteRecord"))
+        ' The run's report: named for the user, machine, routine and serial number, its file in the factory's vault.
+        Dim strReport As String = Ends("EXE_1", "MMSExecuteReport").Single()
+        Assert.Matches("^USR_anna--CMM1--PRG_1--------SN7--[0-9]{14}--0\.csv$", Value(strReport, "IMMSReport", "MMSReportReportFile"))
+        Assert.Equal({"VLT_A"}, Ends(Starts(strReport, "SPFFileComposition").Single(), "SPFFileVault"))
     End Sub
 
     ''' <summary>
