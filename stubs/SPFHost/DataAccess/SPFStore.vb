@@ -9,7 +9,7 @@
 '   <P>REL    OBID, OBJUID, DEFUID, UID1, UID2, OBID1, OBID2, DOMAINUID, DOMAINUID1, DOMAINUID2, CONFIG,
 '             CREATIONDATE, CREATIONUSER, LASTUPDATEDDATE, TERMINATIONDATE, TERMINATIONUSER
 ' Every value is text; dates are yyyy/MM/dd-HH:mm:ss:fff and a live row's TERMINATIONDATE is
-' 9999/12/31-23:59:59:999. A changed property value ends its row (TERMINATIONDATE) and gets a new
+' 9999/12/31-23:59:59:999. UNIQUEKEY holds the object's unique key (IObjectDefault.GetUniqueKey). A changed property value ends its row (TERMINATIONDATE) and gets a new
 ' one; a terminated object keeps its rows with their termination date; a deleted one loses them.
 ' Text compares without case, as on the server's SQL Server. The objects of the object API are
 ' read from and written to these rows, so the project's own SQL sees the same data; an object is
@@ -374,6 +374,7 @@ Namespace SPF.Server.DataAccess
                 Insert(lstrGroup & "REL", lcolValues)
             Else
                 lcolValues.Add("OBJDEFUID", pobjCore.ClassDefinitionUID)
+                lcolValues.Add("UNIQUEKEY", pobjCore.GetUniqueKey())
                 Insert(lstrGroup & "OBJ", lcolValues)
             End If
             pobjCore.MarkStored(lstrGroup)
@@ -387,6 +388,7 @@ Namespace SPF.Server.DataAccess
             pobjCore.LastUpdatedDate = New Model.PropertyTypes.DateTimeType(lstrNow)
             Dim lcolValues As Dictionary(Of String, Object) = ColumnValues(pobjCore)
             lcolValues.Remove("OBID")
+            If Not pobjCore.IsRel Then lcolValues.Add("UNIQUEKEY", pobjCore.GetUniqueKey())
             Dim lcolColumns As List(Of String) = lcolValues.Keys.ToList()
             Dim lcolArguments As New List(Of Object)(lcolValues.Values)
             lcolArguments.Add(pobjCore.OBID)
@@ -473,7 +475,7 @@ Namespace SPF.Server.DataAccess
                 mcolObjects.Clear()
                 Dim lcolItems As New Dictionary(Of String, IObjectDefault)(StringComparer.Ordinal)
                 For Each lobjClassDef As ClassDefInfo In SchemaDefinitions.ClassDefs
-                    lcolItems(lobjClassDef.UID) = WriteSchemaItem("ClassDef", lobjClassDef.UID, "ClassDefDomain", lobjClassDef.DomainUID)
+                    lcolItems(lobjClassDef.UID) = WriteSchemaItem("ClassDef", lobjClassDef.UID, "ClassDefDomain", lobjClassDef.DomainUID, "SPFUniqueKeyDef", lobjClassDef.UniqueKeyDef)
                 Next
                 For Each lobjInterfaceDef As InterfaceDefInfo In SchemaDefinitions.InterfaceDefs
                     lcolItems(lobjInterfaceDef.UID) = WriteSchemaItem("InterfaceDef", lobjInterfaceDef.UID, "InterfaceDefClass", lobjInterfaceDef.ClassName, "InterfaceDefAssembly", lobjInterfaceDef.AssemblyName)

@@ -6,7 +6,7 @@
 '       <PropertyDef UID=".." Type="String|Integer|Double|Boolean|DateTime"/>
 '       <Implies UID="other interface def"/>
 '   </InterfaceDef>
-'   <ClassDef UID=".." Domain="default domain"> <Realizes UID="interface def" [Optional="True"]/> </ClassDef>
+'   <ClassDef UID=".." Domain="default domain" [UniqueKey="prop def+prop def.."]> <Realizes UID="interface def" [Optional="True"]/> </ClassDef>
 '   <RelDef UID=".." End1="interface def" End2="interface def"/>
 '   <GraphDef UID=".."> <Path>+RelDef-RelDef</Path> </GraphDef>  (+ End1 to End2, - End2 to End1)
 ' An object has a layer for each interface its class def realizes (and those they imply) from the
@@ -48,6 +48,8 @@ Namespace SPF.Server.Schema
     Friend Class ClassDefInfo
         Public UID As String
         Public DomainUID As String
+        ''' <summary>The unique key definition (SPFUniqueKeyDef): the property defs whose values make an object's key.</summary>
+        Public UniqueKeyDef As String
         Public ReadOnly Interfaces As New List(Of String)
         Public ReadOnly OptionalInterfaces As New List(Of String)
     End Class
@@ -118,6 +120,7 @@ Namespace SPF.Server.Schema
                             mcolClassDefs.Add(lstrUID, lobjClassDef)
                         End If
                         If lobjElement.HasAttribute("Domain") Then lobjClassDef.DomainUID = lobjElement.GetAttribute("Domain")
+                        If lobjElement.HasAttribute("UniqueKey") Then lobjClassDef.UniqueKeyDef = lobjElement.GetAttribute("UniqueKey")
                         For Each lobjRealizes As XmlElement In lobjElement.SelectNodes("Realizes")
                             Dim lcolInterfaces As List(Of String) = If(lobjRealizes.GetAttribute("Optional") = "True", lobjClassDef.OptionalInterfaces, lobjClassDef.Interfaces)
                             If Not lcolInterfaces.Contains(lobjRealizes.GetAttribute("UID")) Then lcolInterfaces.Add(lobjRealizes.GetAttribute("UID"))

@@ -73,11 +73,6 @@ Namespace SPF.Server.Schema.Interface.Default
     Partial Public Class IObjectDefault
         ''' <summary>What is being done to the object in the current request (set by the object events).</summary>
         Friend Property UpdateState As ObjectUpdateStates
-
-        ''' <summary>The unique key of the object, built as its class def's unique key definition says.</summary>
-        Public Function GetUniqueKey() As String
-            Throw New NotImplementedException("IObject.GetUniqueKey: unique-key definitions (no issue yet)")
-        End Function
     End Class
 
 End Namespace
