@@ -51,7 +51,7 @@ Public Class MMSGetDocTreeData
 
             ' Inner text is always "LoadTree" because of the filter in OnHandlerBody; the Type
             ' attribute tells the client which kind of content follows.
-            Dim objTreeNode As System.Xml.XmlNode = objTreeRoot.AppendChild(Context.SPFRequestContext.Instance.Response.CreateElement("TreeNode"))
+            Dim objTreeNode As System.Xml.XmlNode = objTreeNodes.AppendChild(Context.SPFRequestContext.Instance.Response.CreateElement("TreeNode"))
             objTreeNode.InnerText = objISPFMethod.SPFArgument3
             Dim objTypeAttriute As Xml.XmlAttribute = Context.SPFRequestContext.Instance.Response.CreateAttribute("Type")
             objTypeAttriute.InnerText = objISPFMethod.SPFArgument1

@@ -296,12 +296,13 @@ Namespace SPF.Server.Utilities
             ' Children are read from the object as passed, not from its master.
             Dim subComponents As IObjectDictionary = pobjComponent.GetEnd1Relationships().GetRels("MMSAssemblyAssemblyChild").GetEnd2s
             If subComponents.Count > 0 Then
-
+                pintCurrentLevel = pintCurrentLevel + 1
                 Dim subCompEnumerator As IObjectEnumerator = subComponents.GetEnumerator
                 Do While subCompEnumerator.MoveNext
                     Dim intermediateAssembly As IObject = subCompEnumerator.Value
                     GetSubComponentsWithFiles(intermediateAssembly, lvlStruct.Children, pintCurrentLevel, pintLevelDepth)
                 Loop
+                pintCurrentLevel = pintCurrentLevel - 1
             End If
         End Sub
 
