@@ -422,7 +422,7 @@ Namespace SPF.Server.DataAccess
                     {"PROPERTYDEFUID", lobjProperty.PropertyDefinitionUID}, {"STRVALUE", SchemaDefinitions.ToText(lobjProperty.Value)},
                     {"CREATIONDATE", pstrNow}, {"CREATIONUSER", UserName()}, {"TERMINATIONDATE", If(pblnNew, pobjCore.TerminationDate, LiveDate)}})
             Next
-            pobjCore.AcceptChanges()
+            If pblnNew Then pobjCore.AcceptChanges()
         End Sub
 
         ''' <summary>The OBJIF row of the interface exposing the property (the IObject row when the object lacks it).</summary>

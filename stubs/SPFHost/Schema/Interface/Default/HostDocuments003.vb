@@ -2,7 +2,8 @@
 ' (a master's revisions are the End 2s of its SPFDocumentRevisions relationships, a revision's versions
 ' those of its SPFRevisionVersions ones), with the members the project calls. A revision's state
 ' (SPFRevState) is e1WORKING, e1CURRENT or e1SUPERSEDED: the latest revisions of a master are those not
-' superseded; the latest revision and the latest version are the ones created last among them.
+' superseded; the latest revision and the latest version are the ones created last among them. A
+' master deleted or terminated takes its revisions with it, and a revision its versions.
 Imports SPF.Server.Schema.Collections
 Imports SPF.Server.Schema.Interface.Generated
 Imports SPF.Server.Schema.Model
@@ -51,6 +52,21 @@ Namespace SPF.Server.Schema.Interface.Default
             Return LastCreated(GetLatestRevisions())
         End Function
 
+        ''' <summary>The revisions go first.</summary>
+        Public Overrides Sub OnDelete(ByVal e As SuppressibleEventArgs)
+            For Each lobjRevision As IObject In GetDocumentRevisions()
+                lobjRevision.Delete()
+            Next
+            MyBase.OnDelete(e)
+        End Sub
+
+        Public Overrides Sub OnTerminate(ByVal e As SuppressibleEventArgs)
+            For Each lobjRevision As IObject In GetDocumentRevisions()
+                lobjRevision.Terminate()
+            Next
+            MyBase.OnTerminate(e)
+        End Sub
+
         ''' <summary>The object of the collection created last, alone in a collection.</summary>
         Friend Shared Function LastCreated(ByVal pcolObjects As IObjectDictionary) As IObjectDictionary
             Dim lobjLast As IObject = Nothing
@@ -95,6 +111,21 @@ Namespace SPF.Server.Schema.Interface.Default
         Public Function GetDocumentVersions() As IObjectDictionary Implements ISPFDocumentRevision.GetDocumentVersions
             Return GetEnd1Relationships().GetRels("SPFRevisionVersions").GetEnd2s()
         End Function
+
+        ''' <summary>The versions go first.</summary>
+        Public Overrides Sub OnDelete(ByVal e As SuppressibleEventArgs)
+            For Each lobjVersion As IObject In GetDocumentVersions()
+                lobjVersion.Delete()
+            Next
+            MyBase.OnDelete(e)
+        End Sub
+
+        Public Overrides Sub OnTerminate(ByVal e As SuppressibleEventArgs)
+            For Each lobjVersion As IObject In GetDocumentVersions()
+                lobjVersion.Terminate()
+            Next
+            MyBase.OnTerminate(e)
+        End Sub
 
         ''' <summary>The version of the revision created last.</summary>
         Public Function GetLatestVersion() As IObjectDictionary Implements ISPFDocumentRevision.GetLatestVersion

@@ -532,6 +532,8 @@ Namespace SPF.Server.Schema.Interface.Default
             Else
                 Head.OnUpdate(New UpdateEventArgs() With {.SuppressEvents = True})
             End If
+            ' A replaced value stays behind the new one (PropertyValues) through the update's events.
+            AcceptChanges()
             If menuState = ObjectState.Stored Then SPFRequestContext.Instance.RefreshItemsToSerialize.Add(Head)
         End Sub
 

@@ -1,0 +1,109 @@
+Imports System.IO
+Imports System.Xml
+Imports Xunit
+
+''' <summary>
+''' 003's deletes, inspection plans and change notification through the start, on the products of
+''' Api003ProductTests (the helpers are there).
+''' </summary>
+Partial Public Class Api003ProductTests
+
+    ''' <summary>The UIDs given that the store still holds as live objects (asked of GetObjByUIDAndDomain after the run), joined by ",".</summary>
+    Private Function Alive(ByVal ParamArray parrUIDs As String()) As String
+        Dim colFiles As List(Of String) = parrUIDs.Select(Function(u) WriteRequest("GetObjByUIDAndDomain", "<UID>" & u & "</UID>")).ToList()
+        Dim strOutput As String = RunStart(0, colFiles.ToArray())
+        Return String.Join(",", Enumerable.Range(0, parrUIDs.Length).Where(Function(i) ReplyOf(strOutput, colFiles(i)).SelectNodes("Container/*").Count > 0).Select(Function(i) parrUIDs(i)))
+    End Function
+
+    ''' <summary>A plan of R_P1_B, a routine of R_C1_A and a product document of R_P1_A, related to them.</summary>
+    Private Shared Function PlanRoutineAndDocument() As String()
+        Return {Obj("MMSInspectionPlan", "PLAN_1", "CF_ConfigurationTop", "<IMMSInspectionPlan MMSPlanProdRevUID=""R_P1_B""/>"), Rel("MMSProductRevisionInspectionPlan", "R_P1_B", "PLAN_1"),
+            Obj("MMSProgram", "PRG_1", "CF_ConfigurationTop", "<IMMSProgram MMSProgramProdRevUID=""R_C1_A""/>"), Rel("MMSProductRevisionPartProgram", "R_C1_A", "PRG_1"),
+            Obj("MMSProdDocument", "DOC_1", "CF_ConfigurationTop", "<IMMSProdDocument MMSProdDocRevisionUID=""R_P1_A""/>"), Rel("MMSProductDocument", "R_P1_A", "DOC_1")}
+    End Function
+
+#Region "Deletes"
+
+    <Fact>
+    Public Sub DeleteObjectDeletesAPlantAMasterWithItsPartsARevisionAndOtherMMSObjects()
+        Dim strPicture As String = Guid.NewGuid().ToString("N") & ".png"
+        Dim strPictureFile As String = Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), Configuration.ConfigurationManager.AppSettings("FileServiceDirectory"), "Products", strPicture)
+        Directory.CreateDirectory(Path.GetDirectoryName(strPictureFile))
+        File.WriteAllText(strPictureFile, "png")
+        Dim colItems As New List(Of String)(Products())
+        colItems(0) = colItems(0).Replace("<IMMSExternalProduct ", "<IMMSExternalProduct MMSProductPictureFile=""" & strPicture & """ ")
+        colItems.AddRange(PlanRoutineAndDocument())
+        colItems.AddRange({Obj("SPFPlant", "PL_A", "CF_ConfigurationTop"), Obj("MMSMachine", "MCH_A", "PL_A"), Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"),
+            Obj("MMSFolder", "FLD_1", "CF_ConfigurationTop"), Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben""/><IMMSOrg MMSOrgID=""ORG1""/>")})
+        Dim strMaster As String = WriteRequest("MMSDeleteObject", "<Object><SPFDesignDocMaster><IObject UID=""M_P1""/></SPFDesignDocMaster></Object><IncludePlans>True</IncludePlans><IncludeRoutines>True</IncludeRoutines>")
+        Dim strRevision As String = WriteRequest("MMSDeleteObject", "<Object><SPFDesignDocRevision><IObject UID=""R_P2_A""/></SPFDesignDocRevision></Object>")
+        Dim strPlant As String = WriteRequest("MMSDeleteObject", "<Object><SPFPlant><IObject UID=""PL_A""/></SPFPlant></Object><DeleteTransition>Delete</DeleteTransition>")
+        Dim strFolder As String = WriteRequest("MMSDeleteObject", "<Object><MMSFolder><IObject UID=""FLD_1""/></MMSFolder></Object>")
+        Dim strUser As String = WriteRequest("MMSDeleteObject", "<Object><SPFLoginUser><IObject UID=""USR_ben""/></SPFLoginUser></Object>")
+
+        Dim strOutput As String = RunStart(1, "-data", WriteData(True, colItems.ToArray()), strMaster, strRevision, strPlant, strFolder, strUser)
+
+        ' The master goes with its child parts, their revisions and versions, the plans and routines
+        ' asked for (not the product document) and its picture; a class of the server is refused.
+        Assert.Contains("Not supported object for this method to delete object with class = SPFLoginUser", ReplyOf(strOutput, strUser).InnerText)
+        Assert.False(File.Exists(strPictureFile))
+        Assert.Equal("DOC_1,M_P2,PL_B,USR_ben", Alive("M_P1", "R_P1_A", "R_P1_B", "V_P1_B", "M_C1", "R_C1_A", "M_C2", "R_C2_A", "PLAN_1", "PRG_1", "DOC_1",
+            "M_P2", "R_P2_A", "PL_A", "MCH_A", "PL_B", "FLD_1", "USR_ben"))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteProductDeletesTheWholeProductOrOnlyTheRevisionsListed()
+        Dim colItems As New List(Of String)(Products())
+        colItems.AddRange(PlanRoutineAndDocument())
+        Dim strRevisions As String = WriteRequest("MMSDeleteProduct", "<ProductID>" & mstrP & "P1</ProductID><RevisionUID>R_P1_B</RevisionUID><IncludePlans>True</IncludePlans>")
+        Dim strProduct As String = WriteRequest("MMSDeleteProduct", "<ProductID>" & mstrP & "C1</ProductID><IncludeRoutines>True</IncludeRoutines>")
+
+        RunStart(0, "-data", WriteData(True, colItems.ToArray()), strRevisions)
+        Assert.Equal("M_P1,R_P1_A,M_C1,R_C1_A,PRG_1,DOC_1", Alive("M_P1", "R_P1_A", "R_P1_B", "V_P1_B", "PLAN_1", "M_C1", "R_C1_A", "PRG_1", "DOC_1"))
+
+        RunStart(0, strProduct)
+        Assert.Equal("M_P1,R_P1_A,DOC_1,M_P2", Alive("M_P1", "R_P1_A", "M_C1", "R_C1_A", "V_C1_A", "M_C2", "R_C2_A", "PRG_1", "DOC_1", "M_P2"))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteFolderDeletesItsSubFoldersAndTheProductsAndDocumentsInThem()
+        Dim colItems As New List(Of String)(Products())
+        colItems.AddRange(PlanRoutineAndDocument())
+        colItems.AddRange({Obj("MMSFolder", "FLD_1", "CF_ConfigurationTop"), Obj("MMSFolder", "FLD_2", "CF_ConfigurationTop"), Obj("MMSFolder", "FLD_Other", "CF_ConfigurationTop"),
+            Obj("MMSProdDocument", "DOC_2", "CF_ConfigurationTop", "<IMMSProdDocument MMSProdDocRevisionUID=""R_P2_A""/>"),
+            Rel("MMSProductRevisionFolder", "R_P2_A", "FLD_1"), Rel("MMSFolderSubFolder", "FLD_1", "FLD_2"), Rel("MMSFolderProduct", "FLD_2", "M_P1"),
+            Rel("MMSFolderProdDocument", "FLD_1", "DOC_2"), Rel("MMSFolderProduct", "FLD_Other", "M_P2")})
+        Dim strRequest As String = WriteRequest("MMSDeleteFolder", "<Object><MMSFolder><IObject UID=""FLD_1""/></MMSFolder></Object>")
+
+        RunStart(0, "-data", WriteData(True, colItems.ToArray()), strRequest)
+
+        ' A product in a folder goes with its parts, plans, routines and documents.
+        Assert.Equal("FLD_Other,M_P2,R_P2_A", Alive("FLD_1", "FLD_2", "DOC_2", "M_P1", "R_P1_B", "M_C1", "M_C2", "PLAN_1", "PRG_1", "DOC_1", "FLD_Other", "M_P2", "R_P2_A"))
+    End Sub
+
+#End Region
+
+#Region "Product rules"
+
+    <Fact>
+    Public Sub ProductsNewNameReachesItsRevisionsAndVersions()
+        RunStart(0, "-data", WriteData(True, Products()))
+        ' No API of the project renames a product: the server's own update does, here on the store the start made.
+        Dim strBin As String = Path.GetDirectoryName(New Uri(GetType(Api003ProductTests).Assembly.CodeBase).LocalPath)
+        SPF.Server.Context.SPFApplicationContext.Instance.Open(Path.Combine(mstrFolder, "store.db"),
+            {Path.Combine(strBin, "MMSServerModule.dll"), Path.Combine(strBin, "TCIntServerModule.dll")},
+            {Path.Combine(strBin, "MMSSchema.xml"), Path.Combine(strBin, "TCIntSchema.xml")})
+        SPF.Server.Context.SPFRequestContext.BeginRequest(New SPF.Server.Context.RequestDocument()).UserName = "tester"
+        Dim objMaster As SPF.Server.Schema.Interface.Generated.IObject = SPF.Server.Context.SPFRequestContext.Instance.QueryRequest.GetObjectByUIDAndDomain("M_P1", "SPFAUTHORING")
+        objMaster.BeginUpdate()
+        objMaster.Name = "Bracket 2"
+        objMaster.FinishUpdate()
+
+        Dim strRequests As String() = {"R_P1_A", "R_P1_B", "V_P1_B", "R_C1_A"}.Select(Function(u) WriteRequest("GetObjByUIDAndDomain", "<UID>" & u & "</UID>")).ToArray()
+        Dim strOutput As String = RunStart(0, strRequests)
+        Assert.Equal({"Bracket 2", "Bracket 2", "Bracket 2", "Screw"}, strRequests.Select(Function(r) Rows(ReplyOf(strOutput, r), "Container/*/IObject", "Name")).ToArray())
+    End Sub
+
+#End Region
+
+End Class
