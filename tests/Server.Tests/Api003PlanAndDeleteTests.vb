@@ -83,6 +83,90 @@ Partial Public Class Api003ProductTests
 
 #End Region
 
+#Region "Inspection plans"
+
+    ''' <summary>An XML plan: a circle and a point, datum A on the circle, a position of the point to A.</summary>
+    Private Const mstrXMLPlan As String = "<inspectionPlan><planHeader><cadInfo id=""CAD-7"" name=""bracket.prt"" rev=""B""/>" &
+        "<inspectionPlanInfo name=""Bracket plan"" revision=""2"" units=""mm""/><planInfo application=""Planner"" vendor=""Acme"" version=""5.1""/></planHeader><planList>" &
+        "<feature type=""circle"" id=""CIR1""><guid value=""F-1""/><point x=""1"" y=""2"" z=""3""/><vector i=""0"" j=""0"" k=""1""/><diameter value=""12.5""/></feature>" &
+        "<feature type=""surfacePoint"" id=""PT1""><guid value=""F-2""/><point x=""4"" y=""5"" z=""6""/><vector i=""0"" j=""0"" k=""1""/></feature>" &
+        "<datum name=""A"" featureId=""CIR1""><guid value=""D-1""/></datum>" &
+        "<dimension type=""position"" id=""POS1""><guid value=""T-1""/><featureId value=""PT1""/><PTol value=""0.05""/><MTol value=""0""/>" &
+        "<datumReference name=""A""/></dimension></planList></inspectionPlan>"
+
+    ''' <summary>The vault VLT_A (its folder under the test's vaults folder) holding the plan file r_plan.xml, and the file object of it.</summary>
+    Private Function PlanFileInVault() As String
+        Directory.CreateDirectory(Path.Combine(mstrFolder, "vaults", "VLT_A"))
+        File.WriteAllText(Path.Combine(mstrFolder, "vaults", "VLT_A", "r_plan.xml"), mstrXMLPlan)
+        Return Obj("SPFVault", "VLT_A", "") & "<MMSFile><IObject UID=""FIL_PLAN"" Name=""plan.xml"" Config=""CF_ConfigurationTop""/><ISPFFile SPFLocalFileName=""plan.xml"" SPFRemoteFileName=""r_plan.xml""/></MMSFile>" &
+            Rel("SPFFileVault", "FIL_PLAN", "VLT_A")
+    End Function
+
+    ''' <summary>The names of the objects the plan's graph reaches (MMSExpandGraphDef), sorted.</summary>
+    Private Function PlanObjects(ByVal pstrOutput As String, ByVal pstrRequest As String) As String
+        Return Sorted(Rows(ReplyOf(pstrOutput, pstrRequest), "Container/*[IObject/@UID!='PLAN_1']/IObject", "Name"))
+    End Function
+
+    <Fact>
+    Public Sub PlanFileAttachedBecomesTheObjectsOfThePlanAndTheyGoWhenItIsRemoved()
+        Dim colItems As New List(Of String)(Products())
+        colItems.AddRange({PlanFileInVault(), Obj("MMSInspectionPlan", "PLAN_1", "CF_ConfigurationTop", "<IMMSInspectionPlan MMSPlanProdRevUID=""R_P1_B""/>"),
+            Rel("MMSProductRevisionInspectionPlan", "R_P1_B", "PLAN_1"), Rel("SPFFileComposition", "FIL_PLAN", "PLAN_1")})
+        Dim strExpand As String = "<Object><MMSInspectionPlan><IObject UID=""PLAN_1""/></MMSInspectionPlan></Object><GraphDefUID>MMSPlanPlanGraph</GraphDefUID>"
+        Dim strLoaded As String = WriteRequest("MMSExpandGraphDef", strExpand)
+        Dim strPlan As String = WriteRequest("GetObjByUIDAndDomain", "<UID>PLAN_1</UID>")
+        Dim strFile As String = WriteRequest("GetObjByUIDAndDomain", "<UID>FIL_PLAN</UID>")
+        Dim colRels As String() = {"MMSDatumFeature", "MMSFeatureTolerance", "MMSDatumTolerance"}.Select(Function(r) WriteRequest("MMSGetRels", "<DefUID>" & r & "</DefUID>")).ToArray()
+        Dim strLoad As String = WriteRequest("MMSLoadPlannerFile", "<ProductID>" & mstrP & "P1</ProductID><ProductRevision>B</ProductRevision>")
+        Dim strNoRevision As String = WriteRequest("MMSLoadPlannerFile", "<ProductID>" & mstrP & "P1</ProductID><ProductRevision>X</ProductRevision>")
+        Dim strAfterLoad As String = WriteRequest("MMSExpandGraphDef", strExpand)
+        Dim strRemove As String = WriteRequest("MMSDeleteObject", "<Object><MMSFile><IObject UID=""FIL_PLAN""/></MMSFile></Object>")
+        Dim strRemoved As String = WriteRequest("MMSExpandGraphDef", strExpand)
+
+        Dim strOutput As String = RunStart(1, {"-data", WriteData(True, colItems.ToArray()), strLoaded, strPlan, strFile}.Concat(colRels).Concat(
+            {strLoad, strNoRevision, strAfterLoad, strRemove, strRemoved}).ToArray())
+
+        ' Attached, the file is loaded: the plan takes its header, its objects hang below it, related
+        ' as the file says (the datum to its feature and to the position, the point to the position).
+        Assert.Equal("A;CIR1;POS1;PT1", PlanObjects(strOutput, strLoaded))
+        Assert.Equal("mm", Rows(ReplyOf(strOutput, strPlan), "Container/MMSInspectionPlan/IMMSInspectionPlan", "MMSPlannerUnits"))
+        Assert.Equal("Acme", Rows(ReplyOf(strOutput, strPlan), "Container/MMSInspectionPlan/IMMSPlannerPlanInfo", "MMSPlannerPlanInfoVendor"))
+        Assert.Equal("Successful", Rows(ReplyOf(strOutput, strFile), "Container/MMSFile/IMMSFile", "MMSFileLoadStatus"))
+        Assert.Equal({1, 1, 1}, colRels.Select(Function(r) ReplyOf(strOutput, r).SelectNodes("Container/Rel").Count).ToArray())
+        ' The revision's plan file is loaded already: nothing is made twice. An unknown revision is refused.
+        Assert.Equal("Successful", ReplyOf(strOutput, strLoad).InnerText)
+        Assert.Equal("A;CIR1;POS1;PT1", PlanObjects(strOutput, strAfterLoad))
+        Assert.Equal("1329", ReplyOf(strOutput, strNoRevision).GetAttribute("Number"))
+        ' The file removed, its objects go.
+        Assert.Equal("", PlanObjects(strOutput, strRemoved))
+    End Sub
+
+    <Fact>
+    Public Sub PlansOfANameCountTheirRevisionAndTheirVersionsGoWithTheLastPlan()
+        Dim colItems As New List(Of String)(Products())
+        colItems.AddRange({Obj("MMSInspectionPlanVersions", "VER_1", "CF_ConfigurationTop", "<IMMSInspectionPlanVersions MMSIPVersionsLastVersion=""1""/>")})
+        For Each strPlan As String In {"PLAN_1", "PLAN_2"}
+            colItems.AddRange({"<MMSInspectionPlan><IObject UID=""" & strPlan & """ Name=""Bracket plan"" Config=""CF_ConfigurationTop""/><IMMSInspectionPlan MMSPlanProdRevUID=""R_P1_B""/></MMSInspectionPlan>",
+                Rel("MMSProductRevisionInspectionPlan", "R_P1_B", strPlan), Rel("MMSInspectionPlanVersionsPlan", "VER_1", strPlan)})
+        Next
+        colItems.Add("<MMSInspectionPlan><IObject UID=""PLAN_Other"" Name=""Bracket plan"" Config=""CF_ConfigurationTop""/><IMMSInspectionPlan MMSPlanProdRevUID=""R_P1_A""/></MMSInspectionPlan>")
+        Dim colPlans As String() = {"PLAN_1", "PLAN_2", "PLAN_Other", "VER_1"}.Select(Function(u) WriteRequest("GetObjByUIDAndDomain", "<UID>" & u & "</UID>")).ToArray()
+        Dim strDeleteFirst As String = WriteRequest("MMSDeleteObject", "<Object><MMSInspectionPlan><IObject UID=""PLAN_1""/></MMSInspectionPlan></Object>")
+        Dim strDeleteLast As String = WriteRequest("MMSDeleteObject", "<Object><MMSInspectionPlan><IObject UID=""PLAN_2""/></MMSInspectionPlan></Object>")
+
+        Dim strOutput As String = RunStart(0, {"-data", WriteData(True, colItems.ToArray())}.Concat(colPlans).Concat({strDeleteFirst}).ToArray())
+
+        ' A plan's revision counts up among the plans of its name on its product revision.
+        Assert.Equal({"01", "02", "01"}, colPlans.Take(3).Select(Function(r) Rows(ReplyOf(strOutput, r), "Container/*/IMMSInspectionPlan", "MMSPlannerRevision")).ToArray())
+        ' Each plan joining the versions counts their last version up.
+        Assert.Equal("3", Rows(ReplyOf(strOutput, colPlans(3)), "Container/*/IMMSInspectionPlanVersions", "MMSIPVersionsLastVersion"))
+        Assert.Equal("PLAN_2,VER_1", Alive("PLAN_1", "PLAN_2", "VER_1"))
+        RunStart(0, strDeleteLast)
+        Assert.Equal("", Alive("PLAN_2", "VER_1"))
+    End Sub
+
+#End Region
+
 #Region "Product rules"
 
     <Fact>
