@@ -165,6 +165,32 @@ Partial Public Class Api003ProductTests
         Assert.Equal("", Alive("PLAN_2", "VER_1"))
     End Sub
 
+    <Fact>
+    Public Sub IPParserReadsAPlanOfCommandsAndRefusesOneWithoutItsEnd()
+        Dim strFile As String = Path.Combine(mstrFolder, "plan.ip")
+        Dim strLines As String() = {"PCDIP/Bracket,2,UID(PLAN-9);", "UNITS/MM;", "FEAT/POINT,P1,1,2,3,0,0,1,UID(F-1);",
+            "FEAT/CIRCLE,C1,4,5,6,0,0,1,10,INNER,C(cad1),UID(F-2);", "DATUM/C1,DAT(A),UID(D-1);",
+            "SCAN/FREEFORM,S1,SCANPOINTS(PNT(1,2,3,0,0,1),PNT(4,5,6,0,1,0)),UID(F-3);",
+            "SCAN/3D,S2,0.5,0,0,1,BOUND(PNT(7,8,9),PNT(10,11,12)),UID(F-4);", "ENDIP;"}
+        File.WriteAllLines(strFile, strLines)
+
+        Dim objPlan As RENVATEC.InspectionPlan.MMSPlannerContainer = New RENVATEC.InspectionPlan.MMSPlannerIPParser(strFile).MMSPlannerReadFile()
+
+        Assert.Equal("Bracket/2/MM/PLAN-9", objPlan.PlannerHeader.InspectionPlanInfo_name & "/" & objPlan.PlannerHeader.InspectionPlanInfo_revision & "/" &
+            objPlan.PlannerHeader.InspectionPlanInfo_units & "/" & objPlan.UID)
+        Assert.Equal({"P1/F-1", "C1/F-2", "S1/F-3", "S2/F-4"}, objPlan.Features.Select(Function(f) f.Label & "/" & f.UID).ToArray())
+        Assert.Equal("10/INNER/cad1", objPlan.Features(1).CIRCLE.Diameter & "/" & objPlan.Features(1).CIRCLE.IN_OUT & "/" & objPlan.Features(1).CADPointer)
+        Assert.Equal("A/C1/D-1", objPlan.Datums(0).Name & "/" & objPlan.Datums(0).FeatureLabel & "/" & objPlan.Datums(0).UID)
+        ' Each scan point and bound point keeps all its values.
+        Assert.Equal("1,2,3,0,0,1;4,5,6,0,1,0", objPlan.Features(2).SCAN.ScanPointsString())
+        Assert.Equal("7,8,9/10,11,12", String.Join(",", objPlan.Features(3).Point1.X, objPlan.Features(3).Point1.Y, objPlan.Features(3).Point1.Z) & "/" &
+            String.Join(",", objPlan.Features(3).Point2.X, objPlan.Features(3).Point2.Y, objPlan.Features(3).Point2.Z))
+
+        File.WriteAllLines(strFile, strLines.Take(3))
+        Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Function() New RENVATEC.InspectionPlan.MMSPlannerIPParser(strFile).MMSPlannerReadFile())
+        Assert.Equal("IP file is not ended properly, file: " & strFile, ex.Message)
+    End Sub
+
 #End Region
 
 #Region "Product rules"

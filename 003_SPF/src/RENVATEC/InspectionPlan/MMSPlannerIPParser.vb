@@ -1184,7 +1184,7 @@ Public Class MMSPlannerIPParser
         scanPointPos = pstrSCANPOINTS.IndexOf("PNT(")
         Do While scanPointPos > 0 AndAlso scanPointPos < pstrSCANPOINTS.Length - 1
             scanPointEndPos = pstrSCANPOINTS.IndexOf(")", scanPointPos)
-            Dim scanPointStr As String = pstrSCANPOINTS.Substring(scanPointPos + 3, scanPointEndPos - scanPointPos - 3 - 1)
+            Dim scanPointStr As String = pstrSCANPOINTS.Substring(scanPointPos + 4, scanPointEndPos - scanPointPos - 4)
             Dim elements() As String = scanPointStr.Split(",")
             Dim scanPoint As MMSFeatureScanPoint = New MMSFeatureScanPoint
             scanPoint.Point = New MMSFeaturePoint
@@ -1217,7 +1217,7 @@ Public Class MMSPlannerIPParser
         boundStartPos = pstrBoundPoints.IndexOf("PNT(")
         boundEndPos = pstrBoundPoints.IndexOf(")", boundStartPos)
         If boundStartPos > 0 AndAlso boundEndPos > boundStartPos Then
-            boundPointStr = pstrBoundPoints.Substring(boundStartPos + 3, boundEndPos - boundStartPos - 3 - 1)
+            boundPointStr = pstrBoundPoints.Substring(boundStartPos + 4, boundEndPos - boundStartPos - 4)
             Dim elements() As String = boundPointStr.Split(",")
             If pobjPoint1 Is Nothing Then
                 pobjPoint1 = New MMSFeaturePoint
@@ -1230,7 +1230,7 @@ Public Class MMSPlannerIPParser
             If boundStartPos > 0 Then
                 boundEndPos = pstrBoundPoints.IndexOf(")", boundStartPos)
                 If boundEndPos > boundStartPos Then
-                    boundPointStr = pstrBoundPoints.Substring(boundStartPos + 3, boundEndPos - boundStartPos - 3 - 1)
+                    boundPointStr = pstrBoundPoints.Substring(boundStartPos + 4, boundEndPos - boundStartPos - 4)
                     elements = boundPointStr.Split(",")
                     If pobjPoint2 Is Nothing Then
                         pobjPoint2 = New MMSFeaturePoint
@@ -1243,7 +1243,7 @@ Public Class MMSPlannerIPParser
                     If boundStartPos > 0 Then
                         boundEndPos = pstrBoundPoints.IndexOf(")", boundStartPos)
                         If boundEndPos > boundStartPos Then
-                            boundPointStr = pstrBoundPoints.Substring(boundStartPos + 3, boundEndPos - boundStartPos - 3 - 1)
+                            boundPointStr = pstrBoundPoints.Substring(boundStartPos + 4, boundEndPos - boundStartPos - 4)
                             elements = boundPointStr.Split(",")
                             If pobjPoint3 Is Nothing Then
                                 pobjPoint3 = New MMSFeaturePoint
