@@ -193,6 +193,45 @@ Partial Public Class Api003ProductTests
 
 #End Region
 
+#Region "Change notification"
+
+    <Fact>
+    Public Sub NewProductRevisionMailsTheChangeManagersTheImpactedItemsAndNotifies()
+        Dim colItems As New List(Of String)(Products())
+        colItems.AddRange({Obj("MMSInspectionPlan", "PLAN_1", "CF_ConfigurationTop", "<IMMSInspectionPlan MMSPlanProdRevUID=""R_P1_B""/>"), Rel("MMSProductRevisionInspectionPlan", "R_P1_B", "PLAN_1"),
+            Obj("MMSFeature", "CIR1", "CF_ConfigurationTop"), Rel("MMSInspectionPlanFeature", "PLAN_1", "CIR1"),
+            Obj("MMSRole", "MMSChangeManager", "", "<IMMSChangeManagementRole/>"), Obj("MMSRole", "MMSOther", "", "<IMMSChangeManagementRole/>"),
+            Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben"" SPFEmailAddress=""ben@localhost""/><IMMSOrg MMSOrgID=""ORG1""/>"),
+            Obj("SPFLoginUser", "USR_cleo", "", "<ISPFLoginUser SPFLoginName=""cleo"" SPFEmailAddress=""cleo@localhost""/><IMMSOrg MMSOrgID=""ORG1""/>"),
+            Rel("MMSRoleUsers", "MMSChangeManager", "USR_ben", ""), Rel("MMSRoleUsers", "MMSOther", "USR_cleo", ""),
+            Obj("SPFEmailDef", "EM_MMSChangeManagerNotification", "", "<ISPFEmailDef SPFSubjectText=""CAD changed"" SPFBodyText=""A new revision came.""/>")})
+        Dim strOld As String = WriteData(True, colItems.ToArray())
+        ' A revision of a product without impacted items changes nothing; one after B does.
+        Dim strUntouched As String = WriteData(False, Rev("M_P2", "R_P2_B", "P2", "B", "e1WORKING", "2024/03/01"))
+        Dim strNew As String = WriteData(False, Rev("M_P1", "R_P1_C", "P1", "C", "e1WORKING", "2024/03/01"))
+
+        RunStart(0, "-data", strOld, "-data", strUntouched)
+        Dim strMail As String = Path.Combine(mstrFolder, "Mail")
+        Assert.False(Directory.Exists(strMail) AndAlso Directory.GetFiles(strMail).Length > 0)
+        RunStart(0, "-data", strNew)
+
+        Dim strText As String = File.ReadAllText(Directory.GetFiles(strMail, "*.eml").Single())
+        Assert.Contains("To: ben@localhost", strText)
+        Assert.Contains("Subject: CAD changed", strText)
+        Assert.Contains("A new revision came." & vbCrLf & vbCrLf & "Part Information:" & vbCrLf & "   Name: Bracket" & vbCrLf & "   Product ID: " & mstrP & "P1" & vbCrLf &
+            "   Product Revision: B" & vbCrLf & vbCrLf & "This part has the following impacted items:" & vbCrLf & "   Inspection plan: PLAN_1" & vbCrLf & "       Features: CIR1", strText)
+        ' The MMS notification of the change.
+        Dim strBin As String = Path.GetDirectoryName(New Uri(GetType(Api003ProductTests).Assembly.CodeBase).LocalPath)
+        SPF.Server.Context.SPFApplicationContext.Instance.Open(Path.Combine(mstrFolder, "store.db"),
+            {Path.Combine(strBin, "MMSServerModule.dll"), Path.Combine(strBin, "TCIntServerModule.dll")},
+            {Path.Combine(strBin, "MMSSchema.xml"), Path.Combine(strBin, "TCIntSchema.xml")})
+        SPF.Server.Context.SPFRequestContext.BeginRequest(New SPF.Server.Context.RequestDocument()).UserName = "tester"
+        SPF.Server.Context.SPFRequestContext.Instance.QueryRequest.AddQueryProperty("IObject", "ObjDefUID", "MMSInfoNotify")
+        Assert.Equal({"CAD model changed for Bracket"}, SPF.Server.Context.SPFRequestContext.Instance.QueryRequest.RunByAdvancedQuery().Cast(Of SPF.Server.Schema.Interface.Generated.IObject)().Select(Function(o) o.Name).ToArray())
+    End Sub
+
+#End Region
+
 #Region "Product rules"
 
     <Fact>

@@ -3,7 +3,11 @@
 ' those of its SPFRevisionVersions ones), with the members the project calls. A revision's state
 ' (SPFRevState) is e1WORKING, e1CURRENT or e1SUPERSEDED: the latest revisions of a master are those not
 ' superseded; the latest revision and the latest version are the ones created last among them. A
-' master deleted or terminated takes its revisions with it, and a revision its versions.
+' master deleted or terminated takes its revisions with it, and a revision its versions. A product
+' revision (IMMSExternalProductRevision) joining its master after another gets the change's impacted
+' items: the previous revision with what the schema's graph DGD_MMSChangeManagementImpactGraph reaches
+' from it, handed to its HandleProductChanges when they are any.
+Imports SPF.Server.Context
 Imports SPF.Server.Schema.Collections
 Imports SPF.Server.Schema.Interface.Generated
 Imports SPF.Server.Schema.Model
@@ -125,6 +129,22 @@ Namespace SPF.Server.Schema.Interface.Default
                 lobjVersion.Terminate()
             Next
             MyBase.OnTerminate(e)
+        End Sub
+
+        ''' <summary>A product revision joining its master: the change's impacted items go to its product layer.</summary>
+        Public Overrides Sub OnRelationshipAdded(ByVal e As RelEventArgs)
+            MyBase.OnRelationshipAdded(e)
+            If e.Rel.DefUID <> "SPFDocumentRevisions" OrElse e.Rel.UID2 <> UID Then Return
+            Dim lobjProduct As IInterface = Interfaces.Item("IMMSExternalProductRevision", False)
+            If lobjProduct Is Nothing Then Return
+            Dim lobjPrevious As ISPFDocumentRevision = SPF.Server.Utilities.DocMgmtUtilities.GetPreviousRevisionInConfig(Me, False)
+            If lobjPrevious Is Nothing Then Return
+            Dim lcolStart As New StructuredObjectCollection()
+            lcolStart.Add(lobjPrevious)
+            SPFRequestContext.Instance.QueryRequest.AddObjectsToExpand(lcolStart)
+            Dim lcolImpact As StructuredObjectCollection = SPFRequestContext.Instance.QueryRequest.RunByExpandGraphDefNew("DGD_MMSChangeManagementImpactGraph", False)
+            If lcolImpact.Count = 0 OrElse lcolImpact(0).Children.Count = 0 Then Return
+            lobjProduct.GetType().GetMethod("HandleProductChanges").Invoke(lobjProduct, New Object() {lcolImpact(0)})
         End Sub
 
         ''' <summary>The version of the revision created last.</summary>
