@@ -300,15 +300,17 @@ Public Class Api003ProductTests
         Dim strLevel As String = WriteRequest("MMSGetAssemblyLine", "<ProductID>" & mstrP & "P1</ProductID><ProductLevel>1</ProductLevel>")
         Dim strFiles As String = WriteRequest("MMSGetAssemblyLine", "<ProductID>" & mstrP & "P1</ProductID><IncludeFiles>True</IncludeFiles>")
         Dim strFilesLevel As String = WriteRequest("MMSGetAssemblyLine", "<ProductID>" & mstrP & "P1</ProductID><IncludeFiles>True</IncludeFiles><ProductLevel>1</ProductLevel>")
+        Dim strObject As String = WriteRequest("MMSGetAssemblyLine", "<Object><SPFDesignDocMaster><IObject UID=""M_C1""/></SPFDesignDocMaster></Object>")
         Dim strLines As String = WriteRequest("MMSGetAssemblyLines", "<ProductID>" & mstrP & "P1</ProductID>")
         Dim strParts As String = WriteRequest("MMSGetPartsForProduct", "<ProductID>" & mstrP & "P1</ProductID><ProductRevision>B</ProductRevision>")
 
-        Dim strOutput As String = RunStart(0, "-data", strData, strLine, strLevel, strFiles, strFilesLevel, strLines, strParts)
+        Dim strOutput As String = RunStart(0, "-data", strData, strLine, strLevel, strFiles, strFilesLevel, strObject, strLines, strParts)
 
         Assert.Equal("(M_P1(M_C1(M_C2)))", Tree(ReplyOf(strOutput, strLine)))
         Assert.Equal("(M_P1(M_C1))", Tree(ReplyOf(strOutput, strLevel)))
         Assert.Equal("(M_P1(F_P1,M_C1(F_C1,M_C2)))", Tree(ReplyOf(strOutput, strFiles)))
         Assert.Equal("(M_P1(F_P1,M_C1(F_C1)))", Tree(ReplyOf(strOutput, strFilesLevel)))
+        Assert.Equal("(M_C1(M_C2))", Tree(ReplyOf(strOutput, strObject)))
         ' The product and its lines, each part with the number of its latest revision.
         Dim objLines As XmlElement = ReplyOf(strOutput, strLines)
         Assert.Equal("P1/B/Bracket/True", Rows(objLines, "Product", "ID", "Revision", "Name", "WriteAccess"))
