@@ -73,17 +73,6 @@ Public Class Api002PartOneTests
         Return ReplyOf(RunStart("-data", pstrData, pstrRequest), pstrRequest)
     End Function
 
-    ''' <summary>What the start printed for the request file: the XML after its "== file" line.</summary>
-    Private Shared Function ReplyOf(ByVal pstrOutput As String, ByVal pstrRequestFile As String) As XmlElement
-        Dim intStart As Integer = pstrOutput.IndexOf("== " & pstrRequestFile & ":", StringComparison.Ordinal)
-        Assert.True(intStart >= 0, "No reply of " & pstrRequestFile & " in:" & Environment.NewLine & pstrOutput)
-        intStart = pstrOutput.IndexOf(ControlChars.Lf, intStart) + 1
-        Dim intEnd As Integer = pstrOutput.IndexOf(ControlChars.Lf & "== ", intStart, StringComparison.Ordinal)
-        Dim objDocument As New XmlDocument()
-        objDocument.LoadXml(If(intEnd < 0, pstrOutput.Substring(intStart), pstrOutput.Substring(intStart, intEnd - intStart)))
-        Return objDocument.DocumentElement
-    End Function
-
     ''' <summary>Which of the UIDs name a live object of the store (after a run), sorted.</summary>
     Private Shared Function Live(ByVal ParamArray parrUIDs As String()) As String()
         SPF.Server.Context.SPFRequestContext.BeginRequest(New SPF.Server.Context.RequestDocument()).IgnoreConfiguration = True

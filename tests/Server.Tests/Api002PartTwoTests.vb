@@ -66,17 +66,6 @@ Public Class Api002PartTwoTests
         Return Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), Configuration.ConfigurationManager.AppSettings("FileServiceDirectory"))
     End Function
 
-    ''' <summary>What the start printed for the request file: the XML after its "== file" line.</summary>
-    Private Shared Function ReplyOf(ByVal pstrOutput As String, ByVal pstrRequestFile As String) As XmlElement
-        Dim intStart As Integer = pstrOutput.IndexOf("== " & pstrRequestFile, StringComparison.Ordinal)
-        Assert.True(intStart >= 0, "No reply of " & pstrRequestFile & " in:" & Environment.NewLine & pstrOutput)
-        intStart = pstrOutput.IndexOf(ControlChars.Lf, intStart) + 1
-        Dim intEnd As Integer = pstrOutput.IndexOf(ControlChars.Lf & "== ", intStart, StringComparison.Ordinal)
-        Dim objDocument As New XmlDocument()
-        objDocument.LoadXml(If(intEnd < 0, pstrOutput.Substring(intStart), pstrOutput.Substring(intStart, intEnd - intStart)))
-        Return objDocument.DocumentElement
-    End Function
-
     ''' <summary>The tree of the reply's structure as "UID(child,child)" text, children sorted.</summary>
     Private Shared Function Tree(ByVal pobjReply As XmlElement) As String
         Dim colUIDs As New Dictionary(Of String, String)

@@ -56,17 +56,6 @@ Public Class Api003ProductTests
         End Using
     End Function
 
-    ''' <summary>What the start printed for the request file: the XML after its "== file" line.</summary>
-    Private Shared Function ReplyOf(ByVal pstrOutput As String, ByVal pstrRequestFile As String) As XmlElement
-        Dim intStart As Integer = pstrOutput.IndexOf("== " & pstrRequestFile, StringComparison.Ordinal)
-        Assert.True(intStart >= 0, "No reply of " & pstrRequestFile & " in:" & Environment.NewLine & pstrOutput)
-        intStart = pstrOutput.IndexOf(ControlChars.Lf, intStart) + 1
-        Dim intEnd As Integer = pstrOutput.IndexOf(ControlChars.Lf & "== ", intStart, StringComparison.Ordinal)
-        Dim objDocument As New XmlDocument()
-        objDocument.LoadXml(If(intEnd < 0, pstrOutput.Substring(intStart), pstrOutput.Substring(intStart, intEnd - intStart)))
-        Return objDocument.DocumentElement
-    End Function
-
     ''' <summary>A product revision (optional layers of a design revision) of the product ID and number.</summary>
     Private Shared Function Revision(ByVal pstrUID As String, ByVal pstrProductID As String, ByVal pstrNumber As String, Optional ByVal pstrName As String = "Bracket") As String
         Return "<SPFDesignDocRevision><IObject UID=""" & pstrUID & """ Name=""" & pstrName & """ Config=""CF_ConfigurationTop""/>" &

@@ -76,17 +76,6 @@ Public Class MachineRecordJobTests
         End Using
     End Function
 
-    ''' <summary>What the start printed for the request file: the XML after its "== file" line.</summary>
-    Private Shared Function ReplyOf(ByVal pstrOutput As String, ByVal pstrRequestFile As String) As XmlElement
-        Dim intStart As Integer = pstrOutput.IndexOf("== " & pstrRequestFile & ":", StringComparison.Ordinal)
-        Assert.True(intStart >= 0, "No reply of " & pstrRequestFile & " in:" & Environment.NewLine & pstrOutput)
-        intStart = pstrOutput.IndexOf(ControlChars.Lf, intStart) + 1
-        Dim intEnd As Integer = pstrOutput.IndexOf(ControlChars.Lf & "== ", intStart, StringComparison.Ordinal)
-        Dim objDocument As New XmlDocument()
-        objDocument.LoadXml(If(intEnd < 0, pstrOutput.Substring(intStart), pstrOutput.Substring(intStart, intEnd - intStart)))
-        Return objDocument.DocumentElement
-    End Function
-
     ''' <summary>A new request context on the store after a run (configuration ignored, the runs' request URL).</summary>
     Private Shared Sub BeginCheck()
         Dim objContext As SPFRequestContext = SPFRequestContext.BeginRequest(New RequestDocument())

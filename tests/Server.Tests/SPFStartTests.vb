@@ -53,17 +53,6 @@ Public Class SPFStartTests
         End Using
     End Function
 
-    ''' <summary>What the start printed for the request file: the XML after its "== file" line.</summary>
-    Private Shared Function ReplyOf(ByVal pstrOutput As String, ByVal pstrRequestFile As String) As XmlElement
-        Dim intStart As Integer = pstrOutput.IndexOf("== " & pstrRequestFile & ":", StringComparison.Ordinal)
-        Assert.True(intStart >= 0, "No reply of " & pstrRequestFile & " in:" & Environment.NewLine & pstrOutput)
-        intStart = pstrOutput.IndexOf(ControlChars.Lf, intStart) + 1
-        Dim intEnd As Integer = pstrOutput.IndexOf(ControlChars.Lf & "== ", intStart, StringComparison.Ordinal)
-        Dim objDocument As New XmlDocument()
-        objDocument.LoadXml(If(intEnd < 0, pstrOutput.Substring(intStart), pstrOutput.Substring(intStart, intEnd - intStart)))
-        Return objDocument.DocumentElement
-    End Function
-
     ''' <summary>The UID of each object of the reply's container, by OBID.</summary>
     Private Shared Function UIDsByOBID(ByVal pobjReply As XmlElement) As Dictionary(Of String, String)
         Dim colUIDs As New Dictionary(Of String, String)

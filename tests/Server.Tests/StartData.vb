@@ -1,5 +1,7 @@
 Imports System.Collections.Specialized
 Imports System.IO
+Imports System.Xml
+Imports Xunit
 
 ''' <summary>
 ''' Items of a data file for the start, in the form the serializer writes (the form the start loads).
@@ -23,6 +25,17 @@ Friend Module StartData
         colSettings("SMTPPickupFolder") = Path.Combine(pstrFolder, "Mail")
         colSettings("SPFVaultFolder") = Path.Combine(pstrFolder, "vaults")
         Return colSettings
+    End Function
+
+    ''' <summary>What the start printed for the request file (pstrMark: the rest of its header, e.g. a sent request's): the XML after its "== file" line.</summary>
+    Friend Function ReplyOf(ByVal pstrOutput As String, ByVal pstrRequestFile As String, Optional ByVal pstrMark As String = ":") As XmlElement
+        Dim intStart As Integer = pstrOutput.IndexOf("== " & pstrRequestFile & pstrMark, StringComparison.Ordinal)
+        Assert.True(intStart >= 0, "No reply of " & pstrRequestFile & " in:" & Environment.NewLine & pstrOutput)
+        intStart = pstrOutput.IndexOf(ControlChars.Lf, intStart) + 1
+        Dim intEnd As Integer = pstrOutput.IndexOf(ControlChars.Lf & "== ", intStart, StringComparison.Ordinal)
+        Dim objDocument As New XmlDocument()
+        objDocument.LoadXml(If(intEnd < 0, pstrOutput.Substring(intStart), pstrOutput.Substring(intStart, intEnd - intStart)))
+        Return objDocument.DocumentElement
     End Function
 
     ''' <summary>An object as the serializer writes it.</summary>

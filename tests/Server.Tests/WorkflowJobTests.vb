@@ -60,17 +60,6 @@ Public Class WorkflowJobTests
         End Using
     End Function
 
-    ''' <summary>What the start printed for the request file (pstrMark: the header's rest, e.g. a sent request's): the XML after its "== file" line.</summary>
-    Private Shared Function ReplyOf(ByVal pstrOutput As String, ByVal pstrRequestFile As String, Optional ByVal pstrMark As String = ": ") As XmlElement
-        Dim intStart As Integer = pstrOutput.IndexOf("== " & pstrRequestFile & pstrMark, StringComparison.Ordinal)
-        Assert.True(intStart >= 0, "No reply of " & pstrRequestFile & " in:" & Environment.NewLine & pstrOutput)
-        intStart = pstrOutput.IndexOf(ControlChars.Lf, intStart) + 1
-        Dim intEnd As Integer = pstrOutput.IndexOf(ControlChars.Lf & "== ", intStart, StringComparison.Ordinal)
-        Dim objDocument As New XmlDocument()
-        objDocument.LoadXml(If(intEnd < 0, pstrOutput.Substring(intStart), pstrOutput.Substring(intStart, intEnd - intStart)))
-        Return objDocument.DocumentElement
-    End Function
-
     ''' <summary>The tree of the reply's structure by the objects' names, as "Name(child,child)", children sorted.</summary>
     Private Shared Function Tree(ByVal pobjReply As XmlElement) As String
         Dim colNames As New Dictionary(Of String, String)
