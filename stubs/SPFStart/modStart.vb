@@ -142,6 +142,12 @@ Public Module modStart
     Private Sub OpenServer()
         ' What the server's process has: TEMP (a Windows process always does) and the web site's folder (HttpRuntime.AppDomainAppPath).
         If String.IsNullOrEmpty(Environment.GetEnvironmentVariable("TEMP")) Then Environment.SetEnvironmentVariable("TEMP", Path.GetTempPath())
+        ' Its working folder (where a Windows path such as C:\temp\x lands under Mono) and the PATH from which Mono starts a
+        ' program named without its folder (Windows' shell takes it from the working folder given).
+        If Not String.IsNullOrEmpty(mcolSettings("WorkingFolder")) Then Environment.CurrentDirectory = Directory.CreateDirectory(SettingPath("WorkingFolder")).FullName
+        For Each lstrFolder As String In ListSetting("ProgramFolders").Select(Function(f) FullPath(f)).Where(Function(f) Not Environment.GetEnvironmentVariable("PATH").Split(Path.PathSeparator).Contains(f))
+            Environment.SetEnvironmentVariable("PATH", Environment.GetEnvironmentVariable("PATH") & Path.PathSeparator & lstrFolder)
+        Next
         If Not String.IsNullOrEmpty(mcolSettings("AppPath")) Then OpenSite(SettingPath("AppPath"))
         Dim lstrStoreFile As String = SettingPath("StoreFile")
         Directory.CreateDirectory(Path.GetDirectoryName(lstrStoreFile))
