@@ -288,17 +288,25 @@ Namespace SPF.Server.Schema.Interface.Default
             Return Me
         End Function
 
-        ''' <summary>Runs the task: OnProcess, then OnProcessed (OnProcessFailed if it throws); a repeating task is then re-inserted (OnReInserting).</summary>
+        ''' <summary>Runs the task: OnProcess, then OnProcessed (OnProcessFailed if it throws); a repeating task is then re-inserted (OnReInserting), a last run that succeeded marked processed.</summary>
         Public Sub Process() Implements ISPFSchedulerTask.Process
             Dim lobjTask As ISPFSchedulerTask = FirstTaskLayer()
+            Dim lblnProcessed As Boolean = False
             Try
                 lobjTask.OnProcess()
                 lobjTask.OnProcessed()
+                lblnProcessed = True
             Catch ex As Exception
                 SPF.Diagnostics.Tracing.Error(SPF.Diagnostics.TracingTypes.Scheduler, "Task " & Name & " failed", ex)
                 lobjTask.OnProcessFailed(False)
             End Try
-            If SPFSchTskFrequency > 1 Then lobjTask.OnReInserting()
+            If SPFSchTskFrequency > 1 Then
+                lobjTask.OnReInserting()
+            ElseIf lblnProcessed Then
+                BeginUpdate()
+                SPFSchTskStatus = "e1SchdProcessed"
+                FinishUpdate()
+            End If
         End Sub
 
         Public Overridable Sub OnProcess() Implements ISPFSchedulerTask.OnProcess
