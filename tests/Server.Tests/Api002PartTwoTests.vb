@@ -61,6 +61,11 @@ Public Class Api002PartTwoTests
         End Using
     End Function
 
+    ''' <summary>The server's view folder as the project makes it: the MMSViewDir setting and the file service's folder in it.</summary>
+    Private Shared Function ViewDir() As String
+        Return Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), Configuration.ConfigurationManager.AppSettings("FileServiceDirectory"))
+    End Function
+
     ''' <summary>What the start printed for the request file: the XML after its "== file" line.</summary>
     Private Shared Function ReplyOf(ByVal pstrOutput As String, ByVal pstrRequestFile As String) As XmlElement
         Dim intStart As Integer = pstrOutput.IndexOf("== " & pstrRequestFile, StringComparison.Ordinal)
@@ -439,7 +444,7 @@ Public Class Api002PartTwoTests
         Dim strUploads As String = Path.Combine(Path.GetTempPath(), mstrSessionID)
         Directory.CreateDirectory(strUploads)
         File.WriteAllText(Path.Combine(strUploads, "plan.txt"), "new plan")
-        Dim strTarget As String = Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), "Uploads" & mstrSessionID)
+        Dim strTarget As String = Path.Combine(ViewDir(), "Uploads" & mstrSessionID)
         Directory.CreateDirectory(strTarget)
         File.WriteAllText(Path.Combine(strTarget, "plan.txt"), "old plan")
         Dim strRequest As String = WriteRequest("MMSMoveUploadedFileToFolder", "<FileName>plan.txt</FileName><TargetFolder>Uploads" & mstrSessionID & "</TargetFolder>")
@@ -462,7 +467,7 @@ Public Class Api002PartTwoTests
         Directory.CreateDirectory(strUploads)
         File.WriteAllText(Path.Combine(strUploads, "front.png"), "front")
         File.WriteAllText(Path.Combine(strUploads, "side.png"), "side")
-        Dim strProducts As String = Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), "Products")
+        Dim strProducts As String = Path.Combine(ViewDir(), "Products")
         Directory.CreateDirectory(strProducts)
         File.WriteAllText(Path.Combine(strProducts, mstrSessionID & ".png"), "old")
         Dim strData As String = WriteData(Obj("SPFDesignDocMaster", "DOC_1", "CF_ConfigurationTop", "<IMMSExternalProduct MMSProductProductID=""P1"" MMSProductPictureFile3=""" & mstrSessionID & ".png""/>"))
@@ -487,14 +492,14 @@ Public Class Api002PartTwoTests
 
     <Fact>
     Public Sub PrepareMMSPictureFilesForViewPutsEachPictureFileInTheViewFolderForItsOwner()
-        Dim strVault As String = Path.Combine(mstrFolder, "vault")
+        Dim strVault As String = Path.Combine(mstrFolder, "vaults", "VLT_1")
         Directory.CreateDirectory(strVault)
         File.WriteAllText(Path.Combine(mstrFolder, "photo.jpg"), "photo")
         SPF.Utilities.FileUtilities.CompressFile(Path.Combine(mstrFolder, "photo.jpg"), Path.Combine(strVault, "v1.jpg"))
         File.Copy(Path.Combine(strVault, "v1.jpg"), Path.Combine(strVault, "v2.jpg"))
         Dim strPicture As String = "FIL_" & mstrSessionID
         Dim strData As String = WriteData(
-            Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSMachine", "MCH_2", "PL_A"), Obj("SPFVault", "VLT_1", "", "<ISPFVault SPFLocalPath=""" & strVault & """/>"),
+            Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSMachine", "MCH_2", "PL_A"), Obj("SPFVault", "VLT_1", ""),
             Obj("MMSFile", strPicture, "PL_A", "<IMMSFile MMSFileFileRole=""{5819E762-9376-42EC-A489-0DC77CDC0473}""/><ISPFFile SPFRemoteFileName=""v1.jpg""/>"),
             Obj("MMSFile", "FIL_Doc", "PL_A", "<IMMSFile MMSFileFileRole=""Document""/><ISPFFile SPFRemoteFileName=""v2.jpg""/>"),
             Rel("SPFFileComposition", strPicture, "MCH_1", "PL_A"), Rel("SPFFileVault", strPicture, "VLT_1", "PL_A"),
@@ -503,7 +508,7 @@ Public Class Api002PartTwoTests
 
         RunStart(0, strData, strRequest)
 
-        Dim strPictures As String = Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), "Pictures")
+        Dim strPictures As String = Path.Combine(ViewDir(), "Pictures")
         Try
             Assert.Equal("photo", File.ReadAllText(Path.Combine(strPictures, strPicture & ".jpg")))
             Assert.False(File.Exists(Path.Combine(strPictures, "FIL_Doc.jpg")))
@@ -516,19 +521,26 @@ Public Class Api002PartTwoTests
     <Fact>
     Public Sub RunProgramDownloadTaskPublishesTheChosenProgramsOfEachMachineOfThem()
         Dim strPlant As String = "PL_" & mstrSessionID
+        Dim strVault As String = Path.Combine(mstrFolder, "vaults", "VLT_1")
+        Directory.CreateDirectory(strVault)
+        File.WriteAllText(Path.Combine(mstrFolder, "p1.prg"), "program 1")
+        SPF.Utilities.FileUtilities.CompressFile(Path.Combine(mstrFolder, "p1.prg"), Path.Combine(strVault, "v1.prg"))
         Dim strData As String = WriteData(Obj("SPFPlant", strPlant, "CF_ConfigurationTop"), Obj("MMSMachine", "MCH_1", strPlant),
-            Obj("MMSProgram", "PRG_1", strPlant, "<IMMSProgram MMSProgramProdRevUID=""REV-1""/>"), Obj("MMSProgram", "PRG_2", strPlant, "<IMMSProgram MMSProgramProdRevUID=""REV-1""/>"),
+            Obj("MMSProgram", "PRG_1", strPlant, "<IMMSProgram MMSProgramProdRevUID=""REV-1""/><ISPFFileComposition/>"), Obj("MMSProgram", "PRG_2", strPlant, "<IMMSProgram MMSProgramProdRevUID=""REV-1""/>"),
+            Obj("SPFVault", "VLT_1", ""), Obj("MMSFile", "FIL_1", strPlant, "<IMMSFile MMSFileFileRole=""Routine""/><ISPFFile SPFLocalFileName=""p1.prg"" SPFRemoteFileName=""v1.prg""/>"),
+            Rel("SPFFileComposition", "FIL_1", "PRG_1", strPlant), Rel("SPFFileVault", "FIL_1", "VLT_1", strPlant),
             Rel("MMSFactoryMachines", strPlant, "MCH_1", strPlant), Rel("MMSMachinePrograms", "MCH_1", "PRG_1", strPlant), Rel("MMSMachinePrograms", "MCH_1", "PRG_2", strPlant))
         Dim strRequest As String = WriteRequest("RunProgramDownloadTask", "<Object><MMSProgram><IObject UID=""PRG_1""/></MMSProgram></Object><FactoryUID>" & strPlant & "</FactoryUID>")
 
         RunStart(0, strData, strRequest)
 
-        Dim strFactoryFolder As String = Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), "MMSPrograms", strPlant)
+        Dim strFactoryFolder As String = Path.Combine(ViewDir(), "MMSPrograms", strPlant)
         Try
             Dim objContent As New XmlDocument()
             objContent.Load(Path.Combine(strFactoryFolder, "MCH_1", "content.xml"))
             Assert.Equal({"PRG_1"}, objContent.SelectNodes("PartPrograms/PartProgram/@Name").Cast(Of XmlNode)().Select(Function(n) n.Value).ToArray())
             Assert.Equal(strPlant, DirectCast(objContent.SelectSingleNode("PartPrograms/Machine"), XmlElement).GetAttribute("FactoryName"))
+            Assert.Equal("program 1", File.ReadAllText(Path.Combine(strFactoryFolder, "MCH_1", "PRG_1", "p1.prg")))
         Finally
             Directory.Delete(strFactoryFolder, True)
         End Try
@@ -550,14 +562,10 @@ Public Class Api002PartTwoTests
 
     <Fact>
     Public Sub ValidateUserRefusesALockedUserAndLeavesTheOthersToTheLicence()
-        ' The component schema of the site (SPFFiles\Models\MMS\Schema_MMSCore.xml) is as new as the store's. Under Mono the
-        ' code's Windows path is one file name to File.Exists and a path of folders to XmlDocument.Load: both are written.
-        Dim strSchema As String = "<Container><CompSchema><IObject UID=""MMSComponentCore""/><ISchemaObj SchemaRevVer=""01.02""/></CompSchema></Container>"
-        Directory.CreateDirectory(Path.Combine(mstrFolder, "SPFFiles", "Models", "MMS"))
-        File.WriteAllText(Path.Combine(mstrFolder, "SPFFiles", "Models\MMS\Schema_MMSCore.xml"), strSchema)
-        File.WriteAllText(Path.Combine(mstrFolder, "SPFFiles", "Models", "MMS", "Schema_MMSCore.xml"), strSchema)
-        Dim strData As String = WriteData("<CompSchema><IObject UID=""MMSComponentCore"" Name=""MMSComponentCore""/><ICompSchema SchemaRevVer=""01.02""/></CompSchema>",
-            Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben"" SPFPassword=""pw""/><IMMSOrg MMSOrgID=""ORG1""/><IMMSUser MMSUserIsLocked=""True""/>"),
+        ' The login first brings the new store up to the component schema the start put into the site's SPFFiles folder,
+        ' in a new server process (the check marks itself done for the process).
+        GetType(SPF.Server.Utilities.MMSSchemaUtilities).GetField("mbSchemaChecked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, False)
+        Dim strData As String = WriteData(Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben"" SPFPassword=""pw""/><IMMSOrg MMSOrgID=""ORG1""/><IMMSUser MMSUserIsLocked=""True""/>"),
             Obj("SPFLoginUser", "USR_carl", "", "<ISPFLoginUser SPFLoginName=""carl"" SPFPassword=""pw""/><IMMSOrg MMSOrgID=""ORG1""/>"))
         Dim strLogin As String = "<UserName>{0}</UserName><Password>pw</Password><SessionInfo><HostName>CMM-PC1</HostName><CalledFrom>MMSThickClient</CalledFrom></SessionInfo>"
         Dim strLocked As String = WriteRequest("ValidateUser", String.Format(strLogin, "ben"))
@@ -567,6 +575,7 @@ Public Class Api002PartTwoTests
 
         Assert.Equal("MMS User ben is locked.", ReplyOf(strOutput, strLocked).InnerText)
         Assert.Equal("1568", ReplyOf(strOutput, strOpen).GetAttribute("Number"))
+        Assert.Equal("01.00", DirectCast(ObjectInStore("MMSComponentCore", "SCHEMA").SelectSingleNode("ISchemaObj"), XmlElement).GetAttribute("SchemaRevVer"))
     End Sub
 
     <Fact>
@@ -584,11 +593,11 @@ Public Class Api002PartTwoTests
 
     <Fact>
     Public Sub GetFileInfoMeasuresTheFilesWithoutASizeFromTheVault()
-        Dim strVault As String = Path.Combine(mstrFolder, "vault")
+        Dim strVault As String = Path.Combine(mstrFolder, "vaults", "VLT_1")
         Directory.CreateDirectory(strVault)
         File.WriteAllText(Path.Combine(mstrFolder, "a.txt"), "hello world")
         SPF.Utilities.FileUtilities.CompressFile(Path.Combine(mstrFolder, "a.txt"), Path.Combine(strVault, "v1.zip"))
-        Dim strData As String = WriteData(Obj("SPFVault", "VLT_1", "", "<ISPFVault SPFLocalPath=""" & strVault & """/>"),
+        Dim strData As String = WriteData(Obj("SPFVault", "VLT_1", ""),
             Obj("MMSFile", "FIL_1", "PL_A", "<ISPFFile SPFLocalFileName=""a.txt"" SPFRemoteFileName=""v1.zip""/>"),
             Obj("MMSFile", "FIL_2", "PL_A", "<ISPFFile SPFLocalFileName=""b.txt"" SPFRemoteFileName=""v2.zip"" SPFFileSizeInByte=""99""/>"),
             Rel("SPFFileVault", "FIL_1", "VLT_1", "PL_A"), Rel("SPFFileVault", "FIL_2", "VLT_1", "PL_A"))
@@ -634,7 +643,7 @@ Public Class Api002PartTwoTests
         Directory.CreateDirectory(strBin)
         Dim strModule As String = Path.Combine(Path.GetDirectoryName(New Uri(GetType(Api002PartTwoTests).Assembly.CodeBase).LocalPath), "MMSServerModule.dll")
         File.Copy(strModule, Path.Combine(strBin, "MMSServerModule.dll"))
-        Dim strData As String = WriteData("<CompSchema><IObject UID=""MMSComponentCore"" Name=""MMSComponentCore""/><ICompSchema SchemaRevVer=""01.02""/></CompSchema>")
+        Dim strData As String = WriteData("<CompSchema><IObject UID=""MMSComponentCore"" Name=""MMSComponentCore""/><ISchemaObj SchemaRevVer=""01.02""/></CompSchema>")
         Dim strRequest As String = WriteRequest("MMSGetServerInfo", "")
         Dim strViewURL As String = WriteRequest("MMSGetMMSViewURL", "")
 
