@@ -149,6 +149,7 @@ Public Module modStart
             Environment.SetEnvironmentVariable("PATH", Environment.GetEnvironmentVariable("PATH") & Path.PathSeparator & lstrFolder)
         Next
         If Not String.IsNullOrEmpty(mcolSettings("AppPath")) Then OpenSite(SettingPath("AppPath"))
+        If String.Equals(mcolSettings("MMSWebService"), "True", StringComparison.OrdinalIgnoreCase) Then mobjOut.WriteLine(MMSWebServiceStandIn.Start(mcolSettings("FileServiceDirectory")))
         Dim lstrStoreFile As String = SettingPath("StoreFile")
         Directory.CreateDirectory(Path.GetDirectoryName(lstrStoreFile))
         Dim lstrPlugInFolder As String = SettingPath("PlugInFolder")
