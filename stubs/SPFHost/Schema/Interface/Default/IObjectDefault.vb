@@ -375,8 +375,6 @@ Namespace SPF.Server.Schema.Interface.Default
             RaiseOnEnds(Sub(o, e) o.OnRelationshipAdd(e), "create")
             Head.OnCreated(New SuppressibleEventArgs())
             RaiseOnEnds(Sub(o, e) o.OnRelationshipAdded(e), "create")
-            ' A value a layer set once the object was stored (in its OnCreate after MyBase, or later) is part of the create too.
-            If menuState = ObjectState.Stored AndAlso mcolProperties.Cast(Of IProperty)().Any(Function(p) p.CurrentValue.UpdateState <> PropertyValueUpdateStates.Unchanged) Then SPFStore.Current.Update(Me)
             SPFRequestContext.Instance.NewItemsToSerialize.Add(Head)
         End Sub
 
