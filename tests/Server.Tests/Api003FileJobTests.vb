@@ -48,13 +48,13 @@ Public Class Api003FileJobTests
         If Not File.Exists(pstrTo) OrElse File.GetLastWriteTimeUtc(pstrTo) < File.GetLastWriteTimeUtc(pstrFrom) Then File.Copy(pstrFrom, pstrTo, True)
     End Sub
 
-    ''' <summary>The top configuration with the vault VLT_1, the login user anna; the items given follow.</summary>
+    ''' <summary>The top configuration, the login user anna and the vault VLT_A; the items given follow.</summary>
     Private Function WriteData(ByVal ParamArray parrItems As String()) As String
         Dim strFile As String = Path.Combine(mstrFolder, "data" & Guid.NewGuid().ToString("N").Substring(0, 6) & ".xml")
         File.WriteAllText(strFile, "<Container>" &
             Obj("SPFConfiguration", "CF_ConfigurationTop", "") &
             Obj("SPFLoginUser", "USR_anna", "", "<ISPFLoginUser SPFLoginName=""anna""/><IMMSOrg MMSOrgID=""ORG1""/>") &
-            String.Join("", parrItems) & "</Container>")
+            Obj("SPFVault", "VLT_A", "") & String.Join("", parrItems) & "</Container>")
         Return strFile
     End Function
 
@@ -69,7 +69,6 @@ Public Class Api003FileJobTests
     Private Function RunStart(ByVal pintFailures As Integer, ByVal ParamArray parrArguments As String()) As String
         Dim colSettings As NameValueCollection = StartSettings(mstrFolder)
         colSettings("SessionID") = mstrSessionID
-        colSettings("SPFVaultFolder") = Path.Combine(mstrFolder, "Vault")
         Using objOut As New StringWriter()
             Dim intExit As Integer = SPFStart.modStart.Run(parrArguments, colSettings, objOut)
             Assert.True(intExit = pintFailures, "Exit code " & intExit & ":" & Environment.NewLine & objOut.ToString())
@@ -98,6 +97,135 @@ Public Class Api003FileJobTests
     Private Function ViewFolder(ByVal pstrSubFolder As String) As String
         Return Directory.CreateDirectory(Path.Combine(Setting("MMSViewDir"), Setting("FileServiceDirectory"), pstrSubFolder)).FullName
     End Function
+
+    ''' <summary>A product's master (M_ and its ID).</summary>
+    Private Shared Function Master(ByVal pstrID As String) As String
+        Return Obj("SPFDesignDocMaster", "M_" & pstrID, "CF_ConfigurationTop", "<IMMSExternalProduct MMSProductProductID=""" & pstrID & """/>")
+    End Function
+
+    ''' <summary>A current revision of the product (R_, its ID and number), created at the time given, with its version (V_...).</summary>
+    Private Shared Function Revision(ByVal pstrID As String, ByVal pstrNumber As String, Optional ByVal pstrCreated As String = "2024/03/01-08:00:00:000") As String
+        Dim strUID As String = pstrID & "_" & pstrNumber
+        Return Obj("SPFDesignDocRevision", "R_" & strUID, "CF_ConfigurationTop", "<IMMSExternalProductRevision ProductID=""" & pstrID & """ ProductRevisionRevision=""" & pstrNumber & """/><ISPFDocumentRevision SPFRevState=""e1CURRENT""/>", "CreationDate=""" & pstrCreated & """") &
+            Obj("SPFDesignDocVersion", "V_" & strUID, "CF_ConfigurationTop") &
+            Rel("SPFDocumentRevisions", "M_" & pstrID, "R_" & strUID) & Rel("SPFRevisionVersions", "R_" & strUID, "V_" & strUID)
+    End Function
+
+    ''' <summary>A file of the owner (a version, routine, plan, document) that the vault VLT_A holds compressed under r_ and its UID; a CAD file with pblnCAD.</summary>
+    Private Function VaultFile(ByVal pstrUID As String, ByVal pstrName As String, ByVal pstrContent As String, ByVal pstrOwnerUID As String, Optional ByVal pblnCAD As Boolean = False) As String
+        Dim strVaultFile As String = Path.Combine(Directory.CreateDirectory(Path.Combine(StartSettings(mstrFolder)("SPFVaultFolder"), "VLT_A")).FullName, "r_" & pstrUID)
+        File.Delete(strVaultFile)
+        Using objZip As Compression.ZipArchive = Compression.ZipFile.Open(strVaultFile, Compression.ZipArchiveMode.Create)
+            Using objWriter As New StreamWriter(objZip.CreateEntry(pstrName).Open())
+                objWriter.Write(pstrContent)
+            End Using
+        End Using
+        Return Obj("MMSFile", pstrUID, "CF_ConfigurationTop", "<ISPFFile SPFLocalFileName=""" & pstrName & """ SPFRemoteFileName=""r_" & pstrUID & """/>" & If(pblnCAD, "<IMMSCADFile/>", "")) &
+            Rel("SPFFileVault", pstrUID, "VLT_A") & Rel("SPFFileComposition", pstrUID, pstrOwnerUID)
+    End Function
+
+    ''' <summary>The text of the one file of the zip file.</summary>
+    Private Shared Function Content(ByVal pstrZipFile As String) As String
+        Using objZip As Compression.ZipArchive = Compression.ZipFile.OpenRead(pstrZipFile)
+            Using objReader As New StreamReader(objZip.Entries.Single().Open())
+                Return objReader.ReadToEnd()
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>The values of the nodes of the path (attributes), sorted.</summary>
+    Private Shared Function Values(ByVal pobjReply As XmlElement, ByVal pstrPath As String) As String()
+        Return pobjReply.SelectNodes(pstrPath).Cast(Of XmlNode)().Select(Function(n) n.Value).OrderBy(Function(v) v, StringComparer.Ordinal).ToArray()
+    End Function
+
+    ''' <summary>A product ID of the test's own (the project keeps a revision's key reserved in the process for 10 s).</summary>
+    Private Shared Function NewID() As String
+        Return "P" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    End Function
+
+#End Region
+
+#Region "Files for view"
+
+    <Fact>
+    Public Sub FilesForViewOfARoutinePlanDocumentAndRevisionAreTheirVaultFilesBesideThePartsCAD()
+        Dim strID As String = NewID()
+        Dim strRev As String = "R_" & strID & "_A"
+        Dim strData As String = WriteData(Master(strID), Revision(strID, "A"), VaultFile("F_CAD", "Part.stp", "solid A", "V_" & strID & "_A", True),
+            Obj("MMSProgram", "PRG_1", "CF_ConfigurationTop", "<IMMSProgram MMSProgramProdRevUID=""" & strRev & """/><ISPFFileComposition/>"), Rel("MMSProductRevisionPartProgram", strRev, "PRG_1"),
+            VaultFile("F_PRG", "part.prg", "routine", "PRG_1"),
+            Obj("MMSInspectionPlan", "PLN_1", "CF_ConfigurationTop", "<IMMSInspectionPlan MMSPlanProdRevUID=""" & strRev & """/><ISPFFileComposition/>"), Rel("MMSProductRevisionInspectionPlan", strRev, "PLN_1"),
+            VaultFile("F_PLN", "plan.txt", "plan", "PLN_1"),
+            Obj("MMSProdDocument", "DOC_1", "CF_ConfigurationTop", "<IMMSProdDocument MMSProdDocRevisionUID=""" & strRev & """/><ISPFFileComposition/>"), Rel("MMSProductDocument", strRev, "DOC_1"),
+            VaultFile("F_DOC", "drawing.pdf", "document", "DOC_1"))
+        Dim colRequests As New Dictionary(Of String, String)
+        For Each strItem As String In {"MMSProgram PRG_1", "MMSInspectionPlan PLN_1", "MMSProdDocument DOC_1", "SPFDesignDocRevision " & strRev}
+            Dim arrItem As String() = strItem.Split(" "c)
+            colRequests(arrItem(1)) = WriteRequest("MMSPrepareFilesForView", "<Object><" & arrItem(0) & "><IObject UID=""" & arrItem(1) & """/></" & arrItem(0) & "></Object>")
+        Next
+
+        Dim strOutput As String = RunStart(0, {"-data", strData}.Concat(colRequests.Values).ToArray())
+
+        For Each objCase In {({"PRG_1", "part.prg", "routine"}), ({"PLN_1", "plan.txt", "plan"}), ({"DOC_1", "drawing.pdf", "document"}), ({strRev, Nothing, Nothing})}
+            Dim objReply As XmlElement = ReplyOf(strOutput, colRequests(objCase(0)))
+            Assert.Equal("http://localhost/SPFViewDir/" & mstrSessionID & "/" & objCase(0) & "/", objReply.SelectSingleNode("ViewURL").InnerText)
+            Assert.Equal({"Part.stp", objCase(1)}.Where(Function(n) n IsNot Nothing).OrderBy(Function(n) n, StringComparer.Ordinal).ToArray(), Values(objReply, "File/@Name"))
+            Assert.Equal({"Part.stp"}, Values(objReply, "File[@IsAssemblyCAD='True']/@Name"))
+            ' The vault's files, as the vault holds them (compressed), in the object's view folder.
+            Dim strViewFolder As String = Path.Combine(Setting("SPFViewDir"), mstrSessionID, objCase(0))
+            Assert.Equal("solid A", Content(Path.Combine(strViewFolder, "Part.stp")))
+            If objCase(1) IsNot Nothing Then Assert.Equal(objCase(2), Content(Path.Combine(strViewFolder, objCase(1))))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub PartFilesForViewAreTheRevisionsFilesOfEachLevelAndThoseOfThePreviousRevision()
+        Dim strID As String = NewID()
+        Dim strRev As String = "R_" & strID & "_B"
+        Dim strData As String = WriteData(Master(strID), Revision(strID, "A"), Revision(strID, "B", "2024/03/02-08:00:00:000"),
+            VaultFile("F_CAD_A", "part_a.stp", "solid A", "V_" & strID & "_A", True), VaultFile("F_CAD_B", "part_b.stp", "solid B", "V_" & strID & "_B", True),
+            VaultFile("F_NOTE", "note.txt", "not CAD", "V_" & strID & "_B"),
+            Obj("MMSInspectionPlan", "PLN_1", "CF_ConfigurationTop", "<IMMSInspectionPlan MMSPlanProdRevUID=""" & strRev & """/><ISPFFileComposition/>"), Rel("MMSProductRevisionInspectionPlan", strRev, "PLN_1"),
+            VaultFile("F_PLN", "plan.txt", "plan", "PLN_1"),
+            Obj("MMSProgram", "PRG_1", "CF_ConfigurationTop", "<IMMSProgram MMSProgramProdRevUID=""" & strRev & """/><ISPFFileComposition/>"), Rel("MMSProductRevisionPartProgram", strRev, "PRG_1"),
+            VaultFile("F_PRG", "part.prg", "routine", "PRG_1"))
+        Dim strAll As String = WriteRequest("MMSPreparePartFilesForView", "<ProductID>" & strID & "</ProductID><ProductRevision>B</ProductRevision><FileType>3</FileType><IncludePreviousRevision>True</IncludePreviousRevision>")
+        Dim strURL As String = "http://localhost/SPFViewDir/" & mstrSessionID & "/"
+        Dim strViewFolder As String = Path.Combine(Setting("SPFViewDir"), mstrSessionID)
+
+        Dim strOutput As String = RunStart(0, "-data", strData, strAll)
+
+        Dim objReply As XmlElement = ReplyOf(strOutput, strAll)
+        Assert.Equal({strID, "B"}, {objReply.SelectSingleNode("Part/@ID").Value, objReply.SelectSingleNode("Part/@Revision").Value})
+        Assert.Equal({strURL & "Part/CAD/part_b.stp"}, Values(objReply, "Part/CAD/File/@URL"))
+        Assert.Equal({strURL & "Part/Inspections/plan.txt"}, Values(objReply, "Part/Inspections/File/@URL"))
+        Assert.Equal({strURL & "Part/Routines/part.prg"}, Values(objReply, "Part/Routines/File/@URL"))
+        Assert.Equal({strURL & "PreviousPart/CAD/part_a.stp"}, Values(objReply, "PreviousPart/CAD/File/@URL"))
+        ' Downloaded from the vault, decompressed.
+        Assert.Equal("solid B", File.ReadAllText(Path.Combine(strViewFolder, "Part", "CAD", "part_b.stp")))
+        Assert.Equal("routine", File.ReadAllText(Path.Combine(strViewFolder, "Part", "Routines", "part.prg")))
+        Assert.Equal("solid A", File.ReadAllText(Path.Combine(strViewFolder, "PreviousPart", "CAD", "part_a.stp")))
+    End Sub
+
+    <Fact>
+    Public Sub AssemblyFilesForViewAreTheFilesOfTheRevisionAndOfTheLatestRevisionOfEachPart()
+        Dim strID As String = NewID()
+        Dim strPartID As String = NewID()
+        Dim strData As String = WriteData(
+            Obj("SPFDesignDocMaster", "M_" & strID, "CF_ConfigurationTop", "<IMMSExternalProduct MMSProductProductID=""" & strID & """/><IMMSAssembly/>"), Revision(strID, "A"),
+            VaultFile("F_ASM", "assembly.stp", "assembly", "V_" & strID & "_A", True),
+            Obj("SPFDesignDocMaster", "M_" & strPartID, "CF_ConfigurationTop", "<IMMSExternalProduct MMSProductProductID=""" & strPartID & """/><IMMSAssemblyChild/>"),
+            Revision(strPartID, "A"), Revision(strPartID, "B", "2024/03/02-08:00:00:000"), Rel("MMSAssemblyAssemblyChild", "M_" & strID, "M_" & strPartID),
+            VaultFile("F_OLD", "part_a.stp", "part A", "V_" & strPartID & "_A", True), VaultFile("F_PART", "part_b.stp", "part B", "V_" & strPartID & "_B", True))
+        Dim strRequest As String = WriteRequest("MMSPrepareAssemblyFilesForView", "<ProductID>" & strID & "</ProductID><ProductRevision>A</ProductRevision>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, "-data", strData, strRequest), strRequest)
+
+        Assert.Equal("http://localhost/SPFViewDir/" & mstrSessionID & "/R_" & strID & "_A/", objReply.SelectSingleNode("ViewURL").InnerText)
+        Assert.Equal({"assembly.stp", "part_b.stp"}, Values(objReply, "File/@Name"))
+        Assert.Equal({"assembly.stp"}, Values(objReply, "File[@IsAssemblyCAD='True']/@Name"))
+        Assert.Equal("part B", Content(Path.Combine(Setting("SPFViewDir"), mstrSessionID, "R_" & strID & "_A", "part_b.stp")))
+    End Sub
 
 #End Region
 
