@@ -232,6 +232,30 @@ Public Class Api003FileJobTests
 #Region "3-D views"
 
     <Fact>
+    Public Sub ViewDataMakesTheViewFromThePartsCADFileWhenThereIsNone()
+        Dim strID As String = NewID()
+        Dim strData As String = WriteData(Master(strID), Revision(strID, "A"),
+            VaultFile("F_CAD", "Part.STP", "face one" & ControlChars.Lf & "face two", "V_" & strID & "_A", True), VaultFile("F_NOTE", "note.txt", "not CAD", "V_" & strID & "_A"))
+        Dim strRequest As String = WriteRequest("MMSGetmyVRViewData", "<ProductID>" & strID & "</ProductID><ProductRevision>A</ProductRevision><ViewFileOnly>True</ViewFileOnly>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, "-data", strData, strRequest), strRequest)
+
+        ' One view, of the CAD file: its OBJ file from the converter, zipped into the view folder.
+        Dim objView As XmlElement = DirectCast(objReply.SelectSingleNode("Container/MMSmyVRView"), XmlElement)
+        Assert.Equal(1, objReply.SelectNodes("Container/MMSmyVRView").Count)
+        Dim strZipName As String = DirectCast(objView.SelectSingleNode("IMMSmyVRView"), XmlElement).GetAttribute("MMSmyVRViewRemoteFileName")
+        Assert.Equal("part.obj", DirectCast(objView.SelectSingleNode("IObject"), XmlElement).GetAttribute("Name"))
+        Assert.EndsWith(".zip", strZipName)
+        Assert.EndsWith("/MMSViewDir/FileService/myVR/", objReply.SelectSingleNode("ServerURL").InnerText)
+        Dim strObj As String = Content(Path.Combine(ViewFolder("myVR"), strZipName))
+        Assert.Contains("o Part", strObj)
+        Assert.Equal(2, strObj.Split(ControlChars.Lf).Count(Function(l) l.StartsWith("v ")))
+        Dim strViewUID As String = DirectCast(objView.SelectSingleNode("IObject"), XmlElement).GetAttribute("UID")
+        Dim strRels As String = WriteRequest("MMSGetRels", "<DefUID>MMSFilemyVRView</DefUID>")
+        Assert.Equal({"F_CAD>" & strViewUID}, ReplyOf(RunStart(0, strRels), strRels).SelectNodes("Container/Rel/IRel").Cast(Of XmlElement)().Select(Function(r) r.GetAttribute("UID1") & ">" & r.GetAttribute("UID2")).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub AViewFileIsZippedWhenItsViewIsCreatedAndGoesWithTheView()
         Dim strName As String = Guid.NewGuid().ToString("N")
         Dim strObj As String = Path.Combine(ViewFolder("myVR"), strName & ".obj")
