@@ -142,12 +142,8 @@ Public Module modStart
     Private Sub OpenServer()
         ' What the server's process has: TEMP (a Windows process always does) and the web site's folder (HttpRuntime.AppDomainAppPath).
         If String.IsNullOrEmpty(Environment.GetEnvironmentVariable("TEMP")) Then Environment.SetEnvironmentVariable("TEMP", Path.GetTempPath())
-        ' Its working folder (where a Windows path such as C:\temp\x lands under Mono) and the PATH from which Mono starts a
-        ' program named without its folder (Windows' shell takes it from the working folder given).
-        If Not String.IsNullOrEmpty(mcolSettings("WorkingFolder")) Then Environment.CurrentDirectory = Directory.CreateDirectory(SettingPath("WorkingFolder")).FullName
-        For Each lstrFolder As String In ListSetting("ProgramFolders").Select(Function(f) FullPath(f)).Where(Function(f) Not Environment.GetEnvironmentVariable("PATH").Split(Path.PathSeparator).Contains(f))
-            Environment.SetEnvironmentVariable("PATH", Environment.GetEnvironmentVariable("PATH") & Path.PathSeparator & lstrFolder)
-        Next
+        ' Its working folder, the Windows folders its plug-ins name and the PATH of its programs (modEnvironment).
+        modEnvironment.Ready(If(String.IsNullOrEmpty(mcolSettings("WorkingFolder")), Nothing, SettingPath("WorkingFolder")), ListSetting("WindowsFolders"), ListSetting("ProgramFolders").Select(Function(f) FullPath(f)))
         If Not String.IsNullOrEmpty(mcolSettings("AppPath")) Then OpenSite(SettingPath("AppPath"))
         If String.Equals(mcolSettings("MMSWebService"), "True", StringComparison.OrdinalIgnoreCase) Then mobjOut.WriteLine(MMSWebServiceStandIn.Start(mcolSettings("FileServiceDirectory")))
         Dim lstrStoreFile As String = SettingPath("StoreFile")

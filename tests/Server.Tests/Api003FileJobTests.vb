@@ -107,7 +107,7 @@ Public Class Api003FileJobTests
     Private Shared Function Revision(ByVal pstrID As String, ByVal pstrNumber As String, Optional ByVal pstrCreated As String = "2024/03/01-08:00:00:000") As String
         Dim strUID As String = pstrID & "_" & pstrNumber
         Return Obj("SPFDesignDocRevision", "R_" & strUID, "CF_ConfigurationTop", "<IMMSExternalProductRevision ProductID=""" & pstrID & """ ProductRevisionRevision=""" & pstrNumber & """/><ISPFDocumentRevision SPFRevState=""e1CURRENT""/>", "CreationDate=""" & pstrCreated & """") &
-            Obj("SPFDesignDocVersion", "V_" & strUID, "CF_ConfigurationTop") &
+            Obj("SPFDesignDocVersion", "V_" & strUID, "CF_ConfigurationTop", "<ISPFFileComposition/>") &
             Rel("SPFDocumentRevisions", "M_" & pstrID, "R_" & strUID) & Rel("SPFRevisionVersions", "R_" & strUID, "V_" & strUID)
     End Function
 
@@ -274,6 +274,70 @@ Public Class Api003FileJobTests
         RunStart(0, strDelete)
 
         Assert.False(File.Exists(strZip) OrElse File.Exists(strObj))
+    End Sub
+
+#End Region
+
+#Region "CAD conversion"
+
+    ''' <summary>The product's files for a conversion: a STEP file on its latest version, the CAD file type.</summary>
+    Private Function ProductToConvert(ByVal pstrID As String, Optional ByVal pstrMore As String = "") As String
+        Return WriteData(Master(pstrID), Revision(pstrID, "A"), Obj("SPFFileType", "FT_CAD", ""),
+            VaultFile("F_STEP", "part.step", "solid" & ControlChars.Lf, "V_" & pstrID & "_A"), pstrMore)
+    End Function
+
+    ''' <summary>The live relationships of the rel def in the store as "UID1>UID2", sorted.</summary>
+    Private Function RelsInStore(ByVal pstrRelDefUID As String) As String()
+        Dim strRequest As String = WriteRequest("MMSGetRels", "<DefUID>" & pstrRelDefUID & "</DefUID>")
+        Return ReplyOf(RunStart(0, strRequest), strRequest).SelectNodes("Container/Rel/IRel").Cast(Of XmlElement)().Select(Function(r) r.GetAttribute("UID1") & ">" & r.GetAttribute("UID2")).OrderBy(Function(r) r, StringComparer.Ordinal).ToArray()
+    End Function
+
+    ''' <summary>The CAD file converted from the file of the UID (its MMSFileCADFile), with the text its vault holds.</summary>
+    Private Sub AssertConvertedOnce(ByVal pstrFromUID As String, ByVal pstrVersionUID As String, ByVal pstrContent As String)
+        Dim arrConverted As String() = RelsInStore("MMSFileCADFile")
+        Assert.Single(arrConverted)
+        Dim strCADUID As String = arrConverted(0).Substring(arrConverted(0).IndexOf(">"c) + 1)
+        Assert.StartsWith(pstrFromUID & ">", arrConverted(0))
+        Assert.Contains(strCADUID & ">" & pstrVersionUID, RelsInStore("SPFFileComposition"))
+        Assert.Contains(strCADUID & ">FT_CAD", RelsInStore("SPFFileFileType"))
+        Dim objCAD As XmlElement = ObjectInStore(strCADUID, "MMSCore")
+        Assert.Equal("part.CAD", DirectCast(objCAD.SelectSingleNode("IObject"), XmlElement).GetAttribute("Name"))
+        Assert.NotNull(objCAD.SelectSingleNode("IMMSCADFile"))
+        Dim objFile As XmlElement = DirectCast(objCAD.SelectSingleNode("ISPFFile"), XmlElement)
+        Assert.Equal(pstrContent, Content(Path.Combine(objFile.GetAttribute("SPFFileVaultLocalPath"), objFile.GetAttribute("SPFRemoteFileName"))))
+    End Sub
+
+    <Fact>
+    Public Sub CADConversionConvertsTheLatestVersionsFileIntoAVaultedCADFileOnce()
+        Dim strID As String = NewID()
+        Dim strConvert As String = WriteRequest("MMSPcDmisCADConversion", "<ProductID>" & strID & "</ProductID><ProductRevision>A</ProductRevision>")
+
+        Dim strOutput As String = RunStart(0, "-data", ProductToConvert(strID), strConvert, strConvert)
+
+        Assert.Equal("Successful", ReplyOf(strOutput, strConvert).InnerText)
+        AssertConvertedOnce("F_STEP", "V_" & strID & "_A", "CAD converted from part.step" & Environment.NewLine & "solid" & ControlChars.Lf)
+    End Sub
+
+    <Fact>
+    Public Sub CADConversionAsASchedulerTaskIsDoneByThePollAndItsTaskReadiedAgain()
+        Dim strID As String = NewID()
+        Dim strConvert As String = WriteRequest("MMSPcDmisCADConversion", "<ProductID>" & strID & "</ProductID><ProductRevision>A</ProductRevision><RunAsSchedulerTask>True</RunAsSchedulerTask>")
+        Dim strRevision As String = "R_" & strID & "_A"
+
+        Dim strOutput As String = RunStart(0, "-data", ProductToConvert(strID, Obj("SPFScheduler", "TCScheduler", "") & Rel("SPFInterfaceDefScheduler", "IMMSTCFileDownloadingTask", "TCScheduler", "")), strConvert)
+
+        Assert.Equal("Successful", ReplyOf(strOutput, strConvert).InnerText)
+        Assert.Empty(RelsInStore("MMSFileCADFile"))
+        Dim strTask As String = RelsInStore("MMSProductRevisionFileTask").Single().Substring(strRevision.Length + 1)
+        Dim objPoll As XmlElement = ReplyOf(RunStart(0, "-poll", "TCScheduler"), "poll")
+        Assert.Equal({strTask}, Values(objPoll, "Task/@UID"))
+        AssertConvertedOnce("F_STEP", "V_" & strID & "_A", "CAD converted from part.step" & Environment.NewLine & "solid" & ControlChars.Lf)
+        Assert.Equal("e1SchdProcessed", DirectCast(ObjectInStore(strTask, "ADMIN").SelectSingleNode("ISPFSchedulerTask"), XmlElement).GetAttribute("SPFSchTskStatus"))
+
+        ' Asked again, the processed task is readied again, not made anew.
+        RunStart(0, strConvert)
+        Assert.Equal({strRevision & ">" & strTask}, RelsInStore("MMSProductRevisionFileTask"))
+        Assert.Equal("e1SchdReady", DirectCast(ObjectInStore(strTask, "ADMIN").SelectSingleNode("ISPFSchedulerTask"), XmlElement).GetAttribute("SPFSchTskStatus"))
     End Sub
 
 #End Region

@@ -278,13 +278,15 @@ Namespace SPF.Server.Schema
 
         ''' <summary>
         ''' A new object of the class def: a layer per interface (the class the schema names, or a
-        ''' plain layer), then the IObject core. The extra interfaces are added after the class def's.
+        ''' plain layer), then the IObject core. The extra interfaces (an object's optional ones, as the store
+        ''' read them) go before the class def's, each before the one before it, as each was added to the object
+        ''' (a scheduler task's layer must come before the server's task layer its events go on to).
         ''' </summary>
         Friend Shared Function NewObject(ByVal pstrClassDefUID As String, Optional ByVal pcolExtraInterfaces As IEnumerable(Of String) = Nothing) As IObjectDefault
             Dim lcolInterfaces As List(Of String) = InterfacesOf(pstrClassDefUID)
             If pcolExtraInterfaces IsNot Nothing Then
                 For Each lstrInterface As String In pcolExtraInterfaces
-                    If lstrInterface <> "IObject" AndAlso Not lcolInterfaces.Contains(lstrInterface) Then lcolInterfaces.Add(lstrInterface)
+                    If lstrInterface <> "IObject" AndAlso Not lcolInterfaces.Contains(lstrInterface) Then lcolInterfaces.Insert(0, lstrInterface)
                 Next
             End If
             Dim lcolLayers As New List(Of InterfaceBase)
