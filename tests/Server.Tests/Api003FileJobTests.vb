@@ -27,6 +27,7 @@ Public Class Api003FileJobTests
         PutProgram(Path.Combine(strBin, "CADConverter.exe"), Path.Combine(mstrSite, "CADConverter", "CADConverter.exe"))
         PutProgram(Path.Combine(strBin, "CADConverter.exe"), Path.Combine(Setting("CADConverterPath"), "PcDmisCADConverter.exe"))
         PutProgram(Path.Combine(strBin, "TC_MMS_Download.exe"), Path.Combine(Setting("TC_MMS_Download_Path"), "TC_MMS_Download.exe"))
+        PutProgram(Path.Combine(strBin, "TC_MMS_Download.xml"), Path.Combine(Setting("TC_MMS_Download_Path"), "TC_MMS_Download.xml"))
         PutProgram(Path.Combine(strBin, "TC_MMS_Link.bat"), Path.Combine(Setting("TC_MMS_Link_Path"), "TC_MMS_Link.bat"))
     End Sub
 
@@ -338,6 +339,51 @@ Public Class Api003FileJobTests
         RunStart(0, strConvert)
         Assert.Equal({strRevision & ">" & strTask}, RelsInStore("MMSProductRevisionFileTask"))
         Assert.Equal("e1SchdReady", DirectCast(ObjectInStore(strTask, "ADMIN").SelectSingleNode("ISPFSchedulerTask"), XmlElement).GetAttribute("SPFSchTskStatus"))
+    End Sub
+
+    ''' <summary>
+    ''' A latest version without files is fetched from the PLM system: the task writes the input file and
+    ''' TC_MMS_Download.bat calling the export tool, which Mono can't run (a .bat through the Windows shell),
+    ''' so the job is followed up to that call, whose failure fails the request.
+    ''' </summary>
+    <Fact>
+    Public Sub CADConversionOfAVersionWithoutFilesWritesTheDownloadBatchAndStopsAtItsCall()
+        Dim strID As String = NewID()
+        Dim strConvert As String = WriteRequest("MMSPcDmisCADConversion", "<ProductID>" & strID & "</ProductID><ProductRevision>A</ProductRevision>")
+
+        Dim objError As XmlElement = ReplyOf(RunStart(1, "-data", WriteData(Master(strID), Revision(strID, "A")), strConvert), strConvert)
+
+        Assert.Equal("1329", objError.GetAttribute("Number"))
+        Dim strTrace As String = File.ReadAllText(SPF.Diagnostics.Tracing.TraceFile)
+        Assert.Contains("TC MMS Link Input data: " & strID & "|A|", strTrace)
+        Dim strCall As String = strTrace.Substring(strTrace.IndexOf("TC MMS Link Input data: " & strID & "|A|", StringComparison.Ordinal))
+        Assert.Matches("TC MMS Link command argument: -source_dir=\S+ -out_file_dir=""[^""]+"" -inp_file=""[^""]+TC_Input.txt""", strCall)
+        Assert.Contains("TC MMS Link Batch file: ", strCall)
+        Assert.Empty(RelsInStore("SPFFileComposition"))
+    End Sub
+
+#End Region
+
+#Region "Uploaded part files"
+
+    ''' <summary>MMSAttachPartFiles resolves each uploaded file in the session's upload folder and creates nothing (its code).</summary>
+    <Fact>
+    Public Sub AttachPartFilesTakesOnlyUploadsOfTheSessionOfAKnownRevisionAndCreatesNothing()
+        Dim strID As String = NewID()
+        Dim strAttach As String = WriteRequest("MMSAttachPartFiles", "<ProductID>" & strID & "</ProductID><ProductRevision>A</ProductRevision><InspectionPlanFile>plan.xml</InspectionPlanFile><RoutineFile>part.prg</RoutineFile>")
+        Dim strOutside As String = WriteRequest("MMSAttachPartFiles", "<ProductID>" & strID & "</ProductID><ProductRevision>A</ProductRevision><RoutineFile>../other/part.prg</RoutineFile>")
+        Dim strUnknown As String = WriteRequest("MMSAttachPartFiles", "<ProductID>" & strID & "</ProductID><ProductRevision>B</ProductRevision>")
+
+        Dim strOutput As String = RunStart(2, "-data", WriteData(Master(strID), Revision(strID, "A")), strAttach, strOutside, strUnknown)
+
+        Assert.Contains("== " & strAttach & ": MMSAttachPartFiles" & Environment.NewLine & "(no reply)", strOutput)
+        Assert.Equal("1329", ReplyOf(strOutput, strOutside).GetAttribute("Number"))
+        Assert.Equal("1329", ReplyOf(strOutput, strUnknown).GetAttribute("Number"))
+        Dim strRels As String = WriteRequest("MMSGetRels", "<DefUID>MMSProductRevisionInspectionPlan</DefUID>")
+        Dim strPrograms As String = WriteRequest("MMSGetRels", "<DefUID>MMSProductRevisionPartProgram</DefUID>")
+        strOutput = RunStart(0, strRels, strPrograms)
+        Assert.Empty(ReplyOf(strOutput, strRels).SelectNodes("Container/Rel").Cast(Of XmlNode)())
+        Assert.Empty(ReplyOf(strOutput, strPrograms).SelectNodes("Container/Rel").Cast(Of XmlNode)())
     End Sub
 
 #End Region
