@@ -223,7 +223,7 @@ Public Module modStart
 
     ''' <summary>
     ''' Loads the objects, then the relationships, of the XML file (the form the serializer writes) in
-    ''' one transaction.
+    ''' one transaction, then runs the instructions loaded (each from its first instruction layer).
     ''' </summary>
     Private Sub LoadData(ByVal pstrFile As String)
         Dim lobjDocument As New XmlDocument()
@@ -232,11 +232,13 @@ Public Module modStart
         Dim lcolElements As List(Of XmlElement) = lobjDocument.DocumentElement.ChildNodes.OfType(Of XmlElement)().Where(Function(e) e.Name <> "Structure").ToList()
         Dim lintObjects As Integer = 0
         Dim lintRels As Integer = 0
+        Dim lcolInstructions As New List(Of IInstruction)
         SPFRequestContext.Instance.Transaction.Begin()
         Try
             For Each lobjElement As XmlElement In lcolElements.Where(Function(e) e.Name <> "Rel")
                 Dim lobjObject As IObject = GeneralUtilities.InstantiateObject(lobjElement)
                 lobjObject.GetClassDefinition().FinishCreate(lobjObject)
+                If lobjObject.Interfaces.OfType(Of IInstruction)().Any() Then lcolInstructions.Add(lobjObject.Interfaces.OfType(Of IInstruction)().First())
                 lintObjects += 1
             Next
             For Each lobjElement As XmlElement In lcolElements.Where(Function(e) e.Name = "Rel")
@@ -244,6 +246,7 @@ Public Module modStart
                 lobjRel.GetClassDefinition().FinishCreate(lobjRel)
                 lintRels += 1
             Next
+            lcolInstructions.ForEach(Sub(i) i.Execute())
             SPFRequestContext.Instance.Transaction.Commit()
         Catch
             SPFRequestContext.Instance.Transaction.Rollback()

@@ -364,6 +364,36 @@ Public Class Api003FileJobTests
 
 #End Region
 
+#Region "CAD file append"
+
+    ''' <summary>
+    ''' A loader instruction (002's IMMSLoaderInstructionDefault, run by the server's loader) appends the CAD
+    ''' file uploaded in the session to the CAD file it names, through MMSCADUtilities.AppendCADFile and the
+    ''' CAD converter, and the vault holds the result; a CAD file insert instruction leaves it as it was.
+    ''' </summary>
+    <Fact>
+    Public Sub ALoaderInstructionAppendsTheUploadedChildCADFileToItsParentInTheVault()
+        Dim strUploads As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "SPFFileService", mstrSessionID)).FullName
+        File.WriteAllText(Path.Combine(strUploads, "child.CAD"), "child part" & ControlChars.Lf)
+        Dim strInstruction As String = "<MMSLoaderInstruction><IObject UID=""{0}"" Name=""{0}""/><IMMSLoaderInstruction MMSLoaderInstructionType=""{1}""/>" &
+            "<IRefObject RefUID=""F_PARENT"" RefClass=""MMSFile"" RefName=""child.CAD""/></MMSLoaderInstruction>"
+        Try
+            RunStart(0, "-data", WriteData(Obj("MMSFolder", "FLD_1", "CF_ConfigurationTop", "<ISPFFileComposition/>"),
+                VaultFile("F_PARENT", "parent.CAD", "parent part" & ControlChars.Lf, "FLD_1", True), String.Format(strInstruction, "LI_1", "CADFileAppend")))
+            Dim strVaultFile As String = Path.Combine(StartSettings(mstrFolder)("SPFVaultFolder"), "VLT_A", "r_F_PARENT")
+            Assert.Equal("parent part" & ControlChars.Lf & "child part" & ControlChars.Lf, Content(strVaultFile))
+
+            Dim strInsert As String = Path.Combine(mstrFolder, "insert.xml")
+            File.WriteAllText(strInsert, "<Container>" & String.Format(strInstruction, "LI_2", "CADFileInsert") & "</Container>")
+            RunStart(0, "-data", strInsert)
+            Assert.Equal("parent part" & ControlChars.Lf & "child part" & ControlChars.Lf, Content(strVaultFile))
+        Finally
+            Directory.Delete(strUploads, True)
+        End Try
+    End Sub
+
+#End Region
+
 #Region "Uploaded part files"
 
     ''' <summary>MMSAttachPartFiles resolves each uploaded file in the session's upload folder and creates nothing (its code).</summary>
