@@ -17,14 +17,18 @@ Friend Module modEnvironment
 
     ''' <summary>
     ''' Makes the folder (when given) the working folder; makes each Windows folder one folder under it
-    ''' (see WindowsFolder); adds each program folder to the PATH, from which Mono starts a program named
+    ''' (see WindowsFolder); makes each case-blind folder one folder under its lowercased path too (see
+    ''' CaseBlindFolder); adds each program folder to the PATH, from which Mono starts a program named
     ''' without its folder (Windows' shell takes it from the working folder given) when it may be run, as
     ''' every .exe may on Windows.
     ''' </summary>
-    Friend Sub Ready(ByVal pstrWorkingFolder As String, ByVal pcolWindowsFolders As IEnumerable(Of String), ByVal pcolProgramFolders As IEnumerable(Of String))
+    Friend Sub Ready(ByVal pstrWorkingFolder As String, ByVal pcolWindowsFolders As IEnumerable(Of String), ByVal pcolCaseBlindFolders As IEnumerable(Of String), ByVal pcolProgramFolders As IEnumerable(Of String))
         If Not String.IsNullOrEmpty(pstrWorkingFolder) Then Environment.CurrentDirectory = Directory.CreateDirectory(pstrWorkingFolder).FullName
         For Each lstrFolder As String In pcolWindowsFolders
             WindowsFolder(lstrFolder)
+        Next
+        For Each lstrFolder As String In pcolCaseBlindFolders
+            CaseBlindFolder(lstrFolder)
         Next
         For Each lstrFolder As String In pcolProgramFolders
             If Path.DirectorySeparatorChar = "/"c AndAlso Directory.Exists(lstrFolder) Then
@@ -48,6 +52,23 @@ Friend Module modEnvironment
         Dim lstrMapped As String = Directory.CreateDirectory(pstrFolder.Replace("\"c, "/"c)).FullName
         ' Where the link is there already (or the folder as spelled, from a run before), it stays.
         symlink(lstrMapped, Path.Combine(Environment.CurrentDirectory, pstrFolder))
+    End Sub
+
+    ''' <summary>
+    ''' Windows finds a folder whatever the case of its path, and the plug-ins rely on it (the view
+    ''' folder's archives are named in the lowercased path of their folder): the folder is made, and
+    ''' each part of its path that lowercase spells otherwise gets a link of the lowercase name beside
+    ''' it, so that the lowercased path names the same folder.
+    ''' </summary>
+    Private Sub CaseBlindFolder(ByVal pstrFolder As String)
+        If Path.DirectorySeparatorChar = "\"c Then Return
+        Dim lstrFolder As String = Directory.CreateDirectory(pstrFolder).FullName
+        Dim lstrPath As String = Path.GetPathRoot(lstrFolder)
+        For Each lstrPart As String In lstrFolder.Substring(lstrPath.Length).Split({Path.DirectorySeparatorChar}, StringSplitOptions.RemoveEmptyEntries)
+            ' Where the link is there already (from a run before), it stays.
+            If lstrPart <> lstrPart.ToLower() Then symlink(lstrPart, Path.Combine(lstrPath, lstrPart.ToLower()))
+            lstrPath = Path.Combine(lstrPath, lstrPart)
+        Next
     End Sub
 
 End Module

@@ -143,7 +143,7 @@ Public Module modStart
         ' What the server's process has: TEMP (a Windows process always does) and the web site's folder (HttpRuntime.AppDomainAppPath).
         If String.IsNullOrEmpty(Environment.GetEnvironmentVariable("TEMP")) Then Environment.SetEnvironmentVariable("TEMP", Path.GetTempPath())
         ' Its working folder, the Windows folders its plug-ins name and the PATH of its programs (modEnvironment).
-        modEnvironment.Ready(If(String.IsNullOrEmpty(mcolSettings("WorkingFolder")), Nothing, SettingPath("WorkingFolder")), ListSetting("WindowsFolders"), ListSetting("ProgramFolders").Select(Function(f) FullPath(f)))
+        modEnvironment.Ready(If(String.IsNullOrEmpty(mcolSettings("WorkingFolder")), Nothing, SettingPath("WorkingFolder")), ListSetting("WindowsFolders"), ListSetting("CaseBlindFolders").Select(Function(f) FullPath(f)), ListSetting("ProgramFolders").Select(Function(f) FullPath(f)))
         If Not String.IsNullOrEmpty(mcolSettings("AppPath")) Then OpenSite(SettingPath("AppPath"))
         If String.Equals(mcolSettings("MMSWebService"), "True", StringComparison.OrdinalIgnoreCase) Then mobjOut.WriteLine(MMSWebServiceStandIn.Start(mcolSettings("FileServiceDirectory")))
         Dim lstrStoreFile As String = SettingPath("StoreFile")

@@ -77,17 +77,6 @@ Public Class Api003FileJobTests
         End Using
     End Function
 
-    ''' <summary>What the start printed for the request file (or "poll"): the XML after its "== .." line.</summary>
-    Private Shared Function ReplyOf(ByVal pstrOutput As String, ByVal pstrRequestFile As String) As XmlElement
-        Dim intStart As Integer = pstrOutput.IndexOf("== " & pstrRequestFile, StringComparison.Ordinal)
-        Assert.True(intStart >= 0, "No reply of " & pstrRequestFile & " in:" & Environment.NewLine & pstrOutput)
-        intStart = pstrOutput.IndexOf(ControlChars.Lf, intStart) + 1
-        Dim intEnd As Integer = pstrOutput.IndexOf(ControlChars.Lf & "== ", intStart, StringComparison.Ordinal)
-        Dim objDocument As New XmlDocument()
-        objDocument.LoadXml(If(intEnd < 0, pstrOutput.Substring(intStart), pstrOutput.Substring(intStart, intEnd - intStart)))
-        Return objDocument.DocumentElement
-    End Function
-
     ''' <summary>The stored object of the UID and domain as the serializer writes it (Nothing when there is none).</summary>
     Private Function ObjectInStore(ByVal pstrUID As String, ByVal pstrDomainUID As String) As XmlElement
         Dim strRequest As String = WriteRequest("GetObjByUIDAndDomain", "<UID>" & pstrUID & "</UID><DomainUID>" & pstrDomainUID & "</DomainUID>")

@@ -92,10 +92,10 @@ Public Class MMSCADUtilities
                             ' place and the remote name keeps pointing at it.
                             If (System.IO.File.Exists(lstrCompressTool)) Then
                                 Dim lobjCompressFileInfo As New IO.FileInfo(lstrCompressTool)
-                                ' Example: "...\myVR\0003\<guid>.obj" becomes
-                                ' "...\myVR\0003\<guid>.zip", in the folder of the view file as its
-                                ' case is (a lowercased path names another folder where case counts).
-                                Dim lstrArchiveFile As String = lstrMyVRFile.Replace(lobjMyVRFile.Extension.ToLower, ".zip")
+                                ' Example: "...\myvr\0003\<guid>.obj" becomes
+                                ' "...\myvr\0003\<guid>.zip". The whole path is lowercased, which
+                                ' Windows path lookup ignores.
+                                Dim lstrArchiveFile As String = lstrMyVRFile.ToLower.Replace(lobjMyVRFile.Extension.ToLower, ".zip")
                                 ' The arguments read: a "archive" "input file". Both paths are
                                 ' quoted so spaces survive.
                                 Dim lstrArguments As String = "a " + """" + lstrArchiveFile + """" + " " + """" + lstrMyVRFile + """"
