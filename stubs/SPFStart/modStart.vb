@@ -38,6 +38,8 @@ Public Module modStart
     Private mobjOut As TextWriter
     Private mcolPlugIns As List(Of Assembly)
     Private mstrSessionID As String
+    ''' <summary>The current folder the start was started in, which the files of its arguments are taken from (the WorkingFolder setting changes it).</summary>
+    Private mstrArgumentFolder As String
     Private mstrUserName As String
     Private mobjLoginUser As ISPFLoginUser
     Private mobjEmailServer As ISPFEmailServer
@@ -88,6 +90,7 @@ Public Module modStart
         mstrUserName = lstrUser
         mobjLoginUser = Nothing
         Try
+            mstrArgumentFolder = Environment.CurrentDirectory
             OpenServer()
             For Each lstrDataFile As String In lcolDataFiles
                 LoadData(lstrDataFile)
@@ -227,7 +230,7 @@ Public Module modStart
     ''' </summary>
     Private Sub LoadData(ByVal pstrFile As String)
         Dim lobjDocument As New XmlDocument()
-        lobjDocument.Load(Path.GetFullPath(pstrFile))
+        lobjDocument.Load(Path.GetFullPath(Path.Combine(mstrArgumentFolder, pstrFile)))
         BeginRequest(NewQuery(), Nothing)
         Dim lcolElements As List(Of XmlElement) = lobjDocument.DocumentElement.ChildNodes.OfType(Of XmlElement)().Where(Function(e) e.Name <> "Structure").ToList()
         Dim lintObjects As Integer = 0
@@ -302,7 +305,7 @@ Public Module modStart
     Private Function RunRequestFile(ByVal pstrFile As String) As Boolean
         Dim lobjRequest As New RequestDocument()
         Try
-            lobjRequest.Load(Path.GetFullPath(pstrFile))
+            lobjRequest.Load(Path.GetFullPath(Path.Combine(mstrArgumentFolder, pstrFile)))
         Catch ex As Exception
             mobjOut.WriteLine("== " & pstrFile)
             WriteError(ex)
