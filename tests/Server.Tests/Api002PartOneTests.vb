@@ -11,21 +11,7 @@ Imports Xunit
 ''' new store and runs the requests in order, and the test reads the printed replies.
 ''' </summary>
 Public Class Api002PartOneTests
-    Implements IDisposable
-
-    Private ReadOnly mstrFolder As String = Path.Combine(Path.GetTempPath(), "Api002PartOneTests", Guid.NewGuid().ToString("N"))
-    Private ReadOnly mstrSessionID As String = Guid.NewGuid().ToString("N")
-
-    Public Sub New()
-        Directory.CreateDirectory(mstrFolder)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            Directory.Delete(mstrFolder, True)
-        Catch ex As IOException
-        End Try
-    End Sub
+    Inherits StartTestBase
 
 #Region "Helpers"
 
@@ -42,13 +28,6 @@ Public Class Api002PartOneTests
             Obj("SPFLoginUser", "USR_anna", "", "<ISPFLoginUser SPFLoginName=""anna""/><IMMSOrg MMSOrgID=""ORG1""/>") &
             Obj("SPFPlant", "PL_A", "CF_ConfigurationTop") &
             String.Join("", parrItems) & "</Container>")
-        Return strFile
-    End Function
-
-    ''' <summary>A request file for the API with the elements given.</summary>
-    Private Function WriteRequest(ByVal pstrApi As String, ByVal pstrElements As String, Optional ByVal pstrConfig As String = "") As String
-        Dim strFile As String = Path.Combine(mstrFolder, pstrApi & Guid.NewGuid().ToString("N").Substring(0, 6) & ".xml")
-        File.WriteAllText(strFile, "<Query API=""" & pstrApi & """" & If(pstrConfig = "", "", " Config=""" & pstrConfig & """") & ">" & pstrElements & "</Query>")
         Return strFile
     End Function
 

@@ -10,22 +10,7 @@ Imports Xunit
 ''' requests in order, and the test reads the printed replies.
 ''' </summary>
 Public Class Api002PartTwoTests
-    Implements IDisposable
-
-    Private ReadOnly mstrFolder As String = Path.Combine(Path.GetTempPath(), "Api002PartTwoTests", Guid.NewGuid().ToString("N"))
-    ''' <summary>The session of the test's runs of the start.</summary>
-    Private ReadOnly mstrSessionID As String = Guid.NewGuid().ToString("N")
-
-    Public Sub New()
-        Directory.CreateDirectory(mstrFolder)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            Directory.Delete(mstrFolder, True)
-        Catch ex As IOException
-        End Try
-    End Sub
+    Inherits StartTestBase
 
 #Region "Helpers"
 
@@ -37,13 +22,6 @@ Public Class Api002PartTwoTests
             Obj("SPFLoginUser", "USR_anna", "", "<ISPFLoginUser SPFLoginName=""anna""/><IMMSOrg MMSOrgID=""ORG1""/>") &
             Obj("SPFPlant", "PL_A", "CF_ConfigurationTop") &
             String.Join("", parrItems) & "</Container>")
-        Return strFile
-    End Function
-
-    ''' <summary>Writes the request file of the API with the query's elements given.</summary>
-    Private Function WriteRequest(ByVal pstrApi As String, ByVal pstrElements As String, Optional ByVal pstrConfig As String = "") As String
-        Dim strFile As String = Path.Combine(mstrFolder, pstrApi & Guid.NewGuid().ToString("N").Substring(0, 6) & ".xml")
-        File.WriteAllText(strFile, "<Query API=""" & pstrApi & """" & If(pstrConfig = "", "", " Config=""" & pstrConfig & """") & ">" & pstrElements & "</Query>")
         Return strFile
     End Function
 

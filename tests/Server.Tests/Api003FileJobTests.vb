@@ -11,15 +11,11 @@ Imports Xunit
 ''' the folders of the tests' App.config (CADConverterPath, TC_MMS_Download_Path, TC_MMS_Link_Path).
 ''' </summary>
 Public Class Api003FileJobTests
-    Implements IDisposable
+    Inherits StartTestBase
 
-    Private ReadOnly mstrFolder As String = Path.Combine(Path.GetTempPath(), "Api003FileJobTests", Guid.NewGuid().ToString("N"))
-    ''' <summary>The session of the test's runs of the start.</summary>
-    Private ReadOnly mstrSessionID As String = Guid.NewGuid().ToString("N")
     Private ReadOnly mstrSite As String
 
     Public Sub New()
-        Directory.CreateDirectory(mstrFolder)
         mstrSite = StartSettings(mstrFolder)("AppPath")
         ' The programs of the site (as its installation puts them) and of the settings' folders.
         Dim strBin As String = AppDomain.CurrentDomain.BaseDirectory
@@ -29,13 +25,6 @@ Public Class Api003FileJobTests
         PutProgram(Path.Combine(strBin, "TC_MMS_Download.exe"), Path.Combine(Setting("TC_MMS_Download_Path"), "TC_MMS_Download.exe"))
         PutProgram(Path.Combine(strBin, "TC_MMS_Download.xml"), Path.Combine(Setting("TC_MMS_Download_Path"), "TC_MMS_Download.xml"))
         PutProgram(Path.Combine(strBin, "TC_MMS_Link.bat"), Path.Combine(Setting("TC_MMS_Link_Path"), "TC_MMS_Link.bat"))
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            Directory.Delete(mstrFolder, True)
-        Catch ex As IOException
-        End Try
     End Sub
 
 #Region "Helpers"
@@ -56,13 +45,6 @@ Public Class Api003FileJobTests
             Obj("SPFConfiguration", "CF_ConfigurationTop", "") &
             Obj("SPFLoginUser", "USR_anna", "", "<ISPFLoginUser SPFLoginName=""anna""/><IMMSOrg MMSOrgID=""ORG1""/>") &
             Obj("SPFVault", "VLT_A", "") & String.Join("", parrItems) & "</Container>")
-        Return strFile
-    End Function
-
-    ''' <summary>Writes the request file of the API with the query's elements given.</summary>
-    Private Function WriteRequest(ByVal pstrApi As String, ByVal pstrElements As String) As String
-        Dim strFile As String = Path.Combine(mstrFolder, pstrApi & Guid.NewGuid().ToString("N").Substring(0, 6) & ".xml")
-        File.WriteAllText(strFile, "<Query API=""" & pstrApi & """>" & pstrElements & "</Query>")
         Return strFile
     End Function
 

@@ -12,20 +12,7 @@ Imports Xunit
 ''' in the process for 10 seconds (UniqueKeyUtilities), whatever the store.
 ''' </summary>
 Public Class Api003ProductTests
-    Implements IDisposable
-
-    Private ReadOnly mstrFolder As String = Path.Combine(Path.GetTempPath(), "Api003ProductTests", Guid.NewGuid().ToString("N"))
-
-    Public Sub New()
-        Directory.CreateDirectory(mstrFolder)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            Directory.Delete(mstrFolder, True)
-        Catch ex As IOException
-        End Try
-    End Sub
+    Inherits StartTestBase
 
 #Region "Helpers"
 
@@ -36,13 +23,6 @@ Public Class Api003ProductTests
             Obj("SPFConfiguration", "CF_ConfigurationTop", "") &
             Obj("SPFLoginUser", "USR_anna", "", "<ISPFLoginUser SPFLoginName=""anna""/><IMMSOrg MMSOrgID=""ORG1""/>"), "") &
             String.Join("", parrItems) & "</Container>")
-        Return strFile
-    End Function
-
-    ''' <summary>Writes the request file of the API with the query's elements given.</summary>
-    Private Function WriteRequest(ByVal pstrApi As String, ByVal pstrElements As String) As String
-        Dim strFile As String = Path.Combine(mstrFolder, pstrApi & Guid.NewGuid().ToString("N").Substring(0, 6) & ".xml")
-        File.WriteAllText(strFile, "<Query API=""" & pstrApi & """>" & pstrElements & "</Query>")
         Return strFile
     End Function
 

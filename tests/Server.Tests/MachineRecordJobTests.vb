@@ -12,23 +12,10 @@ Imports Xunit
 ''' (MMSAssetManagement) with what they leave in the store, and the tasks of the MMS scheduler's poll.
 ''' </summary>
 Public Class MachineRecordJobTests
-    Implements IDisposable
+    Inherits StartTestBase
 
-    Private ReadOnly mstrFolder As String = Path.Combine(Path.GetTempPath(), "MachineRecordJobTests", Guid.NewGuid().ToString("N"))
-    Private ReadOnly mstrSessionID As String = Guid.NewGuid().ToString("N")
     ''' <summary>The request URL of the runs: its host is the file service's host, on loopback.</summary>
     Private Const ServerURL As String = "http://127.0.0.1/MMSServer/ServerRequest.asmx"
-
-    Public Sub New()
-        Directory.CreateDirectory(mstrFolder)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            Directory.Delete(mstrFolder, True)
-        Catch ex As IOException
-        End Try
-    End Sub
 
 #Region "Helpers"
 
@@ -41,13 +28,6 @@ Public Class MachineRecordJobTests
             Obj("SPFPlant", "PL_A", "CF_ConfigurationTop") &
             "<MMSMachine><IObject UID=""MCH_1"" Name=""CMM1"" Config=""PL_A""/></MMSMachine>" & Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A") &
             String.Join("", parrItems) & "</Container>")
-        Return strFile
-    End Function
-
-    ''' <summary>A request file for the API with the elements given.</summary>
-    Private Function WriteRequest(ByVal pstrApi As String, ByVal pstrElements As String, Optional ByVal pstrConfig As String = "") As String
-        Dim strFile As String = Path.Combine(mstrFolder, pstrApi & Guid.NewGuid().ToString("N").Substring(0, 6) & ".xml")
-        File.WriteAllText(strFile, "<Query API=""" & pstrApi & """" & If(pstrConfig = "", "", " Config=""" & pstrConfig & """") & ">" & pstrElements & "</Query>")
         Return strFile
     End Function
 

@@ -11,20 +11,7 @@ Imports Xunit
 ''' start's SMTPPickupFolder setting), one .eml file a message, where the test reads it.
 ''' </summary>
 Public Class MailAndSchemaJobTests
-    Implements IDisposable
-
-    Private ReadOnly mstrFolder As String = Path.Combine(Path.GetTempPath(), "MailAndSchemaJobTests", Guid.NewGuid().ToString("N"))
-
-    Public Sub New()
-        Directory.CreateDirectory(mstrFolder)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            Directory.Delete(mstrFolder, True)
-        Catch ex As IOException
-        End Try
-    End Sub
+    Inherits StartTestBase
 
 #Region "Helpers"
 
@@ -35,12 +22,6 @@ Public Class MailAndSchemaJobTests
             Obj("SPFConfiguration", "CF_ConfigurationTop", "") &
             Obj("SPFLoginUser", "USR_anna", "", "<ISPFLoginUser SPFLoginName=""anna""/><IMMSOrg MMSOrgID=""ORG1""/>") &
             String.Join("", parrItems) & "</Container>")
-        Return strFile
-    End Function
-
-    Private Function WriteRequest(ByVal pstrApi As String, ByVal pstrElements As String) As String
-        Dim strFile As String = Path.Combine(mstrFolder, pstrApi & Guid.NewGuid().ToString("N").Substring(0, 6) & ".xml")
-        File.WriteAllText(strFile, "<Query API=""" & pstrApi & """>" & pstrElements & "</Query>")
         Return strFile
     End Function
 

@@ -9,20 +9,7 @@ Imports Xunit
 ''' runs the requests in order, and the test reads the printed replies.
 ''' </summary>
 Public Class SPFStartTests
-    Implements IDisposable
-
-    Private ReadOnly mstrFolder As String = Path.Combine(Path.GetTempPath(), "SPFStartTests", Guid.NewGuid().ToString("N"))
-
-    Public Sub New()
-        Directory.CreateDirectory(mstrFolder)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            Directory.Delete(mstrFolder, True)
-        Catch ex As IOException
-        End Try
-    End Sub
+    Inherits StartTestBase
 
 #Region "Helpers"
 
@@ -37,7 +24,7 @@ Public Class SPFStartTests
         Return strFile
     End Function
 
-    Private Function WriteRequest(ByVal pstrName As String, ByVal pstrRequest As String) As String
+    Private Shadows Function WriteRequest(ByVal pstrName As String, ByVal pstrRequest As String) As String
         Dim strFile As String = Path.Combine(mstrFolder, pstrName)
         File.WriteAllText(strFile, pstrRequest)
         Return strFile

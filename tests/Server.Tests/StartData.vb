@@ -48,3 +48,35 @@ Friend Module StartData
     End Function
 
 End Module
+
+''' <summary>
+''' A test class of runs of the start: its own folder (under the temporary folder, named for the class),
+''' removed after each test, and the session of its runs.
+''' </summary>
+Public MustInherit Class StartTestBase
+    Implements IDisposable
+
+    Protected ReadOnly mstrFolder As String
+    ''' <summary>The session of the test's runs of the start.</summary>
+    Protected ReadOnly mstrSessionID As String = Guid.NewGuid().ToString("N")
+
+    Protected Sub New()
+        mstrFolder = Path.Combine(Path.GetTempPath(), Me.GetType().Name, Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(mstrFolder)
+    End Sub
+
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Directory.Delete(mstrFolder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    ''' <summary>A request file in the test's folder for the API with the elements given (in the configuration item named).</summary>
+    Protected Function WriteRequest(ByVal pstrApi As String, ByVal pstrElements As String, Optional ByVal pstrConfig As String = "") As String
+        Dim strFile As String = Path.Combine(mstrFolder, pstrApi & Guid.NewGuid().ToString("N").Substring(0, 6) & ".xml")
+        File.WriteAllText(strFile, "<Query API=""" & pstrApi & """" & If(pstrConfig = "", "", " Config=""" & pstrConfig & """") & ">" & pstrElements & "</Query>")
+        Return strFile
+    End Function
+
+End Class

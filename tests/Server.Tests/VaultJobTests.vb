@@ -11,19 +11,12 @@ Imports Xunit
 ''' folders.
 ''' </summary>
 Public Class VaultJobTests
-    Implements IDisposable
+    Inherits StartTestBase
 
-    Private ReadOnly mstrFolder As String = Path.Combine(Path.GetTempPath(), "VaultJobTests", Guid.NewGuid().ToString("N"))
-    ''' <summary>The session of the test's runs of the start.</summary>
-    Private ReadOnly mstrSessionID As String = Guid.NewGuid().ToString("N")
     ''' <summary>The test's plant: its name names its folders in the view folder, which all tests share.</summary>
     Private ReadOnly mstrPlant As String = "PL_" & Guid.NewGuid().ToString("N").Substring(0, 8)
 
-    Public Sub New()
-        Directory.CreateDirectory(mstrFolder)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overrides Sub Dispose()
         For Each strFolder As String In {mstrFolder, SessionFolder, Path.Combine(Path.GetTempPath(), "SPFFileService", mstrSessionID), ViewFolder("MMSData"), ViewFolder("MMSDataProcessed"), ViewFolder("MMSDataFailed"), ViewFolder("MMSPrograms")}
             Try
                 If Directory.Exists(strFolder) Then Directory.Delete(strFolder, True)
@@ -64,13 +57,6 @@ Public Class VaultJobTests
             Obj("MMSMachine", "MCH_1", mstrPlant) &
             Rel("SPFConfigurationItemVault", mstrPlant, "VLT_A") & Rel("MMSFactoryMachines", mstrPlant, "MCH_1", mstrPlant) &
             String.Join("", parrItems) & "</Container>")
-        Return strFile
-    End Function
-
-    ''' <summary>Writes the request file of the API with the query's elements given.</summary>
-    Private Function WriteRequest(ByVal pstrApi As String, ByVal pstrElements As String, Optional ByVal pstrConfig As String = "") As String
-        Dim strFile As String = Path.Combine(mstrFolder, pstrApi & Guid.NewGuid().ToString("N").Substring(0, 6) & ".xml")
-        File.WriteAllText(strFile, "<Query API=""" & pstrApi & """" & If(pstrConfig = "", "", " Config=""" & pstrConfig & """") & ">" & pstrElements & "</Query>")
         Return strFile
     End Function
 

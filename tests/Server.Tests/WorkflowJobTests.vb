@@ -13,21 +13,7 @@ Imports Xunit
 ''' request files; each test has its own store.
 ''' </summary>
 Public Class WorkflowJobTests
-    Implements IDisposable
-
-    Private ReadOnly mstrFolder As String = Path.Combine(Path.GetTempPath(), "WorkflowJobTests", Guid.NewGuid().ToString("N"))
-    Private ReadOnly mstrSessionID As String = Guid.NewGuid().ToString("N")
-
-    Public Sub New()
-        Directory.CreateDirectory(mstrFolder)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            Directory.Delete(mstrFolder, True)
-        Catch ex As IOException
-        End Try
-    End Sub
+    Inherits StartTestBase
 
 #Region "Helpers"
 
@@ -43,7 +29,7 @@ Public Class WorkflowJobTests
     End Function
 
     ''' <summary>Writes the request file of the API with the query's elements given, in PL_A.</summary>
-    Private Function WriteRequest(ByVal pstrApi As String, ByVal pstrElements As String) As String
+    Private Shadows Function WriteRequest(ByVal pstrApi As String, ByVal pstrElements As String) As String
         Dim strFile As String = Path.Combine(mstrFolder, pstrApi & Guid.NewGuid().ToString("N").Substring(0, 6) & ".xml")
         File.WriteAllText(strFile, "<Query API=""" & pstrApi & """ Config=""PL_A"">" & pstrElements & "</Query>")
         Return strFile
