@@ -44,24 +44,6 @@ Public Class Api002PartTwoTests
         Return Path.Combine(Configuration.ConfigurationManager.AppSettings("MMSViewDir"), Configuration.ConfigurationManager.AppSettings("FileServiceDirectory"))
     End Function
 
-    ''' <summary>The tree of the reply's structure as "UID(child,child)" text, children sorted.</summary>
-    Private Shared Function Tree(ByVal pobjReply As XmlElement) As String
-        Dim colUIDs As New Dictionary(Of String, String)
-        For Each objIdentity As XmlElement In pobjReply.SelectNodes("Container/*/IObject")
-            colUIDs(objIdentity.GetAttribute("OBID")) = objIdentity.GetAttribute("UID")
-        Next
-        Return TreeOf(DirectCast(pobjReply.SelectSingleNode("Container/Structure"), XmlElement), colUIDs)
-    End Function
-
-    Private Shared Function TreeOf(ByVal pobjNode As XmlElement, ByVal pcolUIDs As Dictionary(Of String, String)) As String
-        Dim colChildren As New List(Of String)
-        For Each objChild As XmlElement In pobjNode.SelectNodes("obj")
-            colChildren.Add(TreeOf(objChild, pcolUIDs))
-        Next
-        Dim strUID As String = If(pobjNode.Name = "obj", pcolUIDs(pobjNode.GetAttribute("obid")), "")
-        Return strUID & If(colChildren.Count = 0, "", "(" & String.Join(",", colChildren.OrderBy(Function(c) c, StringComparer.Ordinal)) & ")")
-    End Function
-
     ''' <summary>The UIDs of the objects of the reply's container, sorted.</summary>
     Private Shared Function UIDs(ByVal pobjReply As XmlElement, Optional ByVal pstrPath As String = "Container/*/IObject") As String()
         Return pobjReply.SelectNodes(pstrPath).Cast(Of XmlElement)().Select(Function(o) o.GetAttribute("UID")).OrderBy(Function(u) u, StringComparer.Ordinal).ToArray()

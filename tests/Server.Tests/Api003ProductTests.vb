@@ -104,24 +104,6 @@ Public Class Api003ProductTests
         Return String.Join(",", pobjReply.SelectNodes("Container/*/IObject").Cast(Of XmlElement)().Select(Function(o) o.GetAttribute("UID")).OrderBy(Function(u) u, StringComparer.Ordinal))
     End Function
 
-    ''' <summary>The tree of the reply's structure as "UID(child,child)" text, children sorted.</summary>
-    Private Shared Function Tree(ByVal pobjReply As XmlElement) As String
-        Dim colUIDs As New Dictionary(Of String, String)
-        For Each objIdentity As XmlElement In pobjReply.SelectNodes("Container/*/IObject")
-            colUIDs(objIdentity.GetAttribute("OBID")) = objIdentity.GetAttribute("UID")
-        Next
-        Return TreeOf(DirectCast(pobjReply.SelectSingleNode("Container/Structure"), XmlElement), colUIDs)
-    End Function
-
-    Private Shared Function TreeOf(ByVal pobjNode As XmlElement, ByVal pcolUIDs As Dictionary(Of String, String)) As String
-        Dim colChildren As New List(Of String)
-        For Each objChild As XmlElement In pobjNode.SelectNodes("obj")
-            colChildren.Add(TreeOf(objChild, pcolUIDs))
-        Next
-        Dim strUID As String = If(pobjNode.Name = "obj", pcolUIDs(pobjNode.GetAttribute("obid")), "")
-        Return strUID & If(colChildren.Count = 0, "", "(" & String.Join(",", colChildren.OrderBy(Function(c) c, StringComparer.Ordinal)) & ")")
-    End Function
-
 #End Region
 
 #Region "Unique keys"

@@ -38,6 +38,24 @@ Friend Module StartData
         Return objDocument.DocumentElement
     End Function
 
+    ''' <summary>The tree of the reply's structure as "UID(child,child)" text, children sorted.</summary>
+    Friend Function Tree(ByVal pobjReply As XmlElement) As String
+        Dim colUIDs As New Dictionary(Of String, String)
+        For Each objIdentity As XmlElement In pobjReply.SelectNodes("Container/*/IObject")
+            colUIDs(objIdentity.GetAttribute("OBID")) = objIdentity.GetAttribute("UID")
+        Next
+        Return TreeOf(DirectCast(pobjReply.SelectSingleNode("Container/Structure"), XmlElement), colUIDs)
+    End Function
+
+    Friend Function TreeOf(ByVal pobjNode As XmlElement, ByVal pcolUIDs As Dictionary(Of String, String)) As String
+        Dim colChildren As New List(Of String)
+        For Each objChild As XmlElement In pobjNode.SelectNodes("obj")
+            colChildren.Add(TreeOf(objChild, pcolUIDs))
+        Next
+        Dim strUID As String = If(pobjNode.Name = "obj", pcolUIDs(pobjNode.GetAttribute("obid")), "")
+        Return strUID & If(colChildren.Count = 0, "", "(" & String.Join(",", colChildren.OrderBy(Function(c) c, StringComparer.Ordinal)) & ")")
+    End Function
+
     ''' <summary>An object as the serializer writes it.</summary>
     Friend Function Obj(ByVal pstrClassDefUID As String, ByVal pstrUID As String, ByVal pstrConfig As String, Optional ByVal pstrMore As String = "", Optional ByVal pstrIObject As String = "") As String
         Return "<" & pstrClassDefUID & "><IObject UID=""" & pstrUID & """ Name=""" & pstrUID & """ Config=""" & pstrConfig & """ " & pstrIObject & "/>" & pstrMore & "</" & pstrClassDefUID & ">"
