@@ -228,6 +228,20 @@ Public Class Api003FileJobTests
     End Sub
 
     <Fact>
+    Public Sub ViewDataHangsTheFeaturesOfEachViewUnderIt()
+        Dim strID As String = NewID()
+        Dim strData As String = WriteData(Obj("MMSmyVRView", "VW_1", "CF_ConfigurationTop", "<IMMSmyVRView MMSmyVRViewProductID=""" & strID & """ MMSmyVRViewProductRevision=""A"" MMSmyVRViewRemoteFileName=""part.zip""/>"),
+            Obj("MMSFeature", "FEA_1", "CF_ConfigurationTop"), Obj("MMSFeature", "FEA_2", "CF_ConfigurationTop"), Obj("MMSFeature", "FEA_Other", "CF_ConfigurationTop"),
+            Rel("MMSmyVRViewFeature", "VW_1", "FEA_1"), Rel("MMSmyVRViewFeature", "VW_1", "FEA_2"))
+        Dim strRequest As String = WriteRequest("MMSGetmyVRViewData", "<ProductID>" & strID & "</ProductID><ProductRevision>A</ProductRevision><ViewFileOnly>False</ViewFileOnly>")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, "-data", strData, strRequest), strRequest)
+
+        Assert.EndsWith("/MMSViewDir/FileService/myVR/part.zip", DirectCast(objReply.SelectSingleNode("MMSmyVRView/IMMSmyVRView"), XmlElement).GetAttribute("MMSmyVRViewRemoteFileName"))
+        Assert.Equal({"FEA_1", "FEA_2"}, Values(objReply, "MMSmyVRView/MMSFeature/IObject/@UID"))
+    End Sub
+
+    <Fact>
     Public Sub AViewFileIsZippedWhenItsViewIsCreatedAndGoesWithTheView()
         Dim strName As String = Guid.NewGuid().ToString("N")
         Dim strObj As String = Path.Combine(ViewFolder("myVR"), strName & ".obj")
@@ -367,24 +381,50 @@ Public Class Api003FileJobTests
 
 #Region "Uploaded part files"
 
-    ''' <summary>MMSAttachPartFiles resolves each uploaded file in the session's upload folder and creates nothing (its code).</summary>
+    ''' <summary>
+    ''' MMSAttachPartFiles makes, of each of the session's uploads, a plan (its XML plan file loaded into
+    ''' its features) or a routine of the revision, the file attached and vaulted; a request without a
+    ''' revision, an unknown revision and a file outside the session's uploads are refused.
+    ''' </summary>
     <Fact>
-    Public Sub AttachPartFilesTakesOnlyUploadsOfTheSessionOfAKnownRevisionAndCreatesNothing()
+    Public Sub AttachPartFilesMakesThePlanAndRoutineOfTheSessionsUploadsUnderTheRevision()
         Dim strID As String = NewID()
+        Dim strRev As String = "R_" & strID & "_A"
+        Dim strUploads As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "SPFFileService", mstrSessionID)).FullName
+        File.WriteAllText(Path.Combine(strUploads, "plan.xml"), "<inspectionPlan><planList><feature type=""surfacePoint"" id=""PT1""><guid value=""F-1""/><point x=""4"" y=""5"" z=""6""/>" &
+            "<vector i=""0"" j=""0"" k=""1""/></feature></planList></inspectionPlan>")
+        File.WriteAllText(Path.Combine(strUploads, "part.prg"), "routine")
         Dim strAttach As String = WriteRequest("MMSAttachPartFiles", "<ProductID>" & strID & "</ProductID><ProductRevision>A</ProductRevision><InspectionPlanFile>plan.xml</InspectionPlanFile><RoutineFile>part.prg</RoutineFile>")
+        Dim strNoRevision As String = WriteRequest("MMSAttachPartFiles", "<ProductID>" & strID & "</ProductID>")
         Dim strOutside As String = WriteRequest("MMSAttachPartFiles", "<ProductID>" & strID & "</ProductID><ProductRevision>A</ProductRevision><RoutineFile>../other/part.prg</RoutineFile>")
         Dim strUnknown As String = WriteRequest("MMSAttachPartFiles", "<ProductID>" & strID & "</ProductID><ProductRevision>B</ProductRevision>")
+        Dim strParts As String = WriteRequest("MMSExpandGraphDef", "<Object><SPFDesignDocRevision><IObject UID=""" & strRev & """/></SPFDesignDocRevision></Object><GraphDefUID>DGD_MMSPartDetailInfoGraph</GraphDefUID>")
+        Dim strFeatures As String = WriteRequest("MMSGetRels", "<DefUID>MMSInspectionPlanFeature</DefUID>")
+        Dim strFiles As String = WriteRequest("MMSGetRels", "<DefUID>SPFFileComposition</DefUID>")
+        Try
+            Dim strOutput As String = RunStart(3, "-data", WriteData(Master(strID), Revision(strID, "A"), Obj("SPFFileType", "FT_Default", ""), Obj("SPFFileType", "FT_PRG", ""),
+                Rel("SPFConfigurationItemVault", "CF_ConfigurationTop", "VLT_A", "")), strAttach, strNoRevision, strOutside, strUnknown, strParts, strFeatures, strFiles)
 
-        Dim strOutput As String = RunStart(2, "-data", WriteData(Master(strID), Revision(strID, "A")), strAttach, strOutside, strUnknown)
-
-        Assert.Contains("== " & strAttach & ": MMSAttachPartFiles" & Environment.NewLine & "(no reply)", strOutput)
-        Assert.Equal("1329", ReplyOf(strOutput, strOutside).GetAttribute("Number"))
-        Assert.Equal("1329", ReplyOf(strOutput, strUnknown).GetAttribute("Number"))
-        Dim strRels As String = WriteRequest("MMSGetRels", "<DefUID>MMSProductRevisionInspectionPlan</DefUID>")
-        Dim strPrograms As String = WriteRequest("MMSGetRels", "<DefUID>MMSProductRevisionPartProgram</DefUID>")
-        strOutput = RunStart(0, strRels, strPrograms)
-        Assert.Empty(ReplyOf(strOutput, strRels).SelectNodes("Container/Rel").Cast(Of XmlNode)())
-        Assert.Empty(ReplyOf(strOutput, strPrograms).SelectNodes("Container/Rel").Cast(Of XmlNode)())
+            Assert.Contains("== " & strAttach & ": MMSAttachPartFiles" & Environment.NewLine & "(no reply)", strOutput)
+            Assert.Equal("Product Revision is not provided in the server request for MMSAttachPartFiles", ReplyOf(strOutput, strNoRevision).InnerText)
+            Assert.Equal("1329", ReplyOf(strOutput, strOutside).GetAttribute("Number"))
+            Assert.Equal("1329", ReplyOf(strOutput, strUnknown).GetAttribute("Number"))
+            ' Under the revision: the plan, its feature loaded from its file, and the routine, each holding its file, in the vault.
+            Dim objParts As XmlElement = ReplyOf(strOutput, strParts)
+            Dim strPlan As String = DirectCast(objParts.SelectSingleNode("Container/MMSInspectionPlan/IObject"), XmlElement).GetAttribute("UID")
+            Dim strRoutine As String = DirectCast(objParts.SelectSingleNode("Container/MMSProgram/IObject"), XmlElement).GetAttribute("UID")
+            Assert.Equal("(" & strRev & "(" & String.Join(",", {strPlan, strRoutine}.OrderBy(Function(u) u, StringComparer.Ordinal)) & "))", Tree(objParts))
+            Assert.Equal(strRev, DirectCast(objParts.SelectSingleNode("Container/MMSProgram/IMMSProgram"), XmlElement).GetAttribute("MMSProgramProdRevUID"))
+            Assert.Equal(1, ReplyOf(strOutput, strFeatures).SelectNodes("Container/Rel/IRel[@UID1='" & strPlan & "']").Count)
+            For Each objCase In {({strPlan, "plan.xml", "PT1"}), ({strRoutine, "part.prg", "routine"})}
+                Dim strFile As String = DirectCast(ReplyOf(strOutput, strFiles).SelectSingleNode("Container/Rel/IRel[@UID2='" & objCase(0) & "']"), XmlElement).GetAttribute("UID1")
+                Dim objFile As XmlElement = DirectCast(ObjectInStore(strFile, "MMSCore").SelectSingleNode("ISPFFile"), XmlElement)
+                Assert.Equal(objCase(1), objFile.GetAttribute("SPFLocalFileName"))
+                Assert.Contains(objCase(2), Content(Path.Combine(objFile.GetAttribute("SPFFileVaultLocalPath"), objFile.GetAttribute("SPFRemoteFileName"))))
+            Next
+        Finally
+            Directory.Delete(strUploads, True)
+        End Try
     End Sub
 
 #End Region

@@ -94,11 +94,11 @@ Partial Public Class Api003ProductTests
         "<dimension type=""position"" id=""POS1""><guid value=""T-1""/><featureId value=""PT1""/><PTol value=""0.05""/><MTol value=""0""/>" &
         "<datumReference name=""A""/></dimension></planList></inspectionPlan>"
 
-    ''' <summary>The vault VLT_A (its folder under the test's vaults folder) holding the plan file r_plan.xml, and the file object of it.</summary>
-    Private Function PlanFileInVault() As String
+    ''' <summary>The vault VLT_A (its folder under the test's vaults folder) holding the plan file (r_ and its name), and the file object of it.</summary>
+    Private Function PlanFileInVault(Optional ByVal pstrName As String = "plan.xml", Optional ByVal pstrContent As String = mstrXMLPlan) As String
         Directory.CreateDirectory(Path.Combine(mstrFolder, "vaults", "VLT_A"))
-        File.WriteAllText(Path.Combine(mstrFolder, "vaults", "VLT_A", "r_plan.xml"), mstrXMLPlan)
-        Return Obj("SPFVault", "VLT_A", "") & "<MMSFile><IObject UID=""FIL_PLAN"" Name=""plan.xml"" Config=""CF_ConfigurationTop""/><ISPFFile SPFLocalFileName=""plan.xml"" SPFRemoteFileName=""r_plan.xml""/></MMSFile>" &
+        File.WriteAllText(Path.Combine(mstrFolder, "vaults", "VLT_A", "r_" & pstrName), pstrContent)
+        Return Obj("SPFVault", "VLT_A", "") & "<MMSFile><IObject UID=""FIL_PLAN"" Name=""" & pstrName & """ Config=""CF_ConfigurationTop""/><ISPFFile SPFLocalFileName=""" & pstrName & """ SPFRemoteFileName=""r_" & pstrName & """/></MMSFile>" &
             Rel("SPFFileVault", "FIL_PLAN", "VLT_A")
     End Function
 
@@ -139,6 +139,22 @@ Partial Public Class Api003ProductTests
         Assert.Equal("1329", ReplyOf(strOutput, strNoRevision).GetAttribute("Number"))
         ' The file removed, its objects go.
         Assert.Equal("", PlanObjects(strOutput, strRemoved))
+    End Sub
+
+    <Fact>
+    Public Sub IPPlanFileAttachedBecomesTheObjectsOfThePlan()
+        Dim strIPPlan As String = String.Join(ControlChars.Lf, {"PCDIP/Bracket,2,UID(PLAN-9);", "UNITS/MM;", "FEAT/POINT,PT1,4,5,6,0,0,1,UID(F-2);",
+            "FEAT/CIRCLE,CIR1,1,2,3,0,0,1,12.5,INNER,C(cad1),UID(F-1);", "DATUM/CIR1,DAT(A),UID(D-1);", "FCF/POS1,POSITION(TOL(DIA,0.05),DAT(A)),FEAT(PT1),UID(T-1);", "ENDIP;"})
+        Dim colItems As New List(Of String)(Products())
+        colItems.AddRange({PlanFileInVault("plan.ip", strIPPlan), Obj("MMSInspectionPlan", "PLAN_1", "CF_ConfigurationTop", "<IMMSInspectionPlan MMSPlanProdRevUID=""R_P1_B""/>"),
+            Rel("MMSProductRevisionInspectionPlan", "R_P1_B", "PLAN_1"), Rel("SPFFileComposition", "FIL_PLAN", "PLAN_1")})
+        Dim strLoaded As String = WriteRequest("MMSExpandGraphDef", "<Object><MMSInspectionPlan><IObject UID=""PLAN_1""/></MMSInspectionPlan></Object><GraphDefUID>MMSPlanPlanGraph</GraphDefUID>")
+        Dim strFile As String = WriteRequest("GetObjByUIDAndDomain", "<UID>FIL_PLAN</UID>")
+
+        Dim strOutput As String = RunStart(0, "-data", WriteData(True, colItems.ToArray()), strLoaded, strFile)
+
+        Assert.Equal("A;CIR1;POS1;PT1", PlanObjects(strOutput, strLoaded))
+        Assert.Equal("Successful", Rows(ReplyOf(strOutput, strFile), "Container/MMSFile/IMMSFile", "MMSFileLoadStatus"))
     End Sub
 
     <Fact>

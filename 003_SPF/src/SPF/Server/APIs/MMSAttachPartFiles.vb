@@ -34,7 +34,7 @@ Namespace SPF.Server.APIs
 			End If
 
 			mstrProductRevision = objXMLRequestHelper.XMLSelectSingleNodeValue("ProductRevision")
-			If String.IsNullOrWhiteSpace(mstrProductID) Then
+			If String.IsNullOrWhiteSpace(mstrProductRevision) Then
 				Throw New Exception("Product Revision is not provided in the server request for MMSAttachPartFiles")
 			End If
 
@@ -104,6 +104,12 @@ Namespace SPF.Server.APIs
 
 			Dim fstrFullPathFileName As String = GetUploadedFile(pstrFileName)
 
+			Dim objPlan As IObject = GeneralUtilities.InstantiateObject("MMSInspectionPlan", Path.GetFileNameWithoutExtension(fstrFullPathFileName), "", "", False)
+			objPlan.Interfaces("IMMSInspectionPlan").Properties("MMSPlanProdRevUID").SetValue(pobjRevDoc.UID)
+			objPlan.GetClassDefinition.FinishCreate(objPlan)
+			Dim objRel As IObject = GeneralUtilities.InstantiateRelation("MMSProductRevisionInspectionPlan", pobjRevDoc, objPlan, False)
+			objRel.GetClassDefinition.FinishCreate(objRel)
+			MMSCommonUtilities.CreateNewFileAndAttach(objPlan, "MMSFile", fstrFullPathFileName, Nothing, True)
 		End Sub
 
 		''' <summary>
@@ -115,6 +121,12 @@ Namespace SPF.Server.APIs
 													pstrFileName As String)
 			Dim fstrFullPathFileName As String = GetUploadedFile(pstrFileName)
 
+			Dim objRoutine As IObject = GeneralUtilities.InstantiateObject("MMSProgram", Path.GetFileNameWithoutExtension(fstrFullPathFileName), "", "", False)
+			objRoutine.Interfaces("IMMSProgram").Properties("MMSProgramProdRevUID").SetValue(pobjRevDoc.UID)
+			objRoutine.GetClassDefinition.FinishCreate(objRoutine)
+			Dim objRel As IObject = GeneralUtilities.InstantiateRelation("MMSProductRevisionPartProgram", pobjRevDoc, objRoutine, False)
+			objRel.GetClassDefinition.FinishCreate(objRel)
+			MMSCommonUtilities.CreateNewFileAndAttach(objRoutine, "MMSFile", fstrFullPathFileName, Nothing, True)
 		End Sub
 
 		''' <summary>

@@ -55,7 +55,7 @@ Namespace SPF.Server.Utilities
                     ' If none .XMl, use the first file
                     If objInspectionPlanFile Is Nothing Then
                         ' With no XML attached, the first file is used. MMSPlannerLoadFile then
-                        ' only logs a warning for it and writes no status.
+                        ' parses an .IP file, or only logs a warning for another and writes no status.
                         objInspectionPlanFile = objFiles.Item(0)
                     End If
                 End If
@@ -193,8 +193,8 @@ Namespace SPF.Server.Utilities
 
         ''' <summary>
         ''' Parses the downloaded copy and, on success, creates its objects and marks the file
-        ''' "Successful" in one transaction. A non-XML file is only traced as a warning, so the
-        ''' caller sees no error and no status is set.
+        ''' "Successful" in one transaction. A file neither .XML nor .IP is only traced as a warning,
+        ''' so the caller sees no error and no status is set.
         ''' </summary>
         Private Sub MMSPlannerLoadFile(pobjInspectionPlan As IObject, pobjInspectionPlanFile As IObject, pobjFileInfo As FileInfo)
 
@@ -212,9 +212,12 @@ Namespace SPF.Server.Utilities
                 If pobjFileInfo.Extension.ToUpper = ".XML" Then
                     objparser = New IMMS.InspectionPlan.MMSPlannerXMLParser(pobjFileInfo.FullName)
                     objPCont = objparser.MMSPlannerReadFile()
+                ElseIf pobjFileInfo.Extension.ToUpper = ".IP" Then
+                    objparser = New IMMS.InspectionPlan.MMSPlannerIPParser(pobjFileInfo.FullName)
+                    objPCont = objparser.MMSPlannerReadFile()
                 Else
-                    ' "Only support XML file at this point."
-                    Tracing.Warning(TracingTypes.MMS, "Only support .XML file type for inspection plan file loading. File extension is: " & pobjFileInfo.Extension)
+                    ' "Only support XML and IP files at this point."
+                    Tracing.Warning(TracingTypes.MMS, "Only support .XML and .IP file types for inspection plan file loading. File extension is: " & pobjFileInfo.Extension)
                 End If
                 If objPCont IsNot Nothing Then
                     ' The transaction begins only after parsing succeeds, so a parse error leaves

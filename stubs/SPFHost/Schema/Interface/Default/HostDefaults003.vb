@@ -11,10 +11,12 @@ Namespace SPF.Server.Schema.Interface.Default
 
         ''' <summary>
         ''' Copies the file from its vault to the target file; a file the vault holds compressed is
-        ''' written decompressed unless pblnKeepCompressed.
+        ''' written decompressed unless pblnKeepCompressed. A file not yet moved to a vault is still the
+        ''' file service's upload of the session (as MoveFileToVault takes it).
         ''' </summary>
         Public Sub Download(ByVal pstrTargetFile As String, ByVal pblnKeepCompressed As Boolean) Implements ISPFFile.Download
-            Dim lstrVaultFile As String = Path.Combine(GetVault().SPFLocalPath, SPFRemoteFileName)
+            Dim lobjVault As ISPFVault = GetVault()
+            Dim lstrVaultFile As String = If(lobjVault Is Nothing, Path.Combine(SPF.Server.Components.FileService.SPFFileService.SessionFolder, SPFLocalFileName), Path.Combine(lobjVault.SPFLocalPath, SPFRemoteFileName))
             If Not pblnKeepCompressed AndAlso FileUtilities.IsFileCompressed(lstrVaultFile) Then
                 FileUtilities.DeCompressFile(lstrVaultFile, pstrTargetFile)
             Else
