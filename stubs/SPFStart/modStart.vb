@@ -154,7 +154,10 @@ Public Module modStart
         Dim lstrPlugInFolder As String = SettingPath("PlugInFolder")
         Dim lcolPlugInFiles As List(Of String) = ListSetting("PlugIns").Select(Function(f) Path.Combine(lstrPlugInFolder, f)).ToList()
         Dim lcolSchemaFiles As List(Of String) = ListSetting("SchemaFiles").Select(Function(f) FullPath(f)).ToList()
-        If Not String.IsNullOrEmpty(mcolSettings("AppPath")) Then PutModels(lstrPlugInFolder, SettingPath("AppPath"))
+        If Not String.IsNullOrEmpty(mcolSettings("AppPath")) Then
+            PutModels(lstrPlugInFolder, SettingPath("AppPath"))
+            PutPlugIns(lcolPlugInFiles, SettingPath("AppPath"))
+        End If
         SPFApplicationContext.Instance.Open(lstrStoreFile, lcolPlugInFiles, lcolSchemaFiles)
         SPF.Server.Components.FileService.SPFVaults.Settings = mcolSettings
         mcolPlugIns = lcolPlugInFiles.Select(Function(f) Assembly.LoadFrom(f)).ToList()
@@ -212,6 +215,14 @@ Public Module modStart
                 Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(lstrSPFFiles, lstrTarget)))
                 File.Copy(lstrFile, Path.Combine(lstrSPFFiles, lstrTarget), True)
             Next
+        Next
+    End Sub
+
+    ''' <summary>Puts the plug-ins into the site's bin folder, where the server's site holds them (MMSGetServerInfo reads them there).</summary>
+    Private Sub PutPlugIns(ByVal pcolPlugInFiles As List(Of String), ByVal pstrAppPath As String)
+        Dim lstrBin As String = Directory.CreateDirectory(Path.Combine(pstrAppPath, "bin")).FullName
+        For Each lstrFile As String In pcolPlugInFiles
+            File.Copy(lstrFile, Path.Combine(lstrBin, Path.GetFileName(lstrFile)), True)
         Next
     End Sub
 

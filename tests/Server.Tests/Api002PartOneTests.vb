@@ -25,7 +25,7 @@ Public Class Api002PartOneTests
         Dim strFile As String = Path.Combine(mstrFolder, "data.xml")
         File.WriteAllText(strFile, "<Container>" &
             Obj("SPFConfiguration", "CF_ConfigurationTop", "") &
-            Obj("SPFLoginUser", "USR_anna", "", "<ISPFLoginUser SPFLoginName=""anna""/><IMMSOrg MMSOrgID=""ORG1""/>") &
+            Obj("SPFLoginUser", "USR_anna", "", "<ISPFLoginUser SPFLoginName=""anna""/><IMMSOrg MMSOrgID=""ORG1""/><IMMSUser/>") &
             Obj("SPFPlant", "PL_A", "CF_ConfigurationTop") &
             String.Join("", parrItems) & "</Container>")
         Return strFile
@@ -309,12 +309,14 @@ Public Class Api002PartOneTests
         Dim strData As String = WriteData(Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSMachine", "MCH_2", "PL_A"), Obj("MMSMachine", "MCH_3", "PL_A"),
             Obj("MMSLoginKindRecord", "LOG_1", "PL_A", String.Format(strTimes, "2024/03/05")), Obj("MMSLoginKindRecord", "LOG_2", "PL_A", String.Format(strTimes, "2024/03/06")),
             Obj("MMSLoginKindRecord", "LOG_3", "PL_A", String.Format(strTimes, "2024/03/06")), Obj("MMSLoginKindRecord", "LOG_Late", "PL_A", String.Format(strTimes, "2024/05/06")),
-            Rel("MMSLoginRecordMachine", "LOG_1", "MCH_1", "PL_A"), Rel("MMSLoginRecordMachine", "LOG_2", "MCH_2", "PL_A"),
+            Obj("MMSLoginKindRecord", "LOG_Over", "PL_A", "<IMMSLoginKindRecord MMSLoginKindRecordStartTime=""2024/03/30-22:00:00:000"" MMSLoginKindRecordEndTime=""2024/04/01-06:00:00:000""/>"),
+            Rel("MMSLoginRecordMachine", "LOG_Over", "MCH_2", "PL_A"), Rel("MMSLoginRecordMachine", "LOG_1", "MCH_1", "PL_A"), Rel("MMSLoginRecordMachine", "LOG_2", "MCH_2", "PL_A"),
             Rel("MMSLoginRecordMachine", "LOG_3", "MCH_3", "PL_A"), Rel("MMSLoginRecordMachine", "LOG_Late", "MCH_1", "PL_A"))
         Dim strRequest As String = WriteRequest("MMSGetMachinesUsingReportData", "<MachineUID>MCH_1</MachineUID><MachineUID>MCH_2</MachineUID><MMSModel>MMSLoginKindRecord</MMSModel>" &
             "<StartDate>2024/03/01-00:00:00:000</StartDate><EndDate>2024/03/31-00:00:00:000</EndDate>", "PL_A")
 
-        Assert.Equal("(MCH_1(LOG_1),MCH_2(LOG_2))", Tree(Reply(strData, strRequest)))
+        ' A login that starts in the window and ends after it is one of them (as for one machine).
+        Assert.Equal("(MCH_1(LOG_1),MCH_2(LOG_2,LOG_Over))", Tree(Reply(strData, strRequest)))
     End Sub
 
     <Fact>

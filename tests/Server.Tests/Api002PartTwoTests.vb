@@ -19,7 +19,7 @@ Public Class Api002PartTwoTests
         Dim strFile As String = Path.Combine(mstrFolder, "data.xml")
         File.WriteAllText(strFile, "<Container>" &
             Obj("SPFConfiguration", "CF_ConfigurationTop", "") &
-            Obj("SPFLoginUser", "USR_anna", "", "<ISPFLoginUser SPFLoginName=""anna""/><IMMSOrg MMSOrgID=""ORG1""/>") &
+            Obj("SPFLoginUser", "USR_anna", "", "<ISPFLoginUser SPFLoginName=""anna""/><IMMSOrg MMSOrgID=""ORG1""/><IMMSUser/>") &
             Obj("SPFPlant", "PL_A", "CF_ConfigurationTop") &
             String.Join("", parrItems) & "</Container>")
         Return strFile
@@ -88,7 +88,7 @@ Public Class Api002PartTwoTests
     <Fact>
     Public Sub UsersUtilizationForFactoriesTakesEveryUserWithTheRecordsOfTheDay()
         Dim strData As String = WriteData(
-            Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben""/><IMMSOrg MMSOrgID=""ORG1""/>"),
+            Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben""/><IMMSOrg MMSOrgID=""ORG1""/><IMMSUser/>"),
             UserUtilization("UU_In", "20240305"), UserUtilization("UU_Next", "20240306"), UserUtilization("UU_Ben", "20240305"),
             Rel("MMSUserUserUtilization", "USR_anna", "UU_In"), Rel("MMSUserUserUtilization", "USR_anna", "UU_Next"),
             Rel("MMSUserUserUtilization", "USR_ben", "UU_Ben"))
@@ -129,7 +129,7 @@ Public Class Api002PartTwoTests
 
     <Fact>
     Public Sub LockMMSUserLocksTheUserOfTheLoginName()
-        Dim strData As String = WriteData(Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben""/><IMMSOrg MMSOrgID=""ORG1""/>"))
+        Dim strData As String = WriteData(Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben""/><IMMSOrg MMSOrgID=""ORG1""/><IMMSUser/>"))
         Dim strRequest As String = WriteRequest("MMSLockMMSUser", "<UserName>ben</UserName>")
 
         RunStart(0, strData, strRequest)
@@ -360,6 +360,20 @@ Public Class Api002PartTwoTests
     End Sub
 
     <Fact>
+    Public Sub WebGetReportDataCountTakesTheMachinesCalibrationRecordsOnceThoughOfSeveralFiles()
+        Dim strData As String = WriteData(Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSCalibrationRecord", "REC_1", "PL_A"), Obj("MMSCalibrationRecord", "REC_2", "PL_A"),
+            Obj("MMSCalibrationRecord", "REC_Other", "PL_A"), Obj("MMSFile", "FIL_1", "PL_A"), Obj("MMSFile", "FIL_2", "PL_A"), Obj("MMSFile", "FIL_3", "PL_A"), Obj("MMSFile", "FIL_4", "PL_A"),
+            Rel("MMSMachineCalibrationRecords", "MCH_1", "REC_1", "PL_A"), Rel("MMSMachineCalibrationRecords", "MCH_1", "REC_2", "PL_A"),
+            Rel("SPFFileComposition", "FIL_1", "REC_1", "PL_A"), Rel("SPFFileComposition", "FIL_2", "REC_1", "PL_A"), Rel("SPFFileComposition", "FIL_3", "REC_2", "PL_A"),
+            Rel("SPFFileComposition", "FIL_4", "REC_Other", "PL_A"))
+        Dim strRequest As String = WriteRequest("MMSWebGetReportDataCount", "<ReportType>CalibrationReport</ReportType><MachineUID>MCH_1</MachineUID>", "PL_A")
+
+        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+
+        Assert.Equal({"REC_1", "REC_2"}, UIDs(objReply))
+    End Sub
+
+    <Fact>
     Public Sub WebGetReportDataNewAnswersTheReportsOfExactlyTheMachinesAndRoutines()
         Dim strData As String = WriteData(
             Obj("MMSMachine", "MCH_1", "CF_ConfigurationTop"), Obj("MMSProgram", "PRG_1", "CF_ConfigurationTop", "<IMMSProgram MMSProgramProdRevUID=""REV-1""/>"),
@@ -510,19 +524,22 @@ Public Class Api002PartTwoTests
     End Sub
 
     <Fact>
-    Public Sub ValidateUserRefusesALockedUserAndLeavesTheOthersToTheLicence()
+    Public Sub ValidateUserRefusesALockedUserAndOneWithoutIMMSUserAndLeavesTheOthersToTheLicence()
         ' The login first brings the new store up to the component schema the start put into the site's SPFFiles folder,
         ' in a new server process (the check marks itself done for the process).
         GetType(SPF.Server.Utilities.MMSSchemaUtilities).GetField("mbSchemaChecked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, False)
         Dim strData As String = WriteData(Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben"" SPFPassword=""pw""/><IMMSOrg MMSOrgID=""ORG1""/><IMMSUser MMSUserIsLocked=""True""/>"),
-            Obj("SPFLoginUser", "USR_carl", "", "<ISPFLoginUser SPFLoginName=""carl"" SPFPassword=""pw""/><IMMSOrg MMSOrgID=""ORG1""/>"))
+            Obj("SPFLoginUser", "USR_carl", "", "<ISPFLoginUser SPFLoginName=""carl"" SPFPassword=""pw""/><IMMSOrg MMSOrgID=""ORG1""/><IMMSUser/>"),
+            Obj("SPFLoginUser", "USR_dora", "", "<ISPFLoginUser SPFLoginName=""dora"" SPFPassword=""pw""/><IMMSOrg MMSOrgID=""ORG1""/>"))
         Dim strLogin As String = "<UserName>{0}</UserName><Password>pw</Password><SessionInfo><HostName>CMM-PC1</HostName><CalledFrom>MMSThickClient</CalledFrom></SessionInfo>"
         Dim strLocked As String = WriteRequest("ValidateUser", String.Format(strLogin, "ben"))
         Dim strOpen As String = WriteRequest("ValidateUser", String.Format(strLogin, "carl"))
+        Dim strNotMMS As String = WriteRequest("ValidateUser", String.Format(strLogin, "dora"))
 
-        Dim strOutput As String = RunStart(2, strData, strLocked, strOpen)
+        Dim strOutput As String = RunStart(3, strData, strLocked, strOpen, strNotMMS)
 
         Assert.Equal("MMS User ben is locked.", ReplyOf(strOutput, strLocked).InnerText)
+        Assert.Equal("Not a valid user to login to Smart Quality.", ReplyOf(strOutput, strNotMMS).InnerText)
         Assert.Equal("1568", ReplyOf(strOutput, strOpen).GetAttribute("Number"))
         Assert.Equal("01.00", DirectCast(ObjectInStore("MMSComponentCore", "SCHEMA").SelectSingleNode("ISchemaObj"), XmlElement).GetAttribute("SchemaRevVer"))
     End Sub
@@ -588,10 +605,7 @@ Public Class Api002PartTwoTests
     ''' <summary>MMSGetServerInfo reads the site's folder (HttpRuntime); the settings of the site stay for the requests after it (MMSGetMMSViewURL).</summary>
     <Fact>
     Public Sub GetServerInfoDescribesTheSitesModuleAndSchema()
-        Dim strBin As String = Path.Combine(mstrFolder, "SPFFiles", "Web", "Sites", "MMSServer", "bin")
-        Directory.CreateDirectory(strBin)
         Dim strModule As String = Path.Combine(Path.GetDirectoryName(New Uri(GetType(Api002PartTwoTests).Assembly.CodeBase).LocalPath), "MMSServerModule.dll")
-        File.Copy(strModule, Path.Combine(strBin, "MMSServerModule.dll"))
         Dim strData As String = WriteData("<CompSchema><IObject UID=""MMSComponentCore"" Name=""MMSComponentCore""/><ISchemaObj SchemaRevVer=""01.02""/></CompSchema>")
         Dim strRequest As String = WriteRequest("MMSGetServerInfo", "")
         Dim strViewURL As String = WriteRequest("MMSGetMMSViewURL", "")

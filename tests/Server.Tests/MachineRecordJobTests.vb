@@ -24,7 +24,7 @@ Public Class MachineRecordJobTests
         Dim strFile As String = Path.Combine(mstrFolder, "data.xml")
         File.WriteAllText(strFile, "<Container>" &
             Obj("SPFConfiguration", "CF_ConfigurationTop", "") &
-            Obj("SPFLoginUser", "USR_anna", "", "<ISPFLoginUser SPFLoginName=""anna""/><IMMSOrg MMSOrgID=""ORG1""/>") &
+            Obj("SPFLoginUser", "USR_anna", "", "<ISPFLoginUser SPFLoginName=""anna""/><IMMSOrg MMSOrgID=""ORG1""/><IMMSUser/>") &
             Obj("SPFPlant", "PL_A", "CF_ConfigurationTop") &
             "<MMSMachine><IObject UID=""MCH_1"" Name=""CMM1"" Config=""PL_A""/></MMSMachine>" & Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A") &
             String.Join("", parrItems) & "</Container>")

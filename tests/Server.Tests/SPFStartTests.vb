@@ -189,12 +189,13 @@ Public Class SPFStartTests
 
     <Fact>
     Public Sub ACalibrationPollProcessesTheDueTaskAndMovesItOnByItsInterval()
-        Dim strTask As String = "<ISPFSchedulerTask SPFSchTskStatus=""e1SchdReady"" SPFSchTskStartDate=""{0}-08:00:00:000"" SPFSchTskInterval=""0"" SPFSchTskFrequency=""2""/>" &
+        Dim strTask As String = "<ISPFSchedulerTask SPFSchTskStatus=""{1}"" SPFSchTskStartDate=""{0}-08:00:00:000"" SPFSchTskInterval=""0"" SPFSchTskFrequency=""{2}""/>" &
             "<IMMSMachineCalibrationTask MMSCalibrationDayInterval=""2"" MMSCalibrationIntervalUnit=""W""/>"
+        ' The due task repeats without end (-1) and failed its last run (the calibration scheduler takes it again).
         Dim strData As String = WriteData(
             Obj("SPFScheduler", "CalibrationScheduler", ""),
-            Obj("MMSMachineCalibrationTask", "TSK_Due", "", String.Format(strTask, "2024/03/05")),
-            Obj("MMSMachineCalibrationTask", "TSK_Later", "", String.Format(strTask, "2999/03/05")),
+            Obj("MMSMachineCalibrationTask", "TSK_Due", "", String.Format(strTask, "2024/03/05", "e1SchdProcessFailed", "-1")),
+            Obj("MMSMachineCalibrationTask", "TSK_Later", "", String.Format(strTask, "2999/03/05", "e1SchdReady", "2")),
             Rel("SPFInterfaceDefScheduler", "IMMSMachineCalibrationTask", "CalibrationScheduler", ""))
         Dim strRequest As String = WriteRequest("task.xml", "<Query API=""GetObjByUIDAndDomain""><UID>TSK_Due</UID><DomainUID>ADMIN</DomainUID></Query>")
         Dim strOutput As String = Nothing
@@ -209,7 +210,8 @@ Public Class SPFStartTests
 
         intExit = RunStart(strOutput, strRequest)
         Assert.True(intExit = 0, "Exit code " & intExit & ":" & Environment.NewLine & strOutput)
-        Assert.Equal("2024/03/19-08:00:00:000", DirectCast(ReplyOf(strOutput, strRequest).SelectSingleNode("Container/*/ISPFSchedulerTask"), XmlElement).GetAttribute("SPFSchTskStartDate"))
+        Dim objTask As XmlElement = DirectCast(ReplyOf(strOutput, strRequest).SelectSingleNode("Container/*/ISPFSchedulerTask"), XmlElement)
+        Assert.Equal({"2024/03/19-08:00:00:000", "e1SchdReady", "-1"}, {"SPFSchTskStartDate", "SPFSchTskStatus", "SPFSchTskFrequency"}.Select(Function(a) objTask.GetAttribute(a)).ToArray())
     End Sub
 
     <Fact>

@@ -86,8 +86,9 @@ Public Class StoreJobTests
 
     <Fact>
     Public Sub SecondUserWithATakenLoginNameIsRefused()
-        Create("SPFLoginUser", "Anna Berg", "ISPFLoginUser", "SPFLoginName", "anna", "IMMSOrg", "MMSOrgID", "ORG-7")
+        Create("SPFLoginUser", "Anna Berg", "ISPFLoginUser", "SPFLoginName", "anna", "IMMSOrg", "MMSOrgID", "ORG-7", "IMMSUser", "MMSUserIsLocked", "False")
         Dim objSecond As IObject = New ContainerDictionary().CreateObject("SPFLoginUser", "Anna Bolt", "", "", "")
+        objSecond.Interfaces("IMMSUser").Properties("MMSUserIsLocked").SetValue("False")
         objSecond.Interfaces("ISPFLoginUser").Properties("SPFLoginName").SetValue("ANNA")
         objSecond.Interfaces("IMMSOrg").Properties("MMSOrgID").SetValue("ORG-7")
 

@@ -138,19 +138,31 @@ Public Class WorkflowJobTests
     End Sub
 
     <Fact>
-    Public Sub AttachRunLaterCompletesItsNotificationInTheRequestItSent()
-        Dim strData As String = WriteData(Template("TPL_Release", "Check|2||USR_anna"))
-        Dim strAttach As String = WriteRequest("SPFAttachWorkflow", Named("WorkflowTemplate", "SPFWorkflow", "TPL_Release") & Named("Object", "MMSMachine", "MCH_1") & "<RunAsync>True</RunAsync>")
+    Public Sub AttachRunLaterToSeveralObjectsCompletesItsNotificationInTheRequestItSent()
+        Dim strData As String = WriteData(Template("TPL_Release", "Check|2||USR_anna"), Obj("MMSMachine", "MCH_2", "PL_A"))
+        Dim strAttach As String = WriteRequest("SPFAttachWorkflow", Named("WorkflowTemplate", "SPFWorkflow", "TPL_Release") &
+            "<Objects><MMSMachine><IObject UID=""MCH_1""/></MMSMachine><MMSMachine><IObject UID=""MCH_2""/></MMSMachine></Objects><RunAsync>True</RunAsync>")
 
         Dim strOutput As String = RunStart("-data", strData, strAttach)
 
         Assert.Equal("False", ReplyOf(strOutput, strAttach).SelectSingleNode("HasAction").InnerText)
         Assert.Equal("False", ReplyOf(strOutput, strAttach, " (sent by the request)").SelectSingleNode("HasAction").InnerText)
         Dim objNotification As IObject = Assert.Single(Stored("SPFWorkflowNotification"))
-        Assert.Equal({"1", "1", "Completed"}, {"SPFNotificationCount", "SPFNotificationDone", "SPFNotificationStatus"}.Select(Function(p) Text(objNotification, p)).ToArray())
+        Assert.Equal({"2", "2", "Completed"}, {"SPFNotificationCount", "SPFNotificationDone", "SPFNotificationStatus"}.Select(Function(p) Text(objNotification, p)).ToArray())
         Assert.StartsWith("Attach workflow PL_A ", objNotification.Name)
-        Dim objWorkflow As IObject = Assert.Single(Stored("SPFWorkflow").Where(Function(w) w.UID <> "TPL_Release"))
-        Assert.Equal("MCH_1", objWorkflow.GetEnd2Relationships().GetRels("SPFItemWorkflow").GetEnd1s()(0).UID)
+        Assert.Equal({"MCH_1", "MCH_2"}, Stored("SPFWorkflow").Where(Function(w) w.UID <> "TPL_Release").Select(Function(w) w.GetEnd2Relationships().GetRels("SPFItemWorkflow").GetEnd1s()(0).UID).OrderBy(Function(u) u, StringComparer.Ordinal).ToArray())
+    End Sub
+
+    ''' <summary>In an MMS session (made by a ValidateUser action before it in the run), a user without a role in the factory has no steps there, as the step query's comment says.</summary>
+    <Fact>
+    Public Sub AUserWithoutARoleInTheFactoryHasNoStepsThereInAnMMSSession()
+        Dim strData As String = WriteData(Template("TPL_Release", "Check|2||USR_anna"), Obj("SPFLoginUser", "USR_ben", "", "<ISPFLoginUser SPFLoginName=""ben""/><IMMSOrg MMSOrgID=""ORG1""/><IMMSUser/>"))
+        Dim strSession As String = WriteRequest("ValidateUser", "<UserAction>MMSLockMMSUser</UserAction><UserName>ben</UserName>")
+        Dim strAttach As String = WriteRequest("SPFAttachWorkflow", Named("WorkflowTemplate", "SPFWorkflow", "TPL_Release") & Named("Object", "MMSMachine", "MCH_1"))
+
+        Dim strOutput As String = RunStart("-data", strData, strSession, strAttach)
+
+        Assert.Equal("False", ReplyOf(strOutput, strAttach).SelectSingleNode("HasAction").InnerText)
     End Sub
 
 #End Region

@@ -848,8 +848,9 @@ Public Class MMSCommonUtilities
 
     ''' <summary>
     ''' The first query takes records whose end time falls inside the window, whatever their start.
-    ''' The second takes records that started before the window and end after it. Records still open
-    ''' are then added from the cache. Returns Nothing when pobjMachines is empty.
+    ''' The second takes records that start inside the window and end after it, the third those that
+    ''' started before the window and end after it. Records still open are then added from the
+    ''' cache. Returns Nothing when pobjMachines is empty.
     ''' </summary>
     Public Shared Function GetAllLoginRecordsBetweenDatesForMachines(ByVal pobjMachines As IObjectDictionary, ByVal pstrStartDate As String, ByVal pstrEndDate As String) As IObjectDictionary
         Dim lcolLoginRecords As IObjectDictionary = Nothing
@@ -876,6 +877,13 @@ Public Class MMSCommonUtilities
             '1. StartDate between pstrStartDate Or pstrEndDate (Inlcude pstrStartDate And pstrEndDate) 
             '2. StartDate less than pstrStartDate , EndDate between pstrStartDate And pstrEndDate (Exclude pstrStartDate)
             'Union 1 And 2. StartDate in (pstrStartDate ,pstrEndDate] 
+            SPFRequestContext.Instance.QueryRequest.AddQueryProperty("IObject", "ObjDefUID", "MMSLoginKindRecord")
+            SPFRequestContext.Instance.QueryRequest.AddQueryProperty("IMMSLoginKindRecord", "MMSLoginKindRecordStartTime", "BETWEEN(" & pstrStartDate & " AND " & pstrEndDate & ")")
+            SPFRequestContext.Instance.QueryRequest.AddQueryProperty("IMMSLoginKindRecord", "MMSLoginKindRecordEndTime", "BETWEEN(" & pstrEndDate & " AND 9999/01/01-00:00:00:001)")
+            SPFRequestContext.Instance.QueryRequest.AddQueryPropComparisons("MMSLoginRecordMachine", ExpandRelationDirection.Start1End2, "IObject~UID~IN~" & lobjMachineListStr)
+            Dim lcolStartInsideList As IObjectDictionary = SPFRequestContext.Instance.QueryRequest.RunByAdvancedQuery
+            If lcolStartInsideList.Count > 0 Then lcolLoginRecords.AddRange(lcolStartInsideList)
+            Tracing.Info(SPF.Diagnostics.TracingTypes.General, "GetAllLoginRecordsBetweenDatesForMachines after end date count: " & lcolStartInsideList.Count & " for machines, start date : " & pstrStartDate & ", end date: " & pstrEndDate)
             SPFRequestContext.Instance.QueryRequest.AddQueryProperty("IObject", "ObjDefUID", "MMSLoginKindRecord")
             SPFRequestContext.Instance.QueryRequest.AddQueryProperty("IMMSLoginKindRecord", "MMSLoginKindRecordStartTime", "<" & pstrStartDate)
             SPFRequestContext.Instance.QueryRequest.AddQueryProperty("IMMSLoginKindRecord", "MMSLoginKindRecordEndTime", "BETWEEN(" & pstrEndDate & " AND 9999/01/01-00:00:00:001)")

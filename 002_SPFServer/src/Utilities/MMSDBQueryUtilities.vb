@@ -286,12 +286,13 @@ Public Class MMSDBQueryUtilities
         If Not dt Is Nothing And dt.Rows.Count > 0 Then
             For Each rowThisRow As DataRow In dt.Rows
                 If (Not TypeOf (rowThisRow.Item(0)) Is DBNull) Then
-                    ' SortedList.Add throws ArgumentException when the same UID arrives twice.
-                    ' This happens, for example, when one record has two current
-                    ' SPFFileComposition rows. The list is keyed and sorted by UID, so the
+                    ' A record with several current SPFFileComposition rows arrives once per
+                    ' file and is taken once. The list is keyed and sorted by UID, so the
                     ' newest-first order of the query is not kept.
-                    lcolUIDLastReports.Add(rowThisRow.Item(0).ToString, "MMSCore")
-                    iCount += 1
+                    If Not lcolUIDLastReports.ContainsKey(rowThisRow.Item(0).ToString) Then
+                        lcolUIDLastReports.Add(rowThisRow.Item(0).ToString, "MMSCore")
+                        iCount += 1
+                    End If
                     ' This cap repeats the SQL row limit and counts only non-null UIDs.
                     If iCount >= pintQueryCount Then
                         Exit For
@@ -1745,6 +1746,9 @@ Public Class MMSDBQueryUtilities
                 strSqlCommand.Append(") ")
 
                 strSqlCommand.Append(" AND TERMINATIONDATE = '9999/12/31-23:59:59:999')) ")
+            Else
+                ' No role there: the recipient list matches nothing, so the user gets no steps.
+                strSqlCommand.Append("NULL)) ")
             End If
 
             ' The derived tables join through UID2 of SPFWorkflowWorkflowStep and UID1 of

@@ -9,7 +9,7 @@ Namespace SPF.Server.Classes.Workflow
     Public Class AttachWorkflowSupport
         Implements IAttachWorkflowSupport
 
-        Public Function AttachWorkflow(ByVal pobjNotification As IObject, ByVal pcolObjects As List(Of IObject), ByVal pobjTemplate As ISPFWorkflowTemplate, ByVal pblnAltered As Boolean, ByVal pobjUnalteredTemplate As IObject) As ISPFObjectWorkflow Implements IAttachWorkflowSupport.AttachWorkflow
+        Public Function AttachWorkflow(ByVal pobjNotification As IObject, ByVal pcolObjects As IEnumerable(Of IObject), ByVal pobjTemplate As ISPFWorkflowTemplate, ByVal pblnAltered As Boolean, ByVal pobjUnalteredTemplate As IObject) As ISPFObjectWorkflow Implements IAttachWorkflowSupport.AttachWorkflow
             Return WorkflowEngine.Attach(pobjNotification, pcolObjects, pobjTemplate)
         End Function
 

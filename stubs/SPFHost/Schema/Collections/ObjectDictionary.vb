@@ -12,7 +12,7 @@ Namespace SPF.Server.Schema.Collections
     End Interface
 
     Public Interface IObjectDictionary
-        Inherits IEnumerable
+        Inherits IEnumerable(Of IObject)
         ReadOnly Property Count As Integer
         Default ReadOnly Property Item(ByVal pstrKey As String) As IObject
         Default ReadOnly Property Item(ByVal pintIndex As Integer) As IObject
@@ -184,6 +184,11 @@ Namespace SPF.Server.Schema.Collections
 
         Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
             Return GetEnumerator()
+        End Function
+
+        ''' <summary>The objects in their order, as the callers enumerate them (a List(Of IObject)'s AddRange).</summary>
+        Private Function GetEnumerator2() As IEnumerator(Of IObject) Implements IEnumerable(Of IObject).GetEnumerator
+            Return mcolKeys.Select(Function(k) mcolObjects(k)).ToList().GetEnumerator()
         End Function
 
         Private Class ObjectEnumerator

@@ -12,10 +12,10 @@ Namespace SPF.Server.Schema.Model
             mobjCore = pobjCore
         End Sub
 
-        ''' <summary>The layer of the interface named: added when the class def realizes it as optional, Nothing when the object lacks it.</summary>
+        ''' <summary>The layer of the interface named, Nothing when the object lacks it; a new object (IObjectDefault.IsNew) takes the layer of an interface its class def realizes as optional, as its creator composes it.</summary>
         Default Public ReadOnly Property Item(ByVal pstrInterfaceDefUID As String) As IInterface
             Get
-                Return Item(pstrInterfaceDefUID, SPF.Server.Schema.SchemaDefinitions.IsOptionalInterface(mobjCore.ClassDefinitionUID, pstrInterfaceDefUID))
+                Return Item(pstrInterfaceDefUID, mobjCore.IsNew AndAlso SPF.Server.Schema.SchemaDefinitions.IsOptionalInterface(mobjCore.ClassDefinitionUID, pstrInterfaceDefUID))
             End Get
         End Property
 

@@ -269,6 +269,14 @@ Namespace SPF.Server.Schema.Interface.Default
             menuState = ObjectState.Stored
         End Sub
 
+        ''' <summary>Whether the object is new: made in memory or being created, or created by the request in the transaction still open (its commit writes it).</summary>
+        Friend ReadOnly Property IsNew As Boolean
+            Get
+                If menuState = ObjectState.Free OrElse menuState = ObjectState.Creating Then Return True
+                Return menuState = ObjectState.Stored AndAlso SPFRequestContext.Instance.Transaction.InTransaction AndAlso SPFRequestContext.Instance.NewItemsToSerialize.Contains(Head)
+            End Get
+        End Property
+
         ''' <summary>Marks a new object: FinishCreate (or Commit) writes it.</summary>
         Friend Sub MarkCreating()
             menuState = ObjectState.Creating

@@ -111,7 +111,7 @@ Namespace SPF.Server.Schema.Interface.Default
             End Set
         End Property
 
-        ''' <summary>How many more times the task runs: 0 and 1 mean once, more than 1 that it repeats.</summary>
+        ''' <summary>How many more times the task runs: 0 and 1 mean once, more than 1 that it repeats, -1 that it repeats without end.</summary>
         Public Property SPFSchTskFrequency As Integer Implements ISPFSchedulerTask.SPFSchTskFrequency
             Get
                 Return CInt(If(GetValue("SPFSchTskFrequency"), 0))
@@ -288,7 +288,7 @@ Namespace SPF.Server.Schema.Interface.Default
             Return Me
         End Function
 
-        ''' <summary>Runs the task: OnProcess, then OnProcessed (OnProcessFailed if it throws); a repeating task is then re-inserted (OnReInserting), a last run that succeeded marked processed.</summary>
+        ''' <summary>Runs the task: OnProcess, then OnProcessed (OnProcessFailed if it throws); a repeating task is then re-inserted (OnReInserting) and, when its run succeeded, ready again; a last run that succeeded is marked processed.</summary>
         Public Sub Process() Implements ISPFSchedulerTask.Process
             Dim lobjTask As ISPFSchedulerTask = FirstTaskLayer()
             Dim lblnProcessed As Boolean = False
@@ -300,11 +300,11 @@ Namespace SPF.Server.Schema.Interface.Default
                 SPF.Diagnostics.Tracing.Error(SPF.Diagnostics.TracingTypes.Scheduler, "Task " & Name & " failed", ex)
                 lobjTask.OnProcessFailed(False)
             End Try
-            If SPFSchTskFrequency > 1 Then
-                lobjTask.OnReInserting()
-            ElseIf lblnProcessed Then
+            Dim lblnRepeats As Boolean = SPFSchTskFrequency > 1 OrElse SPFSchTskFrequency = -1
+            If lblnRepeats Then lobjTask.OnReInserting()
+            If lblnProcessed Then
                 BeginUpdate()
-                SPFSchTskStatus = "e1SchdProcessed"
+                SPFSchTskStatus = If(lblnRepeats, "e1SchdReady", "e1SchdProcessed")
                 FinishUpdate()
             End If
         End Sub
@@ -341,11 +341,11 @@ Namespace SPF.Server.Schema.Interface.Default
             OnProcessFailed(False)
         End Sub
 
-        ''' <summary>The end of the re-insert: the next run is one interval (when there is one) after this start, and one run fewer remains.</summary>
+        ''' <summary>The end of the re-insert: the next run is one interval (when there is one) after this start, and one run fewer remains (a task repeating without end keeps -1).</summary>
         Public Overridable Sub OnReInserting() Implements ISPFSchedulerTask.OnReInserting
             BeginUpdate()
             If SPFSchTskInterval > 0 AndAlso SPFSchTskStartDate IsNot Nothing Then SPFSchTskStartDate = New DateTimeType(SPFSchTskStartDate.Date.AddMilliseconds(SPFSchTskInterval))
-            SPFSchTskFrequency = SPFSchTskFrequency - 1
+            If SPFSchTskFrequency > 1 Then SPFSchTskFrequency = SPFSchTskFrequency - 1
             FinishUpdate()
         End Sub
 
