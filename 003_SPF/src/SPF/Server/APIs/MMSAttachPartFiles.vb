@@ -104,12 +104,7 @@ Namespace SPF.Server.APIs
 
 			Dim fstrFullPathFileName As String = GetUploadedFile(pstrFileName)
 
-			Dim objPlan As IObject = GeneralUtilities.InstantiateObject("MMSInspectionPlan", Path.GetFileNameWithoutExtension(fstrFullPathFileName), "", "", False)
-			objPlan.Interfaces("IMMSInspectionPlan").Properties("MMSPlanProdRevUID").SetValue(pobjRevDoc.UID)
-			objPlan.GetClassDefinition.FinishCreate(objPlan)
-			Dim objRel As IObject = GeneralUtilities.InstantiateRelation("MMSProductRevisionInspectionPlan", pobjRevDoc, objPlan, False)
-			objRel.GetClassDefinition.FinishCreate(objRel)
-			MMSCommonUtilities.CreateNewFileAndAttach(objPlan, "MMSFile", fstrFullPathFileName, Nothing, True)
+			CreateItemOfRevisionWithFile(pobjRevDoc, "MMSInspectionPlan", "IMMSInspectionPlan", "MMSPlanProdRevUID", "MMSProductRevisionInspectionPlan", fstrFullPathFileName)
 		End Sub
 
 		''' <summary>
@@ -121,12 +116,21 @@ Namespace SPF.Server.APIs
 													pstrFileName As String)
 			Dim fstrFullPathFileName As String = GetUploadedFile(pstrFileName)
 
-			Dim objRoutine As IObject = GeneralUtilities.InstantiateObject("MMSProgram", Path.GetFileNameWithoutExtension(fstrFullPathFileName), "", "", False)
-			objRoutine.Interfaces("IMMSProgram").Properties("MMSProgramProdRevUID").SetValue(pobjRevDoc.UID)
-			objRoutine.GetClassDefinition.FinishCreate(objRoutine)
-			Dim objRel As IObject = GeneralUtilities.InstantiateRelation("MMSProductRevisionPartProgram", pobjRevDoc, objRoutine, False)
+			CreateItemOfRevisionWithFile(pobjRevDoc, "MMSProgram", "IMMSProgram", "MMSProgramProdRevUID", "MMSProductRevisionPartProgram", fstrFullPathFileName)
+		End Sub
+
+		''' <summary>
+		''' Creates an object of the class, named for the uploaded file, under the product revision (its
+		''' revision UID property set and the rel def to the revision), and attaches the file to it
+		''' </summary>
+		Private Sub CreateItemOfRevisionWithFile(pobjRevDoc As IObject, pstrClassDefUID As String, pstrInterfaceDefUID As String, _
+												 pstrRevUIDPropertyDefUID As String, pstrRelDefUID As String, pstrFullPathFileName As String)
+			Dim objItem As IObject = GeneralUtilities.InstantiateObject(pstrClassDefUID, Path.GetFileNameWithoutExtension(pstrFullPathFileName), "", "", False)
+			objItem.Interfaces(pstrInterfaceDefUID).Properties(pstrRevUIDPropertyDefUID).SetValue(pobjRevDoc.UID)
+			objItem.GetClassDefinition.FinishCreate(objItem)
+			Dim objRel As IObject = GeneralUtilities.InstantiateRelation(pstrRelDefUID, pobjRevDoc, objItem, False)
 			objRel.GetClassDefinition.FinishCreate(objRel)
-			MMSCommonUtilities.CreateNewFileAndAttach(objRoutine, "MMSFile", fstrFullPathFileName, Nothing, True)
+			MMSCommonUtilities.CreateNewFileAndAttach(objItem, "MMSFile", pstrFullPathFileName, Nothing, True)
 		End Sub
 
 		''' <summary>
