@@ -15,7 +15,9 @@ Namespace SPF.Server.Schema.Model
         ''' <summary>The layer of the interface named, Nothing when the object lacks it; a new object (IObjectDefault.IsNew) takes the layer of an interface its class def realizes as optional, as its creator composes it.</summary>
         Default Public ReadOnly Property Item(ByVal pstrInterfaceDefUID As String) As IInterface
             Get
-                Return Item(pstrInterfaceDefUID, mobjCore.IsNew AndAlso SPF.Server.Schema.SchemaDefinitions.IsOptionalInterface(mobjCore.ClassDefinitionUID, pstrInterfaceDefUID))
+                Dim lobjLayer As IInterface = Item(pstrInterfaceDefUID, False)
+                If lobjLayer IsNot Nothing OrElse Not mobjCore.IsNew OrElse Not SPF.Server.Schema.SchemaDefinitions.IsOptionalInterface(mobjCore.ClassDefinitionUID, pstrInterfaceDefUID) Then Return lobjLayer
+                Return Item(pstrInterfaceDefUID, True)
             End Get
         End Property
 
