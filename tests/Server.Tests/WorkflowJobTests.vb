@@ -244,6 +244,18 @@ Public Class WorkflowJobTests
     End Sub
 
     <Fact>
+    Public Sub ASecondPollInALaterRunMakesNoRecordWhileTheFirstRecordsWorkflowRuns()
+        Dim strData As String = WriteData(CalibrationTask("CalibrateMachine|3"))
+
+        RunStart("-data", strData, "-poll", "CalibrationScheduler")
+        Dim strOutput As String = RunStart("-poll", "CalibrationScheduler")
+
+        ' The task was due again (its start moved on two weeks, still past) and ran, but the record of the first poll holds its running workflow.
+        Assert.Equal("TSK_1", ReplyOf(strOutput, "poll").SelectSingleNode("Task/@UID").Value)
+        Assert.Single(Stored("MMSCalibrationRecord"))
+    End Sub
+
+    <Fact>
     Public Sub AWorkflowReachingTheMachineCalibratedStepCompletesTheRecordAndMovesTheDatesOn()
         Dim strData As String = WriteData(CalibrationTask("Calibrated||MachineCalibratedProcess"),
             Obj("MMSCalibrationRecord", "REC_1", "PL_A", "<IMMSCalibrationRecord MMSCalibrationRecordCompleted=""False""/>"),

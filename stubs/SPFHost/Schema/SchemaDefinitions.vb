@@ -10,7 +10,8 @@
 '   <RelDef UID=".." End1="interface def" End2="interface def"/>
 '   <GraphDef UID=".."> <Path>+RelDef-RelDef</Path> </GraphDef>  (+ End1 to End2, - End2 to End1)
 ' An object has a layer for each interface its class def realizes (and those they imply) from the
-' start; an optional one joins when it is first asked for (Interfaces("X")) or set from XML.
+' start; an optional one joins when it is added (Interfaces("X", True); attaching a workflow adds
+' ISPFWorkflowItem) or set from XML, and a new object, not yet stored, takes it when first asked for.
 ' A later file may name an item again: a class def gains the interfaces it lists, an interface def
 ' gains its properties and, when it names a class, takes that class for its layer.
 Imports System.Globalization

@@ -106,6 +106,13 @@ Namespace SPF.Server.Classes.Workflow
                 lobjPrevious = lobjStep
             Next
 
+            ' Attaching makes the object a workflow item: one that lacks the layer gains it, stored with it.
+            If Not pobjItem.Interfaces.Contains("ISPFWorkflowItem") Then
+                pobjItem.BeginUpdate()
+                Dim lobjLayer As IInterface = pobjItem.Interfaces.Item("ISPFWorkflowItem", True)
+                pobjItem.FinishUpdate()
+            End If
+
             ' The workflow is updated while it is related to its item: the relationship's create may set its values.
             lobjWorkflow.BeginUpdate()
             Relate("SPFItemWorkflow", pobjItem, lobjWorkflow)
