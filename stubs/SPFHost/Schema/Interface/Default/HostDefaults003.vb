@@ -36,7 +36,12 @@ Namespace SPF.Server.Schema.Interface.Default
 
         ''' <summary>The vault that holds the object's files (that of its first file).</summary>
         Public Function GetVault() As ISPFVault Implements ISPFFileComposition.GetVault
-            For Each lobjFile As IObject In GetAllFiles()
+            Return VaultOfFirstFile(GetAllFiles())
+        End Function
+
+        ''' <summary>The vault of the first of the files that is a file (ISPFFile); Nothing when none is.</summary>
+        Friend Shared Function VaultOfFirstFile(ByVal pcolFiles As IObjectDictionary) As ISPFVault
+            For Each lobjFile As IObject In pcolFiles
                 Dim lobjISPFFile As ISPFFile = TryCast(lobjFile.ToInterface("ISPFFile"), ISPFFile)
                 If lobjISPFFile IsNot Nothing Then Return lobjISPFFile.GetVault()
             Next

@@ -182,11 +182,7 @@ Namespace SPF.Server.Schema.Interface.Default
 
         ''' <summary>The vault of the version's first file.</summary>
         Public Function GetVault() As ISPFVault Implements ISPFFileComposition.GetVault
-            For Each lobjFile As IObject In GetAllFiles()
-                Dim lobjISPFFile As ISPFFile = TryCast(lobjFile.ToInterface("ISPFFile"), ISPFFile)
-                If lobjISPFFile IsNot Nothing Then Return lobjISPFFile.GetVault()
-            Next
-            Return Nothing
+            Return ISPFFileCompositionDefault.VaultOfFirstFile(GetAllFiles())
         End Function
     End Class
 
