@@ -110,6 +110,14 @@ Friend Class clsMMSFileService
 			If Not blnViewDir Then
 				mcolProperties.Add("MMSViewDir")
 				mcolValues.Add(strViewDirPath)
+			Else
+				' Rows read from the config show the path the sites were given above.
+				For intIndex As Integer = 1 To mcolProperties.Count
+					If mcolProperties(intIndex) = "MMSViewDir" Then
+						mcolValues.Add(strViewDirPath, , intIndex)
+						mcolValues.Remove(intIndex + 1)
+					End If
+				Next
 			End If
 
 		Catch ex As Exception
