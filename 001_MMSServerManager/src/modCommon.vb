@@ -298,6 +298,7 @@ Module modCommon
                         app.VirtualDirectories("/").PhysicalPath = pstrPath
                     Else
                         Tracing.Warning(TracingTypes.Compatibility, "The MMSViewDir is not found as either an application or virtual directory, cannot set physical path")
+                        blnSuccess = False
                     End If
 
                 End If
@@ -309,6 +310,7 @@ Module modCommon
             Tracing.Error(TracingTypes.Compatibility, ex)
             Tracing.Info(TracingTypes.Compatibility, "Deleting virtual directory '" & pstrVirName & "' because it is corrupted and recreating it")
             SPFServerManager.modCommon.gobjDebugLog.LogError("SetMMSViewDirVirDirPath", ex.Message)
+            blnSuccess = False
         Finally
             objDirectory = Nothing
         End Try
@@ -420,7 +422,10 @@ Module modCommon
                 ' added before that point stay registered.
                 Dim strFileExtension As String = xmlChildNode.Attributes.GetNamedItem("fileExtension").Value
                 Dim strMimeTpe As String = xmlChildNode.Attributes.GetNamedItem("mimeType").Value
-                modCommon.AddMimeType(strFileExtension, strMimeTpe, pstrVirDirName)
+                If modCommon.AddMimeType(strFileExtension, strMimeTpe, pstrVirDirName) = False Then
+                    blnSuccess = False
+                    Exit For
+                End If
             Next
 
         Catch ex As Exception
