@@ -92,10 +92,13 @@ Namespace APIs
                         Next
                         Dim lcolTempResults As IObjectDictionary = SPFRequestContext.Instance.QueryRequest.RunByUIDCollection(ArrayList.Adapter(lcolUIDs), lstrDomainUID)
                         lcolResults.AddRange(lcolTempResults)
-                    Else
-                        ' Without an object collection, a single /Object must have been sent.
-                        Dim lobjObject As IObject = SPFRequestContext.Instance.QueryRequest.RunByUID(ObjectItem.GetObject.UID)(0)
-                        lcolResults.Add(lobjObject)
+                    ElseIf ObjectItem IsNot Nothing AndAlso ObjectItem.GetObject IsNot Nothing Then
+                        ' Without an object collection, a single /Object may have been sent.
+                        Dim lcolFound As IObjectDictionary = SPFRequestContext.Instance.QueryRequest.RunByUID(ObjectItem.GetObject.UID)
+                        If lcolFound IsNot Nothing AndAlso lcolFound.Count > 0 Then
+                            Dim lobjObject As IObject = lcolFound(0)
+                            lcolResults.Add(lobjObject)
+                        End If
                     End If
 
                     ' The start objects must be registered before the graph definition is run
