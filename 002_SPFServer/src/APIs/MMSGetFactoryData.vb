@@ -41,9 +41,9 @@ Namespace APIs
             Catch ex As Exception
                 Diagnostics.Tracing.Error(Diagnostics.TracingTypes.OtherMMSDataAccessAPI, ex)
                 Throw ex
+            Finally
+                SPFRequestContext.Instance.IgnoreConfiguration = originalIgnoreConfiguration
             End Try
-
-            SPFRequestContext.Instance.IgnoreConfiguration = originalIgnoreConfiguration
         End Sub
 
         Protected Overrides Sub OnSerialize()
