@@ -27,7 +27,8 @@ Public Class MMSGetMachineStatusData
             Throw New Exception("Factory UID is not provided in the request for MMSGetMachineStatusData")
         End If
 
-        mstrPurpose = objXMLRequestHelper.XMLSelectSingleNodeValue("Purpose")
+        Dim strPurpose As String = objXMLRequestHelper.XMLSelectSingleNodeValue("Purpose")
+        If Not String.IsNullOrEmpty(strPurpose) Then mstrPurpose = strPurpose
     End Sub
 
     Protected Overrides Sub OnHandlerBody()
