@@ -48,9 +48,10 @@ Namespace APIs
 
         Protected Overrides Sub OnHandlerBody()
 
+            Dim bIgnoreConfiguration As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
+
             Try
 
-                Dim bIgnoreConfiguration As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
                 SPFRequestContext.Instance.IgnoreConfiguration = True
 
                 Dim strEndDate As String = String.Empty
@@ -94,11 +95,11 @@ Namespace APIs
                     Next ' Factory
                 End If
 
-                SPFRequestContext.Instance.IgnoreConfiguration = bIgnoreConfiguration
-
             Catch oException As Exception
                 Tracing.Error(TracingTypes.ServerAPI, oException)
                 Throw oException
+            Finally
+                SPFRequestContext.Instance.IgnoreConfiguration = bIgnoreConfiguration
             End Try
 
         End Sub
