@@ -38,7 +38,7 @@ Namespace APIs
             If SPFRequestContext.Instance.Request.SelectNodes("/MachineUID").Count > 0 Then
                 Me.mcolMachineUIDs = New SortedList
                 For Each node As XmlNode In SPFRequestContext.Instance.Request.SelectNodes("/MachineUID")
-                    Me.mcolMachineUIDs.Add(node.InnerText, "MMSCore")
+                    Me.mcolMachineUIDs(node.InnerText) = "MMSCore"
 
                     If Not mcolMachineDomainUIDs.ContainsKey("MMSCore") Then
                         mcolMachineDomainUIDs.Add("MMSCore", "MMSCore")
@@ -68,6 +68,7 @@ Namespace APIs
 
         Protected Overrides Sub OnHandlerBody()
 
+            Dim blnPrevIgnoreConfiguration As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
             Try
                 SPFRequestContext.Instance.IgnoreConfiguration = True
 
@@ -96,6 +97,8 @@ Namespace APIs
             Catch oException As Exception
                 Tracing.Error(TracingTypes.ServerAPI, oException)
                 Throw oException
+            Finally
+                SPFRequestContext.Instance.IgnoreConfiguration = blnPrevIgnoreConfiguration
             End Try
 
         End Sub
