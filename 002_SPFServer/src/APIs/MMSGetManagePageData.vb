@@ -37,6 +37,7 @@ Public Class MMSGetManagePageData
 
             Dim bOriginalValue As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
             SPFRequestContext.Instance.IgnoreConfiguration = True
+            Try
             Dim objFactory As IObject = SPFRequestContext.Instance.QueryRequest.GetObjectByUIDAndDomain(mstrFactoryUID, "SPFREFERENCE")
             If objFactory IsNot Nothing Then
                 Dim objCol As New StructuredObjectCollection()
@@ -46,7 +47,9 @@ Public Class MMSGetManagePageData
                 objTimer.Stop()
                 Tracing.Info(TracingTypes.Application, "Time elapsed for Server API mstrGraphDefUIDForData: " & objTimer.ToString)
             End If
-            SPFRequestContext.Instance.IgnoreConfiguration = bOriginalValue
+            Finally
+                SPFRequestContext.Instance.IgnoreConfiguration = bOriginalValue
+            End Try
 
             If mbIncludeCategory Then
                 SPFRequestContext.Instance.QueryRequest.AddQueryInterface("IMMSCategory")
