@@ -26,14 +26,14 @@ Namespace APIs
 		End Sub
 
 		Protected Overrides Sub OnHandlerBody()
+			' The caller's IgnoreConfiguration value is kept here so it can be put back after
+			' the queries, which all run with the flag set to True.
+			Dim blnIgnoreConfiguration As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
 			Try
 
 				Dim lobjStopWatch As New System.Timers.StopWatch
 				lobjStopWatch.Start()
 
-				' The caller's IgnoreConfiguration value is kept here so it can be put back after
-				' the queries, which all run with the flag set to True.
-				Dim blnIgnoreConfiguration As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
 				SPFRequestContext.Instance.IgnoreConfiguration = True
 
 				SPFRequestContext.Instance.QueryRequest.AddQueryProperty("IObject", "ObjDefUID", "MMSProgram")
@@ -52,6 +52,7 @@ Namespace APIs
 				SPFRequestContext.Instance.IgnoreConfiguration = blnIgnoreConfiguration
 
 			Catch lobjEx As Exception
+				SPFRequestContext.Instance.IgnoreConfiguration = blnIgnoreConfiguration
 				Tracing.[Error](TracingTypes.Server, lobjEx)
 				Throw lobjEx
 			End Try
