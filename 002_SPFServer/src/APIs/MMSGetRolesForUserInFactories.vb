@@ -45,6 +45,7 @@ Namespace APIs
                 lobjStopWatch.Stop()
                 Diagnostics.Tracing.Info(Diagnostics.TracingTypes.MMS, "Time to run MMSGetRolesForUserInFactories: " + lobjStopWatch.Elapsed.ToString)
             Catch lex As Exception
+                Throw
 
             End Try
         End Sub
