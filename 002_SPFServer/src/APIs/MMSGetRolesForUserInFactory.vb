@@ -40,7 +40,7 @@ Namespace APIs
                 BaseDictionary = DirectCast(lobjUserObj.Interfaces.Item("ISPFUser"), ISPFUser).GetValidRolesForConfig(DirectCast(lobjConfigObj.Interfaces.Item("ISPFConfigurationItem"), ISPFConfigurationItem))
 
             Catch lex As Exception
-
+                Throw
             End Try
         End Sub
 
