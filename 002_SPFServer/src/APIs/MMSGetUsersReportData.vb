@@ -53,7 +53,8 @@ Namespace APIs
             Dim strTemp As String
             strTemp = reqHelper.XMLSelectSingleNodeValue("CurrentFactoryOnly")
             If Not String.IsNullOrEmpty(strTemp) Then
-                Boolean.TryParse(strTemp, mbCurrentFactoryOnly)
+                Dim bTemp As Boolean
+                If Boolean.TryParse(strTemp, bTemp) Then mbCurrentFactoryOnly = bTemp
             End If
         End Sub
 
