@@ -63,6 +63,7 @@ Namespace APIs
                 End If
             Catch ex As Exception
                 Tracing.Error(TracingTypes.SPFFramework, ex)
+                Throw
             End Try
 
         End Sub
