@@ -116,6 +116,8 @@ Namespace APIs
                 If lobjObjects.Count > 0 Then
                     ' Only the first related workflow template is used.
                     lobjTempObj = lobjObjects(0)
+                Else
+                    Throw New Exception("Workflow template can not be found for Event with Name = '" & mstrEventName & "'")
                 End If
 
                 'Create the Workflow template object
