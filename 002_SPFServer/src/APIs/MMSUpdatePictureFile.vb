@@ -25,6 +25,7 @@ Namespace APIs
 		Private mstrRemoveExistings As String = String.Empty
 		Private mstrPictureFiles As List(Of String) = Nothing
 		Private mstrTargetPictureFiles As List(Of String) = Nothing
+		Private mstrFilesToDelete As List(Of String) = Nothing
 
 		Protected Overrides Sub OnDeSerialize()
 			Dim lobjXMLHelper As New XMLRequestHelper
@@ -86,6 +87,7 @@ Namespace APIs
 
 				'Set the Picture Files
 				mstrTargetPictureFiles = New List(Of String)
+				mstrFilesToDelete = New List(Of String)
 				' The n-th file name fills slot n: MMSProductPictureFile, then
 				' MMSProductPictureFile2, 3 and 4.
 				If mstrPictureFiles.Count > 0 Then
@@ -137,6 +139,13 @@ Namespace APIs
 
 				SPFRequestContext.Instance.Transaction.Commit()
 
+				'Remove the files of the cleared slots now that the change is committed
+				For Each lstrFileToDelete As String In mstrFilesToDelete
+					If File.Exists(lstrFileToDelete) Then
+						File.Delete(lstrFileToDelete)
+					End If
+				Next
+
 			Catch lobjEx As Exception
 				'Rollback Transaction
 				If SPFRequestContext.Instance.Transaction.InTransaction Then
@@ -171,7 +180,7 @@ Namespace APIs
 		End Function
 
 		''' <summary>
-		''' Empties the slot's property and deletes the file it names. Does nothing when the
+		''' Empties the slot's property and marks the file it names for deletion after commit. Does nothing when the
 		''' property is absent or already empty.
 		''' </summary>
 		Private Sub ClearPictureFile(pobjSPFObject As Schema.[Interface].Generated.IObject, pstrPropertyDef As String, pstrProductsPath As String)
@@ -187,10 +196,8 @@ Namespace APIs
 					'Build the complete path
 					Dim lstrPictureFilePath As String = Path.Combine(pstrProductsPath, lstrTargetPath)
 
-					'Remove the existing file
-					If File.Exists(lstrPictureFilePath) Then
-						File.Delete(lstrPictureFilePath)
-					End If
+					'Remove the existing file once the transaction commits
+					mstrFilesToDelete.Add(lstrPictureFilePath)
 				End If
 			End If
 		End Sub
