@@ -353,10 +353,13 @@ Public Class Api002PartTwoTests
             String.Format(strFile, "FIL_1", "REP_1", 1), String.Format(strFile, "FIL_2", "REP_2", 2), String.Format(strFile, "FIL_3", "REP_3", 3),
             String.Format(strFile, "FIL_4", "REP_Other", 4))
         Dim strRequest As String = WriteRequest("MMSWebGetReportDataCount", "<QueryCount>2</QueryCount>", "PL_Count")
+        Dim strAscending As String = WriteRequest("MMSWebGetReportDataCount", "<QueryCount>2</QueryCount><SortOrder>ASC</SortOrder>", "PL_Count")
 
-        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+        Dim strOutput As String = RunStart(0, strData, strRequest, strAscending)
 
-        Assert.Equal({"REP_2", "REP_3"}, UIDs(objReply))
+        Assert.Equal({"REP_2", "REP_3"}, UIDs(ReplyOf(strOutput, strRequest)))
+        ' The second request is answered from the cache the first one filled, in its own order.
+        Assert.Equal({"REP_2", "REP_3"}, ReplyOf(strOutput, strAscending).SelectNodes("Container/*/IObject").Cast(Of XmlElement)().Select(Function(o) o.GetAttribute("UID")).ToArray())
     End Sub
 
     <Fact>

@@ -87,10 +87,12 @@ Namespace APIs
                         lobjReports = lobjMMSDBQueryUtilities.GetLastReportsWithFiles(mintQueryCount, mstrReportType, mstrMachineUID)
 
 
-                        ' Reports are sorted before caching. A cache hit is returned unsorted, in
-                        ' whatever order the request that filled the cache used.
+                        ' Reports are sorted before caching. A cache hit is sorted again with the
+                        ' comparer of the current request.
                         lobjReports.Sort(mobjMMSComparer)
                         FactoryReportCache.CreateFactoryReports(lobjCurrentFactory.UID, lobjReports)
+                    Else
+                        lobjReports.Sort(mobjMMSComparer)
                     End If
                 Else
                     lobjMMSDBQueryUtilities = New MMSDBQueryUtilities()
