@@ -41,6 +41,7 @@ Public Class PrepareMMSPictureFilesForView
         Catch ex As Exception
             If (SPFRequestContext.Instance.Transaction.InTransaction) Then SPFRequestContext.Instance.Transaction.Rollback()
             Tracing.Error(TracingTypes.MMS, ex)
+            Throw
         Finally
             SPFRequestContext.Instance.IgnoreConfiguration = pbOldIgnoreConfig
         End Try
