@@ -506,7 +506,7 @@ Public Class Api002PartTwoTests
             objContent.Load(Path.Combine(strFactoryFolder, "MCH_1", "content.xml"))
             Assert.Equal({"PRG_1"}, objContent.SelectNodes("PartPrograms/PartProgram/@Name").Cast(Of XmlNode)().Select(Function(n) n.Value).ToArray())
             Assert.Equal(strPlant, DirectCast(objContent.SelectSingleNode("PartPrograms/Machine"), XmlElement).GetAttribute("FactoryName"))
-            Assert.Equal("program 1", File.ReadAllText(Path.Combine(strFactoryFolder, "MCH_1", "PRG_1", "p1.prg")))
+            Assert.Equal(File.ReadAllBytes(Path.Combine(strVault, "v1.prg")), File.ReadAllBytes(Path.Combine(strFactoryFolder, "MCH_1", "PRG_1", "p1.prg")))
         Finally
             Directory.Delete(strFactoryFolder, True)
         End Try

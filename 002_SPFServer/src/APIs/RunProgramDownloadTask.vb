@@ -41,9 +41,10 @@ Public Class RunProgramDownloadTask
         mstrFactoryUID = pxmlRequestHelper.XMLSelectSingleNodeValue("FactoryUID")
 
         Dim pstrFileCompressed As String = pxmlRequestHelper.XMLSelectSingleNodeValue("FileCompressed")
-        ' TryParse sets the result to False when it fails. A missing or unparsable FileCompressed
-        ' therefore turns compression off, despite the default of True.
-        Boolean.TryParse(pstrFileCompressed, mbFileCompressed)
+        ' TryParse sets the result to False when it fails, so it parses into a local first.
+        ' A missing or unparsable FileCompressed therefore keeps the default of True.
+        Dim pbFileCompressed As Boolean
+        If Boolean.TryParse(pstrFileCompressed, pbFileCompressed) Then mbFileCompressed = pbFileCompressed
     End Sub
 
     Protected Overrides Sub OnHandlerBody()
