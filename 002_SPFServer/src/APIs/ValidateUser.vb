@@ -120,7 +120,7 @@ Namespace APIs
                     identName = SPFRequestContext.Instance.RequestUser.Identity.Name
                     bAuthenticated = SPFRequestContext.Instance.RequestUser.Identity.IsAuthenticated
                 End If
-                If SecurityUtilities.VerifyPassword(Me.Password, "AUTOLOGON") AndAlso Me.UserName <> "" Then
+                If SecurityUtilities.VerifyPassword(Me.Password, "AUTOLOGON") AndAlso Me.UserName <> "" AndAlso bAuthenticated AndAlso IdentityMatchesUser(identName, Me.UserName) Then
                     ' MMS Domain account login.
                     Tracing.Info(TracingTypes.General, "MMS Domain account login, user name = " & Me.UserName & ", AuthType = " & authType)
                     OnProcessAuthenticatedLogin()
@@ -153,6 +153,13 @@ Namespace APIs
                 ResolveDefaultScopeAndRoles()
             End If
         End Sub
+
+        Private Function IdentityMatchesUser(ByVal pstrIdentName As String, ByVal pstrUserName As String) As Boolean
+            If String.IsNullOrEmpty(pstrIdentName) Then Return False
+            If String.Equals(pstrIdentName, pstrUserName, StringComparison.OrdinalIgnoreCase) Then Return True
+            If pstrIdentName.EndsWith("\" & pstrUserName, StringComparison.OrdinalIgnoreCase) Then Return True
+            Return pstrIdentName.StartsWith(pstrUserName & "@", StringComparison.OrdinalIgnoreCase)
+        End Function
 
         Private Sub OnCheckMMSUser()
             Dim bIsLocked As Boolean = False
