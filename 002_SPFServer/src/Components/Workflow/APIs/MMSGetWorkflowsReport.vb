@@ -67,9 +67,9 @@ Namespace Components.Workflow.APIs
                     mobjWorkflowsReportResult = New StructuredObjectCollection
                 End If
             Catch ex As Exception
-                ' Errors are only traced and not rethrown, so the request still goes on to
-                ' OnSerialize.
+                ' Errors are traced and rethrown, so the caller receives the error.
                 Tracing.Error(TracingTypes.Focus, ex)
+                Throw
             Finally
                 SPFRequestContext.Instance.IgnoreEffectivity = blnCurrentIgnoreEffectivity
             End Try
