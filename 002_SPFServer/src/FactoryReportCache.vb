@@ -16,10 +16,12 @@ Public Class FactoryReportCache
         Get
             ' Created on first access with a one-hour sliding expiration, so an entry stays while
             ' it is read at least hourly.
+            SyncLock mobjSyncLock
             If (mobjFactoryReportsCache Is Nothing) Then
                 mobjFactoryReportsCache = New MMSExpirationCache
                 mobjFactoryReportsCache.ExpirationTimeSpan = New TimeSpan(1, 0, 0)
             End If
+            End SyncLock
             Return mobjFactoryReportsCache
         End Get
     End Property
@@ -47,6 +49,7 @@ Public Class FactoryReportCache
             Tracing.Info(TracingTypes.ServerCommand, "Found reports in cache with count = '" & lobjReports.Count & "' for factory UID = '" & pstrFactoryUID & "'")
             ' Reports come back only when the cache holds at least the requested count, oldest
             ' first. With a count of zero or less, every cached report is returned.
+            SyncLock lobjReports
             If (lobjReports.Count >= pintQueryCount) Then
                 lobjReturnReports = New ObjectDictionary
                 For Each lobjReport In lobjReports
@@ -59,6 +62,7 @@ Public Class FactoryReportCache
             Else
                 lobjReturnReports = Nothing
             End If
+            End SyncLock
 
         End If
 
@@ -73,10 +77,12 @@ Public Class FactoryReportCache
             If (lobjCacheList IsNot Nothing) Then
                 lobjReports = CType(lobjCacheList, Queue(Of IObject))
                 ' Caps the queue at ten by discarding the oldest reports before adding the newest.
+                SyncLock lobjReports
                 While lobjReports.Count >= 10
                     lobjReports.Dequeue()
                 End While
                 lobjReports.Enqueue(pobjReport)
+                End SyncLock
             End If
 
         End If
