@@ -178,8 +178,8 @@ Public Class MMSDatabaseUpdateUtils
             ' machines are looked up.
             Dim lcolConfigurationCreate As SPFConfiguration = ContainerDictionary.CreateConfiguration(lcfiFactory, SPFConfiguration.SPFConfigurationType.Create)
             Dim lcolConfiguration As SPFConfiguration = ContainerDictionary.CreateConfiguration(lcfiFactory, SPFConfiguration.SPFConfigurationType.Query)
-            SPFRequestContext.Instance.SetCreateConfiguration(lcolConfiguration)
-            SPFRequestContext.Instance.SetQueryConfiguration(lcolConfigurationCreate)
+            SPFRequestContext.Instance.SetCreateConfiguration(lcolConfigurationCreate)
+            SPFRequestContext.Instance.SetQueryConfiguration(lcolConfiguration)
             'Get all machines from factory set MachineUid on root object
             Dim lcolMachine As IObjectDictionary
             If String.IsNullOrEmpty(lstrMachineUID) Then
@@ -454,8 +454,8 @@ Public Class MMSDatabaseUpdateUtils
                 Dim lcfiFactory As ISPFConfigurationItem = lobjFactory.Interfaces("ISPFConfigurationItem")
                 Dim lcolConfigurationCreate As SPFConfiguration = ContainerDictionary.CreateConfiguration(lcfiFactory, SPFConfiguration.SPFConfigurationType.Create)
                 Dim lcolConfiguration As SPFConfiguration = ContainerDictionary.CreateConfiguration(lcfiFactory, SPFConfiguration.SPFConfigurationType.Query)
-                SPFRequestContext.Instance.SetCreateConfiguration(lcolConfiguration)
-                SPFRequestContext.Instance.SetQueryConfiguration(lcolConfigurationCreate)
+                SPFRequestContext.Instance.SetCreateConfiguration(lcolConfigurationCreate)
+                SPFRequestContext.Instance.SetQueryConfiguration(lcolConfiguration)
 
                 SPFRequestContext.Instance.Transaction.Begin()
 
