@@ -82,16 +82,19 @@ Public Class MMSGetFileInfo
                             Dim mstrTempFile As String = MMSCommonUtilities.CopyFileInVaultToTempFolder(objFileItr.Value, True)
                             If IO.File.Exists(mstrTempFile) Then
                                 Dim infoFile As FileInfo = New FileInfo(mstrTempFile)
-                                ' The stored size is the byte length of the temporary copy, as a
-                                ' string, for example "2048".
-                                strFileSize = infoFile.Length.ToString()
-                                'update
-                                objFileItr.Value.BeginUpdate()
-                                objFileItr.Value.Interfaces("ISPFFile").Properties("SPFFileSizeInByte").SetValue(strFileSize)
-                                objFileItr.Value.FinishUpdate()
-                                ' The temporary copy is deleted only after its size has been
-                                ' saved.
-                                infoFile.Delete()
+                                Try
+                                    ' The stored size is the byte length of the temporary copy, as a
+                                    ' string, for example "2048".
+                                    strFileSize = infoFile.Length.ToString()
+                                    'update
+                                    objFileItr.Value.BeginUpdate()
+                                    objFileItr.Value.Interfaces("ISPFFile").Properties("SPFFileSizeInByte").SetValue(strFileSize)
+                                    objFileItr.Value.FinishUpdate()
+                                Finally
+                                    ' The temporary copy is deleted once the update has finished,
+                                    ' whether or not it succeeded.
+                                    infoFile.Delete()
+                                End Try
                             End If
                         End If
 
