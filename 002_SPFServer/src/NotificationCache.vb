@@ -14,8 +14,13 @@ Public Class NotificationCache
             ' Created on first access with an eight-hour sliding expiration, so an entry stays
             ' only while it is read at least once every eight hours.
             If (mobjNotificationCache Is Nothing) Then
-                mobjNotificationCache = New MMSExpirationCache
-                mobjNotificationCache.ExpirationTimeSpan = New TimeSpan(8, 0, 0)
+                SyncLock mobjSyncLock
+                    If (mobjNotificationCache Is Nothing) Then
+                        Dim lobjCache As New MMSExpirationCache
+                        lobjCache.ExpirationTimeSpan = New TimeSpan(8, 0, 0)
+                        mobjNotificationCache = lobjCache
+                    End If
+                End SyncLock
             End If
             Return mobjNotificationCache
         End Get
