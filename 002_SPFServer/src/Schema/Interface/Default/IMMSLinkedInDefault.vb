@@ -25,7 +25,7 @@ Namespace Schema.Interface.Default
         Public Overrides Sub OnCreate(ByVal e As Model.CreateEventArgs)
 
             If Not Me.Interfaces(CIMMSLinkedIn).Properties.Contains(MMSCommonUtilities.CMMSLinkedInSessionID) Then
-                Me.Interfaces(CIMMSLinkedIn).Properties(MMSCommonUtilities.CMMSLinkedInSessionID).SetValue(SPFRequestContext.Instance.SessionID)
+                Me.Interfaces(CIMMSLinkedIn).Properties(MMSCommonUtilities.CMMSLinkedInSessionID, True).SetValue(SPFRequestContext.Instance.SessionID)
             End If
 
             'can be added by 2-way sync or sycn service or SPF FTP Services
