@@ -251,7 +251,7 @@ Namespace Schema.Interface.Default
                         Context.SPFRequestContext.Instance.Transaction.Begin()
                         objProgramVersions.BeginUpdate()
 
-                        objProgramVersions.Interfaces("IMMSProgramVersions").Properties("MMSProgramVersionsLastVersion").SetValue(iLastVersion.ToString)
+                        objProgramVersions.Interfaces("IMMSProgramVersions").Properties("MMSProgramVersionsLastVersion", True).SetValue(iLastVersion.ToString)
 
                         objProgramVersions.FinishUpdate()
                         Context.SPFRequestContext.Instance.Transaction.Commit()
