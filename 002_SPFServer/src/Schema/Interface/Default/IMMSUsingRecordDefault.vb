@@ -25,6 +25,7 @@ Namespace Schema.Interface.Default
 #Region "Overrides"
 
         Public Overrides Sub OnUpdate(ByVal e As UpdateEventArgs)
+            mstrEndTimeValue = String.Empty
             If Me.Properties.Contains("MMSUsingEndTime") Then
                 ' An end time is captured only when it was inserted or changed in this update. The
                 ' member carries it to OnUpdated.
