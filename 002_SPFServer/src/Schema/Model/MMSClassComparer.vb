@@ -65,7 +65,9 @@ Public Class MMSClassComparer
             ' A missing value sorts after a present one in ascending order, and before it in
             ' descending order.
             If xValue Is Nothing Then
-                iResult = 1
+                If yValue IsNot Nothing Then
+                    iResult = 1
+                End If
             Else
                 If yValue Is Nothing Then
                     iResult = -1
