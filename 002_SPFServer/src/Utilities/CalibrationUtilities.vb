@@ -117,6 +117,12 @@ Public Class CalibrationUtilities
                 lCalibrationRecord = MMSCommonUtilities.GetObjectByUID(recUID, "MMSCalibrationRecord", "")
             End If
 
+            If lCalibrationRecord Is Nothing Then
+                Tracing.Warning(TracingTypes.Scheduler,
+                                 "Calibration record is not available for machine " & lobjMachine.Name)
+                Return
+            End If
+
             Dim lISPFWorkflow As ISPFWorkflow = CType(lobjWflowTemplate.Interfaces("ISPFWorkflow"), ISPFWorkflow)
             Dim lobjWorkflows As StructuredObjectCollection = lISPFWorkflow.GetWorkflowDetails()
             ' Only the first workflow detail of the template is copied and modified.
@@ -412,7 +418,9 @@ Public Class CalibrationUtilities
         End If
 
         ' The calibration record is the End1 of the SPFItemWorkflow relation on the workflow.
-        Dim lobjCalibrationRecord As IObject = lobjWflow.GetEnd2Relationships.GetRel("SPFItemWorkflow").GetEnd1()
+        Dim lobjItemRel = lobjWflow.GetEnd2Relationships.GetRel("SPFItemWorkflow")
+        Dim lobjCalibrationRecord As IObject = Nothing
+        If Not lobjItemRel Is Nothing Then lobjCalibrationRecord = lobjItemRel.GetEnd1()
         If lobjCalibrationRecord Is Nothing Then
             Tracing.Warning(TracingTypes.Scheduler, "Failed to retrieve calibration record in OnMachineCalibrated.")
             Return
