@@ -54,9 +54,11 @@ Namespace Utilities
                 lstrDate2 = lobjObject2.GetDateTime()
 
                 ' A null or empty date counts as greater than the other value. In ascending order
-                ' undated entries go last, and in descending order first. x is checked first, so
-                ' two empty dates give 1.
-                If String.IsNullOrEmpty(lstrDate1) Then
+                ' undated entries go last, and in descending order first. Two empty dates
+                ' compare as equal.
+                If String.IsNullOrEmpty(lstrDate1) AndAlso String.IsNullOrEmpty(lstrDate2) Then
+                    lintResult = 0
+                ElseIf String.IsNullOrEmpty(lstrDate1) Then
                     lintResult = 1
                 ElseIf String.IsNullOrEmpty(lstrDate2) Then
                     lintResult = -1
