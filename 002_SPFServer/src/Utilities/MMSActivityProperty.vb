@@ -79,9 +79,9 @@ Public Class MMSActivityProperty
     ''' </summary>
     Public Overrides Function GetKey() As String
         If Me.ActivityType = MMSActvityTypes.UpdatedValueCreated Then
-            Return MyBase.GetKey() + Me.OBJDEFUID + Me.PROPERTYDEFUID + Me.STRVALUE + Me.CREATIONUSER + Me.CREATIONDATE_P
+            Return MyBase.GetKey() + Me.OBJDEFUID + Me.OBJNAME + Me.PROPERTYDEFUID + Me.STRVALUE + Me.CREATIONUSER + Me.CREATIONDATE_P
         Else
-            Return MyBase.GetKey() + Me.OBJDEFUID + Me.PROPERTYDEFUID + Me.STRVALUE + Me.TERMINATIONUSER + Me.TERMINATIONDATE_P
+            Return MyBase.GetKey() + Me.OBJDEFUID + Me.OBJNAME + Me.PROPERTYDEFUID + Me.STRVALUE + Me.TERMINATIONUSER + Me.TERMINATIONDATE_P
         End If
     End Function
 End Class
