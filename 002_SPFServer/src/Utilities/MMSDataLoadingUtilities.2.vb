@@ -408,7 +408,10 @@ Partial Public Class MMSDataLoadingUtilities
             If Not objLinkedIn.Interfaces("IMMSLinkedIn").Properties("MMSLinkedInSessionID") Is Nothing Then
                 ' This is read before the Delete below, because the key belongs to the linked-in
                 ' that is about to be removed.
-                strSessionID = objLinkedIn.Interfaces("IMMSLinkedIn").Properties("MMSLinkedInSessionID").ToDisplayValue()
+                Dim strLinkedInSessionID As String = objLinkedIn.Interfaces("IMMSLinkedIn").Properties("MMSLinkedInSessionID").ToDisplayValue()
+                If Not String.IsNullOrEmpty(strLinkedInSessionID) Then
+                    strSessionID = strLinkedInSessionID
+                End If
             End If
 
             objLinkedIn.BeginUpdate()
