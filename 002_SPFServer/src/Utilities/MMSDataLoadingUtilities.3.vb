@@ -506,6 +506,7 @@ Partial Public Class MMSDataLoadingUtilities
                 ' count or the status is changed.
                 If objReports.Count = 0 Then
                     SPF.Diagnostics.Tracing.Warning(SPF.Diagnostics.TracingTypes.ApplicationLayer, "MES: No related report found for this execute record: " & pobjExecuteRecord.Name)
+                    objTask.FinishUpdate()
                     Exit Sub
                 End If
 
