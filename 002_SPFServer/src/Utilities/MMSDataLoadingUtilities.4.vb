@@ -189,9 +189,9 @@ Partial Public Class MMSDataLoadingUtilities
         End If
 
         Dim intIndex As Integer = 0
-        ' The leading // makes the search run over the whole owner document, not only this record
-        ' node. Report elements anywhere in the file are turned into reports here.
-        Dim lstReportList As XmlNodeList = pnodMachineStatusRecord.SelectNodes("//Report")
+        ' The leading .// keeps the search inside this record node. Report elements of other
+        ' records in the file are not turned into reports here.
+        Dim lstReportList As XmlNodeList = pnodMachineStatusRecord.SelectNodes(".//Report")
         If lstReportList.Count > 0 Then
             ' pobjReferencedFiles is ByRef. It is created only when Report nodes exist, so the
             ' caller may still get Nothing back.
