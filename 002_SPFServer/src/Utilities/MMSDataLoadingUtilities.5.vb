@@ -619,50 +619,52 @@ Namespace Utilities
                                                                           "")
             objAttr = nodErrPosLog.Attributes.GetNamedItem("ERRNUMPOS")
             If objAttr IsNot Nothing Then
-              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLog").SetValue(objAttr.Value)
+              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLogERRNUMPOS").SetValue(objAttr.Value)
             End If
             objAttr = nodErrPosLog.Attributes.GetNamedItem("TIMEELAPSED")
             If objAttr IsNot Nothing Then
-              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLog").SetValue(objAttr.Value)
+              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLogTIMEELAPSED").SetValue(objAttr.Value)
             End If
             objAttr = nodErrPosLog.Attributes.GetNamedItem("X")
             If objAttr IsNot Nothing Then
-              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLog").SetValue(objAttr.Value)
+              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLogX").SetValue(objAttr.Value)
             End If
             objAttr = nodErrPosLog.Attributes.GetNamedItem("Y")
             If objAttr IsNot Nothing Then
-              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLog").SetValue(objAttr.Value)
+              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLogY").SetValue(objAttr.Value)
             End If
             objAttr = nodErrPosLog.Attributes.GetNamedItem("Z")
             If objAttr IsNot Nothing Then
-              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLog").SetValue(objAttr.Value)
+              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLogZ").SetValue(objAttr.Value)
             End If
             objAttr = nodErrPosLog.Attributes.GetNamedItem("W")
             If objAttr IsNot Nothing Then
-              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLog").SetValue(objAttr.Value)
+              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLogW").SetValue(objAttr.Value)
             End If
 
             objAttr = nodErrPosLog.Attributes.GetNamedItem("I")
             If objAttr IsNot Nothing Then
-              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLog").SetValue(objAttr.Value)
+              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLogI").SetValue(objAttr.Value)
             End If
             objAttr = nodErrPosLog.Attributes.GetNamedItem("J")
             If objAttr IsNot Nothing Then
-              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLog").SetValue(objAttr.Value)
+              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLogJ").SetValue(objAttr.Value)
             End If
             objAttr = nodErrPosLog.Attributes.GetNamedItem("K")
             If objAttr IsNot Nothing Then
-              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLog").SetValue(objAttr.Value)
+              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLogK").SetValue(objAttr.Value)
             End If
 
             objAttr = nodErrPosLog.Attributes.GetNamedItem("A")
             If objAttr IsNot Nothing Then
-              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLog").SetValue(objAttr.Value)
+              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLogA").SetValue(objAttr.Value)
             End If
             objAttr = nodErrPosLog.Attributes.GetNamedItem("B")
             If objAttr IsNot Nothing Then
-              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLog").SetValue(objAttr.Value)
+              objErrPosLog.Interfaces.Item("IMMSErrPosLog").Properties.Item("MMSErrPosLogB").SetValue(objAttr.Value)
             End If
+            objErrPosLog.GetClassDefinition.FinishCreate(objErrPosLog)
+            listErrPosLogs.Add(objErrPosLog)
           Next
         End If
       End If
