@@ -185,6 +185,21 @@ Public Class VaultJobTests
     End Sub
 
     <Fact>
+    Public Sub AssetDataLoaderGivesOnlyItsOwnFileTheDownloadPathOfAFile()
+        Dim strData As String = WriteData(Obj("SPFVault", "VLT_MMSVault", ""), Routine("PRG_1"))
+        Dim strRequest As String = WriteRequest("MMSAssetDataLoader", "<FactoryName>" & mstrPlant & "</FactoryName><MachineName>MCH_1</MachineName>" &
+            "<MachineStatusRecord StatusType=""RoutineFiles""><User Name=""anna""/><Routine Name=""PRG_1""/><Files><File Name=""p1.prg"" DownloadPath=""D:\CMM""/><File Name=""p2.prg""/></Files></MachineStatusRecord>")
+        WriteFile(SessionFolder, "p1.prg", "program 1")
+        WriteFile(SessionFolder, "p2.prg", "program 2")
+
+        RunStart(0, "-data", strData, strRequest)
+
+        Dim colDirectories = RelsInStore("SPFFileComposition").Select(Function(r) InStore(r.Split(">"c)(0), "MMSCore", "ISPFFile")).ToDictionary(Function(f) f.GetAttribute("SPFLocalFileName"), Function(f) f.GetAttribute("SPFLocalDirectory"))
+        Assert.Equal("D:\CMM", colDirectories("p1.prg"))
+        Assert.Equal(New DirectoryInfo(SessionFolder).FullName, colDirectories("p2.prg"))
+    End Sub
+
+    <Fact>
     Public Sub DataLoaderPollLoadsTheMachinesRecordFilesAndMovesThemToTheProcessedFolder()
         Dim strMachineFolder As String = Path.Combine(ViewFolder("MMSData"), "MCH_1")
         WriteFile(strMachineFolder, "r1.csv", "part;1.0")

@@ -64,10 +64,10 @@ Partial Public Class MMSDataLoadingUtilities
     Private Function OnProcessMachinesPulseGetMachines(ByVal pstrMachineName As String, _
                                                        ByVal pnodMachineStatusRecord As XmlNode) As List(Of String)
         Dim lstMachineNames As New List(Of String)
-        ' "//Machine" searches the whole owner document, not only this record. ResolveMachines
+        ' ".//Machine" searches only this record. ResolveMachines
         ' uses ".//Machine[@Name]", which is relative to the record and skips machines without a
         ' Name.
-        Dim nodesMachine As XmlNodeList = pnodMachineStatusRecord.SelectNodes("//Machine")
+        Dim nodesMachine As XmlNodeList = pnodMachineStatusRecord.SelectNodes(".//Machine")
         If nodesMachine.Count > 0 Then
             For Each objMachineNode As XmlNode In nodesMachine
                 ' Every Machine element found must carry a Name attribute here.
@@ -257,9 +257,8 @@ Partial Public Class MMSDataLoadingUtilities
                 strDefaultDownloadPath = pobjFactory.Interfaces("IMMSFactory").Properties("MMSFactoryDownloadPath").ToDisplayValue
             End If
 
-            ' "//Files/File" is document-wide, while the Factory lookup above is relative to the
-            ' record.
-            Dim nodesFiles As XmlNodeList = pnodMachineStatusRecord.SelectNodes("//Files/File")
+            ' ".//Files/File" is relative to the record, like the Factory lookup above.
+            Dim nodesFiles As XmlNodeList = pnodMachineStatusRecord.SelectNodes(".//Files/File")
             For Each nodeFile As XmlNode In nodesFiles
                 Dim strFileName As String = nodeFile.Attributes.GetNamedItem("Name").Value
                 ' Path.Combine returns the second argument alone when it is rooted, so an absolute
@@ -285,8 +284,9 @@ Partial Public Class MMSDataLoadingUtilities
                 End If
 
                 ' A per-file DownloadPath takes precedence over the factory's download path.
+                Dim strDownloadPath As String = strDefaultDownloadPath
                 If nodeFile.Attributes.GetNamedItem("DownloadPath") IsNot Nothing Then
-                    strDefaultDownloadPath = nodeFile.Attributes.GetNamedItem("DownloadPath").Value
+                    strDownloadPath = nodeFile.Attributes.GetNamedItem("DownloadPath").Value
                 End If
 
                 Dim objExistingFile As IObject = Nothing
@@ -300,7 +300,7 @@ Partial Public Class MMSDataLoadingUtilities
                         End If
                     Next
                 End If
-                AttachRoutineFile(pobjMMSDataContainer, objProgram, objSourceFile, objVaults(0), objExistingFile, strDefaultDownloadPath)
+                AttachRoutineFile(pobjMMSDataContainer, objProgram, objSourceFile, objVaults(0), objExistingFile, strDownloadPath)
             Next
 
             SPFRequestContext.Instance.Transaction.Commit()
