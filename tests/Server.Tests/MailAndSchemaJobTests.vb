@@ -110,7 +110,7 @@ Public Class MailAndSchemaJobTests
 
         RunStart(0, strData)
 
-        Assert.Equal({"ben@localhost", "Your account", "SMART Quality: User ben" & vbCrLf & "Password pw1" & vbCrLf & "At http://localhost/SmartQuality/"}, Mails().Single())
+        Assert.Equal({"ben@localhost", "Your account", "User ben" & vbCrLf & "Password pw1" & vbCrLf & "At SMART Quality: http://localhost/SmartQuality/"}, Mails().Single())
     End Sub
 
 #End Region

@@ -112,7 +112,7 @@ Public Class MMSEmailUtilities
                 End If
             End If
 
-            Return "SMART Quality: " + pstrBodyText.Replace(strReplacement, smartQualityURL)
+            Return pstrBodyText.Replace(strReplacement, "SMART Quality: " + smartQualityURL)
         Else
             Return pstrBodyText
         End If
