@@ -19,11 +19,11 @@ Public Class MMSMachineStatusUtilities
     ''' ProcessExpiredLoginSession and does not stop the rest.
     ''' </summary>
     Public Sub ProcessExpiredLoginSessions(peExpirationType As ExpirationType)
+        ' The current flag is kept so it can be put back after the run. It is set to True so
+        ' the query below spans all configurations.
+        Dim lblnIgnoreConfiguration = Server.Context.SPFRequestContext.Instance.IgnoreConfiguration
         Try
             Dim lobjOfflineLinkedIns As Schema.Collections.IObjectDictionary = New Schema.Collections.ObjectDictionary
-            ' The current flag is kept so it can be put back after the run. It is set to True so
-            ' the query below spans all configurations.
-            Dim lblnIgnoreConfiguration = Server.Context.SPFRequestContext.Instance.IgnoreConfiguration
             Context.SPFRequestContext.Instance.IgnoreConfiguration = True
 
             Context.SPFRequestContext.Instance.QueryRequest.AddQueryProperty("IObject", "ObjDefUID", "MMSLinkedIn")
@@ -57,9 +57,10 @@ Public Class MMSMachineStatusUtilities
                 ProcessExpiredLoginSession(lobjMMSLinkedIn, peExpirationType)
             Next
 
-            Context.SPFRequestContext.Instance.IgnoreConfiguration = lblnIgnoreConfiguration
         Catch ex As Exception
             Tracing.Error(TracingTypes.MMSSpecific, "Failed to process expired machine sessions", ex)
+        Finally
+            Context.SPFRequestContext.Instance.IgnoreConfiguration = lblnIgnoreConfiguration
         End Try
     End Sub
 
@@ -107,7 +108,7 @@ Public Class MMSMachineStatusUtilities
             Dim lobjMachine = LobjMachines.Item(0)
             Try
                 Dim lstrLastPulseTime As String = GetLastPulseTime(pobjExpiredLinkedIn)
-                Tracing.Info(TracingTypes.MMSSpecific, "Factory <" & lobjMMSFactory.Name & "> machine <" & lobjMachine.Name & _
+                Tracing.Info(TracingTypes.MMSSpecific, "Factory <" & If(lobjMMSFactory IsNot Nothing, lobjMMSFactory.Name, String.Empty) & "> machine <" & lobjMachine.Name & _
                              "> linked-in <" & pobjExpiredLinkedIn.Name & "> offline time <" & lstrLastPulseTime & ">")
 
                 ' The session is removed only after the commit succeeds. On failure the
@@ -658,7 +659,6 @@ Public Class MMSMachineStatusUtilities
 
         Dim lblnMachineAlive As Boolean = False
 
-        Dim lobjPingSender = New Ping
         Dim lobjOptions = New PingOptions
 
         lobjOptions.Ttl = pintOptionsTtl
@@ -668,7 +668,10 @@ Public Class MMSMachineStatusUtilities
         Dim data As String = "aaaaaaaaaaaaaaaaaaaaaaaaaaaaaaaa"
         Dim buffer As Byte() = System.Text.Encoding.ASCII.GetBytes(data)
 
-        Dim reply As PingReply = lobjPingSender.Send(pstrMachineIP, pintPingTimeout, buffer, lobjOptions)
+        Dim reply As PingReply
+        Using lobjPingSender As New Ping
+            reply = lobjPingSender.Send(pstrMachineIP, pintPingTimeout, buffer, lobjOptions)
+        End Using
         If reply.Status = IPStatus.Success Then
             lblnMachineAlive = True
         End If
