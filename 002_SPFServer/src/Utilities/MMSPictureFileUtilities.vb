@@ -122,6 +122,10 @@ Namespace Utilities
                     fi = New FileInfo(strFullFile)
                     Dim objBusItem As IObject
                     objBusItem = objSPFFile.GetParentBusinessItem()
+                    If objBusItem Is Nothing Then
+                        Tracing.Info(TracingTypes.Util, "***Parent item not found for file: " & pobjMMSFile.Name)
+                        Exit Sub
+                    End If
                     Dim strDest As String = Path.Combine(MMSCommonUtilities.GetPictureFolder(), objBusItem.UID & fi.Extension)
                     If File.Exists(strDest) Then
                         File.Delete(strDest)
