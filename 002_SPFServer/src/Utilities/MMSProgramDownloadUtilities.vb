@@ -67,6 +67,7 @@ Public Class MMSProgramDownloadUtilities
             SPFRequestContext.Instance.IgnoreConfiguration = True
 
             mbPushAllForMachine = True
+            mbRunByUser = False
 
 
             Dim lobjSchedulerTask As IObject = GetSchedulerTask()
@@ -556,6 +557,9 @@ Public Class MMSProgramDownloadUtilities
             SPFRequestContext.Instance.IgnoreConfiguration = lblnIgnoreConfiguration
             ' Runs even after a failed push, so the log records the end time and the counts
             ' reached so far.
+            If mobjStatisticInfo Is Nothing Then
+                mobjStatisticInfo = New StatisticInfo
+            End If
             mobjStatisticInfo.Messages.Add("Push programs end time: " & SPFDate.CreateLocal(Date.Now).ToDateTimeDisplayString)
             mobjStatisticInfo.Messages.Add("    Number of machines: " & mobjStatisticInfo.MachineCounts)
             mobjStatisticInfo.Messages.Add("    Number of programs: " & mobjStatisticInfo.ProgramCounts)
@@ -833,7 +837,8 @@ Public Class MMSProgramDownloadUtilities
             Dim lobjFile As ISPFFile = lobjFileEnum.Value.Interfaces("ISPFFile")
             Dim lblnIsLayoutFile As Boolean = False
             If lobjFile.Interfaces.Contains("IMMSFile") Then
-                If lobjFile.Interfaces("IMMSFile").Properties("MMSFileFileRole") IsNot Nothing Then
+                If lobjFile.Interfaces("IMMSFile").Properties("MMSFileFileRole") IsNot Nothing AndAlso
+                    lobjFile.Interfaces("IMMSFile").Properties("MMSFileFileRole").Value IsNot Nothing Then
                     ' Files whose role equals this value are left out. They are neither copied nor
                     ' listed in the manifest, nor counted.
                     If lobjFile.Interfaces("IMMSFile").Properties("MMSFileFileRole").Value.ToString = "{5819E762-9376-42EC-A489-0DC77CDC0473}" Then
