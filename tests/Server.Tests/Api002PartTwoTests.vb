@@ -204,14 +204,19 @@ Public Class Api002PartTwoTests
             Obj("MMSProgram", "PRG_1", "CF_ConfigurationTop", "<IMMSProgram MMSProgramProdRevUID=""REV-1""/><ISPFFileComposition/>"),
             Obj("MMSFile", "FIL_Old", "CF_ConfigurationTop"), Obj("MMSFile", "FIL_Other", "CF_ConfigurationTop"),
             Rel("SPFFileComposition", "FIL_Old", "PRG_1").Replace("/><IRel", " TerminationDate=""2024/03/05-10:00:00:000""/><IRel"),
-            Rel("SPFFileComposition", "FIL_Other", "PRG_1").Replace("/><IRel", " TerminationDate=""2024/03/05-10:00:00:000""/><IRel"))
+            Rel("SPFFileComposition", "FIL_Other", "PRG_1").Replace("/><IRel", " TerminationDate=""2024/03/05-10:00:00:000""/><IRel"),
+            Obj("MMSProgram", "PRG_2", "CF_ConfigurationTop", "<IMMSProgram MMSProgramProdRevUID=""REV-1""/><ISPFFileComposition/>"),
+            Rel("SPFFileComposition", "FIL_Old", "PRG_2").Replace("/><IRel", " TerminationDate=""2024/03/05-10:00:00:000""/><IRel"))
         Dim strRequest As String = WriteRequest("MMSRoutineRestoreFiles", "<RoutineUID>PRG_1</RoutineUID><FileUID>FIL_Old</FileUID>")
         Dim strFiles As String = WriteRequest("MMSRoutineGetAllFiles", "<RoutineUID>PRG_1</RoutineUID>")
+        Dim strOtherFiles As String = WriteRequest("MMSRoutineGetAllFiles", "<RoutineUID>PRG_2</RoutineUID>")
 
-        Dim objFiles As XmlElement = ReplyOf(RunStart(0, strData, strRequest, strFiles), strFiles)
+        Dim strOutput As String = RunStart(0, strData, strRequest, strFiles, strOtherFiles)
 
-        Assert.Equal({"FIL_Old"}, UIDs(objFiles, "Container[1]/*/IObject"))
+        Assert.Equal({"FIL_Old"}, UIDs(ReplyOf(strOutput, strFiles), "Container[1]/*/IObject"))
         Assert.Equal({"FIL_Old>PRG_1"}, RelsInStore("SPFFileComposition"))
+        ' The file's terminated link to another routine stays.
+        Assert.Equal({"FIL_Old"}, UIDs(ReplyOf(strOutput, strOtherFiles), "Container[2]/*/IObject"))
     End Sub
 
     ''' <summary>Machine MCH_1 of plant PL_A (IP 192.0.2.7) with the open linked-in LI_1 (client IP 192.0.2.7) and its open login record LR_1.</summary>

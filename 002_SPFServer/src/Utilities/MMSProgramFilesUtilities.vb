@@ -36,6 +36,16 @@ Namespace Utilities
                 ' End2 is the composition.
                 pobjRelatedFiles = pobjCompositionObject.GetEnd2Relationships().GetRels("SPFFileComposition", False).GetEnd1s()
                 pobjTerminatedFiles = GetTerminatedRoutineFiles(pobjCompositionObject.UID)
+                If Not (String.IsNullOrEmpty(pstrStartDate) AndAlso String.IsNullOrEmpty(pstrEndDate) AndAlso String.IsNullOrEmpty(pstrFileName)) Then
+                    ' The filtered query finds the routine's files of any effectivity, the current
+                    ' ones too. The terminated files it also found are kept.
+                    Dim lobjFilteredFiles As IObjectDictionary = GetTerminatedRoutineFiles(pobjCompositionObject, pstrStartDate, pstrEndDate, pstrFileName)
+                    Dim lobjMatchingFiles As IObjectDictionary = New ObjectDictionary()
+                    For Each lobjFile As IObject In pobjTerminatedFiles
+                        If lobjFilteredFiles.Contains(lobjFile) Then lobjMatchingFiles.Add(lobjFile)
+                    Next
+                    pobjTerminatedFiles = lobjMatchingFiles
+                End If
 
                 If (pobjTerminatedFiles IsNot Nothing) AndAlso (pobjTerminatedFiles.Count > 0) Then
                     ' Terminated files are sorted newest first by CreationDate.
@@ -77,24 +87,26 @@ Namespace Utilities
 
                     Dim lobjFileCompositionRels As IRelDictionary = lobjFiles.GetEnd1Relationships().GetRels("SPFFileComposition", False)
 
+                    Dim lcolRestoredUIDs As New List(Of String)
                     Dim lobjEnumerator As IObjectEnumerator = CType(lobjFileCompositionRels, IObjectDictionary).GetEnumerator()
                     While lobjEnumerator.MoveNext()
                         Dim lobjRelDictionaryEntry As IObject = lobjEnumerator.Value
 
                         ' A termination date equal to SPFDate.TerminationDateServerString marks a
-                        ' live link, and that link is left alone. Every other link is treated as
-                        ' terminated.
-                        If lobjRelDictionaryEntry.TerminationDate.ToString() <> SPFDate.TerminationDateServerString Then
+                        ' live link, and that link is left alone. Every other link to
+                        ' pobjFileComposition is treated as terminated.
+                        If lobjRelDictionaryEntry.TerminationDate.ToString() <> SPFDate.TerminationDateServerString AndAlso CType(lobjRelDictionaryEntry, IRel).UID2 = pobjFileComposition.UID Then
                             Dim lobjRel As IRel = CType(lobjRelDictionaryEntry, IRel)
                             Dim lobjFile As IObject = lobjRel.GetEnd1()
-                            If pcolFilesUIDs.Contains(lobjRel.UID1) Then
+                            If pcolFilesUIDs.Contains(lobjRel.UID1) AndAlso Not lcolRestoredUIDs.Contains(lobjRel.UID1) Then
                                 Dim lobjCreatedRel As IObject = GeneralUtilities.InstantiateRelation("SPFFileComposition", lobjFile, pobjFileComposition, False)
                                 lobjCreatedRel.GetClassDefinition().FinishCreate(lobjCreatedRel)
+                                lcolRestoredUIDs.Add(lobjRel.UID1)
                             End If
 
                             ' The link is deleted whether or not its file was in the list. One
-                            ' restore therefore removes all terminated composition links of the
-                            ' fetched files.
+                            ' restore therefore removes all terminated links of the fetched files
+                            ' to this composition.
                             lobjRelDictionaryEntry.Delete()
 
                         End If
