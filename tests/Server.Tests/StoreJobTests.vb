@@ -113,6 +113,20 @@ Public Class StoreJobTests
     End Sub
 
     <Fact>
+    Public Sub ARecordOverSeveralDaysCreditsTheLastDayWhatRemains()
+        Dim objMachine As IObject = Create("MMSMachine", "CMM-1")
+
+        EndExecute(StartExecute(objMachine, "2024/03/05-22:00:00:000"), "2024/03/07-04:00:00:000")
+
+        Dim colUtilizations As IObjectDictionary = objMachine.GetEnd1Relationships().GetRels("MMSMachineUtilization").GetEnd2s()
+        Dim colSeconds = colUtilizations.Cast(Of IObject)().ToDictionary(
+            Function(o) o.Interfaces("IMMSUtilization").Properties("MMSUtilizationDateID").ToDisplayValue(),
+            Function(o) Math.Round(Double.Parse(New MMSDBQueryUtilities().GetPropertyValue(o.OBID, "TotalExecutionTime"), Globalization.CultureInfo.InvariantCulture)))
+        Assert.Equal({"20240305", "20240306", "20240307"}, colSeconds.Keys.OrderBy(Function(k) k).ToArray())
+        Assert.Equal({7200.0, 86400.0, 14400.0}, {colSeconds("20240305"), colSeconds("20240306"), colSeconds("20240307")})
+    End Sub
+
+    <Fact>
     Public Sub ASecondRecordOfTheDayAddsToThatDaysUtilization()
         Dim objMachine As IObject = Create("MMSMachine", "CMM-1")
         EndExecute(StartExecute(objMachine, "2024/03/05-10:00:00:000"), "2024/03/05-11:30:00:000")

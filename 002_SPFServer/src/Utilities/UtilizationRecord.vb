@@ -241,15 +241,16 @@ Public Class UtilizationRecord
 
     Private Sub OnEndRecordForMachine(ByVal peMachineRecordType As UtilizationRecordType, ByVal pobjMachine As IObject)
         Dim lobjTotalTime As TimeSpan = TotalTime()
-        ' A zero-length span, or a record without a start time, writes nothing.
-        If lobjTotalTime <> TimeSpan.Zero Then
+        ' A zero-length or negative span, or a record without a start time, writes nothing.
+        If lobjTotalTime > TimeSpan.Zero Then
             Dim lstrDateID As String = DateID()
 
             Dim ldblMaximumHour As Double = MaximumTimeOfTheDay()
             ' Spreads a record that runs past the end of its start day across consecutive day IDs.
             ' The first day is credited only the seconds left before midnight, and every later day
-            ' is credited mdblMaximumTime. For example, a 30-hour record starting at 22:00 writes
-            ' to three day IDs: 7200 seconds to the first, then full days after that.
+            ' is credited mdblMaximumTime, the last day only what remains. For example, a 30-hour
+            ' record starting at 22:00 writes to three day IDs: 7200 seconds to the first, a full
+            ' day to the second and the remaining 14400 seconds to the third.
             If lobjTotalTime.TotalSeconds > ldblMaximumHour Then
                 Dim ldblRemainingTime As Double = lobjTotalTime.TotalSeconds
                 Dim lintDay As Integer = 0
@@ -260,7 +261,7 @@ Public Class UtilizationRecord
                     If lintDay = 0 Then
                         ldblTimeInThisRecord = ldblMaximumHour
                     Else
-                        ldblTimeInThisRecord = mdblMaximumTime
+                        ldblTimeInThisRecord = Math.Min(mdblMaximumTime, ldblRemainingTime)
                     End If
 
                     If lobjMachineUtilization Is Nothing Then
@@ -476,7 +477,7 @@ Public Class UtilizationRecord
     Private Sub OnEndRecordForUser(ByVal peMachineRecordType As UtilizationRecordType)
         Dim lobjTotalTime As TimeSpan = TotalTime()
 
-        If lobjTotalTime <> TimeSpan.Zero Then
+        If lobjTotalTime > TimeSpan.Zero Then
             Dim lstrDateID As String = DateID()
 
             Dim ldblMaximumHour As Double = MaximumTimeOfTheDay()
@@ -490,7 +491,7 @@ Public Class UtilizationRecord
                     If lintDay = 0 Then
                         ldblTimeInThisRecord = ldblMaximumHour
                     Else
-                        ldblTimeInThisRecord = mdblMaximumTime
+                        ldblTimeInThisRecord = Math.Min(mdblMaximumTime, ldblRemainingTime)
                     End If
 
                     If lobjUserUtilization Is Nothing Then
