@@ -13,8 +13,13 @@ Public Class UtilizationCache
     Public Shared ReadOnly Property Cache As MMSExpirationCache
         Get
             If mobjUtilizationCache Is Nothing Then
-                mobjUtilizationCache = New MMSExpirationCache
-                mobjUtilizationCache.ExpirationTimeSpan = New TimeSpan(8, 0, 0)
+                SyncLock mobjSyncLock
+                    If mobjUtilizationCache Is Nothing Then
+                        Dim objCache As New MMSExpirationCache
+                        objCache.ExpirationTimeSpan = New TimeSpan(8, 0, 0)
+                        mobjUtilizationCache = objCache
+                    End If
+                End SyncLock
             End If
             Return mobjUtilizationCache
         End Get
