@@ -39,6 +39,8 @@ Public Class MMSDeleteObject
         Dim objObject As IObject = ObjectItem.GetObject
         ' If the object is not found, nothing is deleted and the reply is still an empty Reply.
         If Not objObject Is Nothing Then
+            Dim sVaultTarget As String = Nothing
+            Dim sVaultBackup As String = Nothing
             Try
                 ' This branch opens no transaction here, so the catch rolls back only if one is
                 ' open.
@@ -65,7 +67,11 @@ Public Class MMSDeleteObject
                             ' Item 0 is the edited temp copy and item 1 is the parent's vault
                             ' path, so the edit replaces the stored file.
                             If objCADFiles IsNot Nothing Then
+                                sVaultTarget = objCADFiles(1)
+                                System.IO.File.Copy(sVaultTarget, objCADFiles(0) & ".bak", True)
+                                sVaultBackup = objCADFiles(0) & ".bak"
                                 Dim bTrace As Boolean = FileUtilities.CompressFile(objCADFiles(0), objCADFiles(1), False)
+                                If Not bTrace Then Throw New System.Exception("Failed to write file to vault: " & objCADFiles(1))
                             End If
                         Case "SPFDesignDocRevision"
                             Dim objObjects As IObjectDictionary = New ObjectDictionary
@@ -90,8 +96,16 @@ Public Class MMSDeleteObject
 
                     End Select
                     SPFRequestContext.Instance.Transaction.Commit()
+                    If sVaultBackup IsNot Nothing Then
+                        Dim sBackup As String = sVaultBackup
+                        sVaultBackup = Nothing
+                        System.IO.File.Delete(sBackup)
+                    End If
                 End If
             Catch ex As Exception
+                If sVaultBackup IsNot Nothing Then
+                    System.IO.File.Copy(sVaultBackup, sVaultTarget, True)
+                End If
                 If SPFRequestContext.Instance.Transaction.InTransaction Then
                     SPFRequestContext.Instance.Transaction.Rollback()
                 End If
