@@ -37,6 +37,7 @@ Public Class MMSGetPartDetailsInfo
     Protected Overrides Sub OnHandlerBody()
         Dim objPartMaster As ISPFDocumentMaster = Nothing
         Dim objParts As Schema.Collections.IObjectDictionary = TCIntCommonUtilities.GetParts(mstrProductID, String.Empty)
+        If objParts Is Nothing Then Exit Sub
         Dim objEnumerator As Schema.Collections.IObjectEnumerator = objParts.GetEnumerator
         While objEnumerator.MoveNext
             ' Only the first SPFDesignDocMaster found for the ProductID is used.
