@@ -29,7 +29,7 @@ Namespace SPF.Server.APIs
             ' Rows whose first column is DBNull are skipped rather than added as empty strings.
             Me.mcolProductUIDs = New List(Of String)
             Dim dtProducts As DataTable = Me.QueryFilteredProductLists()
-            If dtProducts IsNot Nothing And dtProducts.Rows.Count > 0 Then
+            If dtProducts IsNot Nothing AndAlso dtProducts.Rows.Count > 0 Then
                 With dtProducts
                     For Each row As DataRow In .Rows
                         If Not TypeOf (row.Item(0)) Is DBNull Then
