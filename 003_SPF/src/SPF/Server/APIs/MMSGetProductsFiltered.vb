@@ -214,6 +214,9 @@ Namespace SPF.Server.APIs
                     End If
                 End While
             End If
+            If String.IsNullOrEmpty(strScopeList) Then
+                strScopeList = "''"
+            End If
             mstrScopeListNoQuote = "(" & mstrScopeListNoQuote & ")"
             Return "(" & strScopeList & ")"
         End Function
