@@ -79,6 +79,12 @@ Namespace SPF.Server.APIs
                         objmyVRView = Nothing
                         If blnInsideTransaction Then
                             SPFRequestContext.Instance.Transaction.Commit()
+                            SPFRequestContext.Instance.QueryRequest.AddQueryProperty("IObject", "ObjDefUID", "MMSmyVRView")
+                            SPFRequestContext.Instance.QueryRequest.AddQueryProperty("IMMSmyVRView", "MMSmyVRViewProductID", mstrProductID)
+                            If Not String.IsNullOrWhiteSpace(mstrProductRevision) Then
+                                SPFRequestContext.Instance.QueryRequest.AddQueryProperty("IMMSmyVRView", "MMSmyVRViewProductRevision", mstrProductRevision)
+                            End If
+                            Me.BaseDictionary = SPFRequestContext.Instance.QueryRequest.RunByAdvancedQuery
                         End If
                     Catch ex As Exception
                         ' A failure while deleting is rolled back and not rethrown, so the handler
