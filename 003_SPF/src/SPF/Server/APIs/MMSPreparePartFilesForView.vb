@@ -3,6 +3,7 @@ Imports SPF.Server.Utilities
 Imports SPF.Server.Schema.Interface.Generated
 Imports SPF.Server.Context
 Imports System.IO
+Imports System.Collections.Generic
 Imports System.Configuration
 Imports System.Xml
 Imports SPF.Server.Schema.Collections
@@ -159,21 +160,25 @@ Public Class MMSPreparePartFilesForView
         If (Not Directory.Exists(strTCFilesFolder)) Then Directory.CreateDirectory(strTCFilesFolder)
 
         ' Every inspection plan linked to the part adds its files to one shared "Inspections"
-        ' folder. Files with the same local name from different plans share one path on disk but
-        ' each gets its own URL entry.
+        ' folder. A file whose local name an earlier plan already used goes in a sub-folder named
+        ' by the plan's position, so each URL entry has its own file.
         Dim objInspectionRels As IObjectDictionary = pobjPart.GetEnd1Relationships().GetRels("MMSProductRevisionInspectionPlan").GetEnd2s()
         Dim nodInspections As XmlNode = Context.SPFRequestContext.Instance.Response.CreateElement("Inspections")
         Dim objInspectionIterator As IObjectEnumerator = objInspectionRels.GetEnumerator()
+        Dim colUsedNames As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+        Dim intPlanIndex As Integer = 0
         Do While objInspectionIterator.MoveNext()
+            intPlanIndex += 1
             Dim objAllFiles As IObjectDictionary = objInspectionIterator.Value.GetEnd2Relationships().GetRels("SPFFileComposition").GetEnd1s()
             Dim objFileIterator As IObjectEnumerator = objAllFiles.GetEnumerator()
             Do While objFileIterator.MoveNext()
                 ' get the file object for the next file in the iteration.
                 Dim objFile As ISPFFile = objFileIterator.Value.Interfaces("ISPFFile")
-                objFile.Download(Path.Combine(strTCFilesFolder, objFile.SPFLocalFileName), False)
+                Dim strRelName As String = GetUniqueRelativeFileName(strTCFilesFolder, colUsedNames, intPlanIndex, objFile.SPFLocalFileName)
+                objFile.Download(Path.Combine(strTCFilesFolder, strRelName), False)
                 Dim nodFile As XmlNode = Context.SPFRequestContext.Instance.Response.CreateElement("File")
                 Dim nodAttrURL As XmlAttribute = Context.SPFRequestContext.Instance.Response.CreateAttribute("URL")
-                nodAttrURL.InnerText = pstrPartViewURL & "Inspections/" & objFile.SPFLocalFileName
+                nodAttrURL.InnerText = pstrPartViewURL & "Inspections/" & strRelName
                 nodFile.Attributes.SetNamedItem(nodAttrURL)
                 nodInspections.AppendChild(nodFile)
             Loop
@@ -195,16 +200,20 @@ Public Class MMSPreparePartFilesForView
         Dim objPartProgRels As IObjectDictionary = pobjPart.GetEnd1Relationships().GetRels("MMSProductRevisionPartProgram").GetEnd2s()
         Dim nodRoutines As XmlNode = Context.SPFRequestContext.Instance.Response.CreateElement("Routines")
         Dim objProgIterator As IObjectEnumerator = objPartProgRels.GetEnumerator()
+        Dim colUsedNames As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+        Dim intProgIndex As Integer = 0
         Do While objProgIterator.MoveNext()
+            intProgIndex += 1
             Dim objAllFiles As IObjectDictionary = objProgIterator.Value.GetEnd2Relationships().GetRels("SPFFileComposition").GetEnd1s()
             Dim objFileIterator As IObjectEnumerator = objAllFiles.GetEnumerator()
             Do While objFileIterator.MoveNext()
                 ' get the file object for the next file in the iteration.
                 Dim objFile As ISPFFile = objFileIterator.Value.Interfaces("ISPFFile")
-                objFile.Download(Path.Combine(strTCFilesFolder, objFile.SPFLocalFileName), False)
+                Dim strRelName As String = GetUniqueRelativeFileName(strTCFilesFolder, colUsedNames, intProgIndex, objFile.SPFLocalFileName)
+                objFile.Download(Path.Combine(strTCFilesFolder, strRelName), False)
                 Dim nodFile As XmlNode = Context.SPFRequestContext.Instance.Response.CreateElement("File")
                 Dim nodAttrURL As XmlAttribute = Context.SPFRequestContext.Instance.Response.CreateAttribute("URL")
-                nodAttrURL.InnerText = pstrPartViewURL & "Routines/" & objFile.SPFLocalFileName
+                nodAttrURL.InnerText = pstrPartViewURL & "Routines/" & strRelName
                 nodFile.Attributes.SetNamedItem(nodAttrURL)
                 nodRoutines.AppendChild(nodFile)
             Loop
@@ -214,6 +223,14 @@ Public Class MMSPreparePartFilesForView
 
         pnodPart.AppendChild(nodRoutines)
     End Sub
+
+
+    Private Function GetUniqueRelativeFileName(ByVal pstrFolder As String, ByVal pcolUsedNames As HashSet(Of String), ByVal pintGroupIndex As Integer, ByVal pstrFileName As String) As String
+        If pcolUsedNames.Add(pstrFileName) Then Return pstrFileName
+        Dim strGroupFolder As String = pintGroupIndex.ToString()
+        Directory.CreateDirectory(Path.Combine(pstrFolder, strGroupFolder))
+        Return strGroupFolder & "/" & pstrFileName
+    End Function
 
 
     ''' <summary>
