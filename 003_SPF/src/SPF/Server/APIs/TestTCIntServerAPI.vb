@@ -51,7 +51,7 @@ Namespace SPF.Server.APIs
         End Sub
 
         ''' <summary>
-        ''' For each matching revision, the master's current title is copied into ProductID on the
+        ''' For each matching revision, the master's original title is copied into ProductID on the
         ''' revision and into MMSProductProductID on the master. The master's title then becomes
         ''' title-name; for example, title "P100" with name "A1" becomes "P100-A1".
         ''' </summary>
@@ -59,19 +59,24 @@ Namespace SPF.Server.APIs
             SPFRequestContext.Instance.QueryRequest.AddQueryProperty("IObject", "ObjDefUID", "SPFDesignDocRevision")
             SPFRequestContext.Instance.QueryRequest.AddQueryInterface("IMMSExternalProductRevision")
             Dim objResults As SPF.Server.Schema.Collections.IObjectDictionary = SPFRequestContext.Instance.QueryRequest.RunByAdvancedQuery
+            Dim dicTitles As New System.Collections.Generic.Dictionary(Of String, String)
 
             For Each objObj As SPF.Server.Schema.Interface.Generated.IObject In objResults
                 ' Only SPFDesignDocRevision objects are changed.
                 If objObj.ClassDefinitionUID = "SPFDesignDocRevision" Then
                     Dim objRevision As ISPFDocumentRevision = DirectCast(objObj.Interfaces("ISPFDocumentRevision"), ISPFDocumentRevision)
                     Dim objMaster As ISPFDocumentMaster = objRevision.GetDocumentMaster
+                    Dim blnFirst As Boolean = Not dicTitles.ContainsKey(objMaster.UID)
+                    If blnFirst Then dicTitles.Add(objMaster.UID, objMaster.SPFTitle)
                     objRevision.BeginUpdate()
-                    objRevision.Interfaces("IMMSExternalProductRevision").Properties("ProductID").SetValue(objMaster.SPFTitle)
+                    objRevision.Interfaces("IMMSExternalProductRevision").Properties("ProductID").SetValue(dicTitles(objMaster.UID))
                     objRevision.FinishUpdate()
-                    objMaster.BeginUpdate()
-                    objMaster.Interfaces("IMMSExternalProduct", True).Properties("MMSProductProductID").SetValue(objMaster.SPFTitle)
-                    objMaster.SPFTitle = objMaster.SPFTitle & "-" & objMaster.Name
-                    objMaster.FinishUpdate()
+                    If blnFirst Then
+                        objMaster.BeginUpdate()
+                        objMaster.Interfaces("IMMSExternalProduct", True).Properties("MMSProductProductID").SetValue(objMaster.SPFTitle)
+                        objMaster.SPFTitle = objMaster.SPFTitle & "-" & objMaster.Name
+                        objMaster.FinishUpdate()
+                    End If
                 End If
             Next
         End Sub
