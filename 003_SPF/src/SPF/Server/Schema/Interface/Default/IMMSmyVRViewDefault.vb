@@ -101,7 +101,7 @@ Namespace SPF.Server.Schema.Interface.Default
 			' The stored name is rejected if it resolves outside the myVR folder, for example
 			' "..\x.obj".
 			If IsInFolder(strViewFolder, strOBJFileName) AndAlso IO.File.Exists(strOBJFileName) Then
-				Dim strZipFileName As String = strOBJFileName.Replace(IO.Path.GetExtension(strOBJFileName), ".zip")
+				Dim strZipFileName As String = IO.Path.ChangeExtension(strOBJFileName, ".zip")
 
 				' An existing zip is never overwritten.
 				If IsInFolder(strViewFolder, strZipFileName) AndAlso Not IO.File.Exists(strZipFileName) Then
