@@ -336,7 +336,7 @@ Public Class MMSCADUtilities
     ''' <summary>
     ''' Returns an empty string while the myVR folder holds fewer than 300 files, so the view file
     ''' goes straight into it. From 300 files on, it returns a four-digit subfolder name. The name
-    ''' starts at the count of existing subfolders, at least 1, and moves up while that subfolder
+    ''' starts at the count of existing numbered subfolders, at least 1, and moves up while that subfolder
     ''' already holds 300 or more files. The chosen subfolder is created if missing.
     ''' </summary>
     Private Shared Function DetermineSubFolder(pstrmyVRFolder As String) As String
@@ -346,10 +346,9 @@ Public Class MMSCADUtilities
         Try
             lobjInfo = New DirectoryInfo(pstrmyVRFolder)
 
-            ' This count includes the GUID temp folders under myVR, this run's among them. With
-            ' one numbered folder "0001" plus this run's temp folder, the first candidate is
-            ' "0002".
-            Dim lintNextCounter As Integer = lobjInfo.GetDirectories.Count
+            ' Only the numbered subfolders are counted; the GUID temp folders under myVR are
+            ' skipped. With one numbered folder "0001", the first candidate is "0001".
+            Dim lintNextCounter As Integer = lobjInfo.GetDirectories.Count(Function(d) d.Name.All(Function(c) Char.IsDigit(c)))
 
             If lobjInfo.Exists AndAlso lobjInfo.GetFiles.Count >= 300 Then
                 If lintNextCounter = 0 Then
