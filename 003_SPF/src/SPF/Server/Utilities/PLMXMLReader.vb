@@ -111,7 +111,10 @@ Public Class PLMXMLReader
             objOccurrence.AssociatedAttachments = New List(Of AssociatedAttachment)
             ' Split on '#' rather than on spaces. "#a1 #a2" gives "", "a1 " and "a2", which trim
             ' to "a1" and "a2". Empty pieces, including the leading one, are skipped.
-            Dim strAssociatedAttachmentRefs As String = pnodXML.Attributes.GetNamedItem("associatedAttachmentRefs").InnerText
+            Dim strAssociatedAttachmentRefs As String = ""
+            If pnodXML.Attributes.GetNamedItem("associatedAttachmentRefs") IsNot Nothing Then
+                strAssociatedAttachmentRefs = pnodXML.Attributes.GetNamedItem("associatedAttachmentRefs").InnerText
+            End If
             Dim arrNodIDs As String() = strAssociatedAttachmentRefs.Split("#"c)
             For Each strNodID As String In arrNodIDs
                 strNodID = strNodID.Trim()
