@@ -110,6 +110,12 @@ Public Class StoreJobTests
         Assert.Equal("20240305", colUtilizations(0).Interfaces("IMMSUtilization").Properties("MMSUtilizationDateID").ToDisplayValue())
         Assert.Equal(5400.0, colUtilizations(0).Interfaces("IMMSUtilization").Properties("TotalExecutionTime").Value)
         Assert.True(New MMSDBQueryUtilities().MMSGetEnd2UIDs(objMachine.UID, "MMSMachineUtilization", "MMSCore").ContainsKey(colUtilizations(0).UID))
+
+        ' A later update of the ended record ends nothing again.
+        objRecord.BeginUpdate()
+        objRecord.Interfaces("IObject").Properties("Description").SetValue("checked")
+        objRecord.FinishUpdate()
+        Assert.Equal("5400", New MMSDBQueryUtilities().GetPropertyValue(colUtilizations(0).OBID, "TotalExecutionTime"))
     End Sub
 
     <Fact>

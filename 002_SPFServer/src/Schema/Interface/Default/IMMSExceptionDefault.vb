@@ -22,6 +22,7 @@ Namespace Schema.Interface.Default
         ''' untouched in this update leaves the captured value as it was.
         ''' </summary>
         Public Overrides Sub OnUpdate(ByVal e As Model.UpdateEventArgs)
+            mstrEndTimeValue = String.Empty
             If Me.Properties.Contains(MMSCommonUtilities.CMMSExceptionEndTime) Then
                 Select Case Me.Properties(MMSCommonUtilities.CMMSExceptionEndTime).CurrentValue.UpdateState
                     Case PropertyValueUpdateStates.Updated, PropertyValueUpdateStates.Set

@@ -22,6 +22,7 @@ Namespace Schema.Interface.Default
         ''' after the base update has run.
         ''' </summary>
         Public Overrides Sub OnUpdate(ByVal e As Model.UpdateEventArgs)
+            mstrEndTimeValue = String.Empty
 
             If Me.Properties.Contains(MMSCommonUtilities.CMMSInServiceEndTime) Then
                 Select Case Me.Properties(MMSCommonUtilities.CMMSInServiceEndTime).CurrentValue.UpdateState

@@ -22,6 +22,7 @@ Namespace Schema.Interface.Default
         ''' is closed for them here. A missing source property counts as a non-client source.
         ''' </summary>
         Public Overrides Sub OnUpdate(ByVal e As Model.UpdateEventArgs)
+            mstrEndTimeValue = String.Empty
 
             If Me.Properties.Contains(MMSCommonUtilities.CMMSLoginKindRecordEndTime) Then
                 Select Case Me.Properties(MMSCommonUtilities.CMMSLoginKindRecordEndTime).CurrentValue.UpdateState
