@@ -22,11 +22,11 @@ Namespace APIs
 		End Sub
 
 		Protected Overrides Sub OnHandlerBody()
+			Dim blnIgnoreConfiguration As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
 			Try
 				Dim lobjStopWatch As New System.Timers.StopWatch
 				lobjStopWatch.Start()
 
-				Dim blnIgnoreConfiguration As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
 				SPFRequestContext.Instance.IgnoreConfiguration = True
 
 				SPFRequestContext.Instance.QueryRequest.ExpandRelationDirection = DataAccess.ExpandRelationDirection.DBToSession
@@ -37,6 +37,7 @@ Namespace APIs
 				SPFRequestContext.Instance.IgnoreConfiguration = blnIgnoreConfiguration
 
 			Catch lobjEx As Exception
+				SPFRequestContext.Instance.IgnoreConfiguration = blnIgnoreConfiguration
 				Tracing.[Error](TracingTypes.Server, lobjEx)
 				Throw lobjEx
 			End Try

@@ -60,6 +60,7 @@ Namespace APIs
 
         Protected Overrides Sub OnHandlerBody()
 
+            Dim lblnTemp As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
             Try
 
                 Dim lobjElapsedTimeLocal As New Timers.StopWatch
@@ -69,7 +70,6 @@ Namespace APIs
                 Dim lobjFactory As IObject = Nothing
                 ' Saves the current flag, because the else branch below may set it to True before
                 ' the report query.
-                Dim lblnTemp As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
 
                 If Not String.IsNullOrEmpty(mstrFactoryName) Then
                     ' The name lookup is limited to IMMSFactory objects. If several share the
@@ -118,6 +118,7 @@ Namespace APIs
                 SPFRequestContext.Instance.IgnoreConfiguration = lblnTemp
 
             Catch ex As Exception
+                SPFRequestContext.Instance.IgnoreConfiguration = lblnTemp
                 Tracing.[Error](TracingTypes.MMSServerModule, ex)
                 Throw ex
             End Try

@@ -41,11 +41,11 @@ Namespace APIs
         End Sub
 
         Protected Overrides Sub OnHandlerBody()
+            Dim lblnIgnoreConfiguration As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
             Try
                 Dim lobjStopWatch As New Timers.StopWatch
                 lobjStopWatch.Start()
 
-                Dim lblnIgnoreConfiguration As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
                 SPFRequestContext.Instance.IgnoreConfiguration = True
 
                 Dim lobjSOIMachine As IObject = MMSCommonUtilities.GetMachineByIPInFactory(mstrClientIP, mstrFactoryName)
@@ -63,6 +63,7 @@ Namespace APIs
                 SPFRequestContext.Instance.IgnoreConfiguration = lblnIgnoreConfiguration
 
             Catch ex As Exception
+                SPFRequestContext.Instance.IgnoreConfiguration = lblnIgnoreConfiguration
                 Diagnostics.Tracing.Error(Diagnostics.TracingTypes.MMS, ex)
                 Throw ex
             End Try

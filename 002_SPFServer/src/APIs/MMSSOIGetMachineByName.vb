@@ -28,12 +28,12 @@ Namespace APIs
         End Sub
 
         Protected Overrides Sub OnHandlerBody()
+            Dim bOriginalIgnoreConfiguration As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
             Try
                 Dim sw As New StopWatch
                 sw.Start()
 
                 If Utilities.MMSCommonUtilities.IsFactoryAccessible(mstrFactoryName) Then
-                    Dim bOriginalIgnoreConfiguration As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
                     SPFRequestContext.Instance.IgnoreConfiguration = True
 
                     Dim machine As IObject = Utilities.MMSCommonUtilities.GetMachineByNameInFactory(mstrMachineName, mstrFactoryName)
@@ -51,6 +51,7 @@ Namespace APIs
                 End If
 
             Catch ex As Exception
+                SPFRequestContext.Instance.IgnoreConfiguration = bOriginalIgnoreConfiguration
                 Diagnostics.Tracing.Error(Diagnostics.TracingTypes.OtherMMSDataAccessAPI, ex)
                 Throw ex
             End Try

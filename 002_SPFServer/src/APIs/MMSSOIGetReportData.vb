@@ -45,10 +45,10 @@ Public Class MMSSOIGetReportData
     End Sub
 
     Protected Overrides Sub OnHandlerBody()
+        Dim bIgnoreConfiguration As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
         Try
             Dim objTimer As New StopWatch()
             objTimer.Start()
-            Dim bIgnoreConfiguration As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
             SPFRequestContext.Instance.IgnoreConfiguration = True
 
             Dim strSerialNo As String = mstrSerialNo
@@ -63,6 +63,7 @@ Public Class MMSSOIGetReportData
             Tracing.Info(TracingTypes.Application, "Time elapsed for Server API MMSSOIGetReportData: " & objTimer.ToString)
             SPFRequestContext.Instance.IgnoreConfiguration = bIgnoreConfiguration
         Catch ex As Exception
+            SPFRequestContext.Instance.IgnoreConfiguration = bIgnoreConfiguration
             Tracing.Error(TracingTypes.Application, ex)
             Throw ex
         End Try

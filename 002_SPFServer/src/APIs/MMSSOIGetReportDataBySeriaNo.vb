@@ -53,11 +53,11 @@ Namespace APIs
         End Sub
 
         Protected Overrides Sub OnHandlerBody()
+            Dim lblnIgnoreConfiguration As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
             Try
                 Dim lobjStopWatch As New Timers.StopWatch
                 lobjStopWatch.Start()
 
-                Dim lblnIgnoreConfiguration As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
                 SPFRequestContext.Instance.IgnoreConfiguration = True
 
                 Dim lcolProgramExecuteRecords As IObjectDictionary = Utilities.MMSCommonUtilities.GetProgramExecuteRecordsForMachine(mstrProgramUID, mstrMachineUID)
@@ -91,6 +91,7 @@ Namespace APIs
                 SPFRequestContext.Instance.IgnoreConfiguration = lblnIgnoreConfiguration
 
             Catch ex As Exception
+                SPFRequestContext.Instance.IgnoreConfiguration = lblnIgnoreConfiguration
                 Diagnostics.Tracing.Error(Diagnostics.TracingTypes.MMS, ex)
                 Throw ex
             End Try
