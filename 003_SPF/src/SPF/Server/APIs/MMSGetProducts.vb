@@ -24,9 +24,10 @@ Public Class MMSGetProducts
         mstrProductID = objXMLHelper.XMLSelectSingleNodeValue("ProductID")
 
         Dim sValue As String = objXMLHelper.XMLSelectSingleNodeValue("TopLine")
-        ' A TopLine value that is not "True" or "False" (any case) makes TryParse write False, so
-        ' it switches the filter off rather than keeping the default.
-        If sValue <> "" Then Boolean.TryParse(sValue, mbIsTopLine)
+        ' TryParse sets its result to False when it fails, so it parses into a local first. A
+        ' TopLine value that is not "True" or "False" (any case) keeps the default.
+        Dim bTopLine As Boolean
+        If Boolean.TryParse(sValue, bTopLine) Then mbIsTopLine = bTopLine
         mstrCreatedInDays = objXMLHelper.XMLSelectSingleNodeValue("CreatedInDays")
     End Sub
 
