@@ -18,40 +18,42 @@ Namespace Utilities
         Private Shared mobjLinkedInsCache As MMSExpirationCache = Nothing
         Public Shared ReadOnly Property LinkedInsCache() As MMSExpirationCache
             Get
-                If mobjLinkedInsCache Is Nothing Then
-                    mobjLinkedInsCache = New MMSExpirationCache
+                SyncLock mobjSyncLock
+                    If mobjLinkedInsCache Is Nothing Then
+                        mobjLinkedInsCache = New MMSExpirationCache
 
-                    'Le't set the default time for the expiration time span ...
-                    mobjLinkedInsCache.ExpirationTimeSpan = New TimeSpan(0, 3, 0)
+                        'Le't set the default time for the expiration time span ...
+                        mobjLinkedInsCache.ExpirationTimeSpan = New TimeSpan(0, 3, 0)
 
-                    'Try to see if we find a config property ...
-                    '
-                    Dim lstrExpirationMinutes As String = String.Empty
-                    ' The setting is read only when the cache is first created, so a change needs
-                    ' a restart to take effect.
-                    If Not ConfigurationManager.AppSettings("LinkedInExpireMinutes") Is Nothing Then
-
-                        lstrExpirationMinutes = ConfigurationManager.AppSettings("LinkedInExpireMinutes")
-                        Diagnostics.Tracing.Info(Diagnostics.TracingTypes.ServerConsole, _
-                            "LinkedInExpireMinutes: " & lstrExpirationMinutes)
-
-                        'Now attempt to set an alternate time span ...
-                        Dim intMinutes As Integer = 3
-                        ' If parsing fails, TryParse sets intMinutes to 0, which the check below
-                        ' raises to 3. For example, "abc" gives 3 minutes, "1" gives 3 and "10"
-                        ' gives 10.
-                        Integer.TryParse(lstrExpirationMinutes, intMinutes)
-
-                        'Let's not set a time shorter than the default, just to be safe ...
+                        'Try to see if we find a config property ...
                         '
-                        If intMinutes < 3 Then
-                            intMinutes = 3
+                        Dim lstrExpirationMinutes As String = String.Empty
+                        ' The setting is read only when the cache is first created, so a change needs
+                        ' a restart to take effect.
+                        If Not ConfigurationManager.AppSettings("LinkedInExpireMinutes") Is Nothing Then
+
+                            lstrExpirationMinutes = ConfigurationManager.AppSettings("LinkedInExpireMinutes")
+                            Diagnostics.Tracing.Info(Diagnostics.TracingTypes.ServerConsole, _
+                                "LinkedInExpireMinutes: " & lstrExpirationMinutes)
+
+                            'Now attempt to set an alternate time span ...
+                            Dim intMinutes As Integer = 3
+                            ' If parsing fails, TryParse sets intMinutes to 0, which the check below
+                            ' raises to 3. For example, "abc" gives 3 minutes, "1" gives 3 and "10"
+                            ' gives 10.
+                            Integer.TryParse(lstrExpirationMinutes, intMinutes)
+
+                            'Let's not set a time shorter than the default, just to be safe ...
+                            '
+                            If intMinutes < 3 Then
+                                intMinutes = 3
+                            End If
+
+                            mobjLinkedInsCache.ExpirationTimeSpan = New TimeSpan(0, intMinutes, 0)
+
                         End If
-
-                        mobjLinkedInsCache.ExpirationTimeSpan = New TimeSpan(0, intMinutes, 0)
-
                     End If
-                End If
+                End SyncLock
                 Return mobjLinkedInsCache
             End Get
         End Property
@@ -59,11 +61,13 @@ Namespace Utilities
         Private Shared mobjUserLoginsCache As MMSExpirationCache = Nothing
         Public Shared ReadOnly Property UserLoginsCache() As MMSExpirationCache
             Get
-                If mobjUserLoginsCache Is Nothing Then
-                    mobjUserLoginsCache = New MMSExpirationCache
-                    ' Fixed at 5 minutes, with no config override.
-                    mobjUserLoginsCache.ExpirationTimeSpan = New TimeSpan(0, 5, 0)
-                End If
+                SyncLock mobjSyncLock
+                    If mobjUserLoginsCache Is Nothing Then
+                        mobjUserLoginsCache = New MMSExpirationCache
+                        ' Fixed at 5 minutes, with no config override.
+                        mobjUserLoginsCache.ExpirationTimeSpan = New TimeSpan(0, 5, 0)
+                    End If
+                End SyncLock
                 Return mobjUserLoginsCache
             End Get
         End Property

@@ -15,10 +15,12 @@ Public Class PasswordResetCache
 
     Public Shared ReadOnly Property Cache As MMSExpirationCache
         Get
-            If (mobjPasswordResetCache Is Nothing) Then
-                mobjPasswordResetCache = New MMSExpirationCache()
-                mobjPasswordResetCache.ExpirationTimeSpan = New System.TimeSpan(0, 5, 0)
-            End If
+            SyncLock mobjSyncLock
+                If (mobjPasswordResetCache Is Nothing) Then
+                    mobjPasswordResetCache = New MMSExpirationCache()
+                    mobjPasswordResetCache.ExpirationTimeSpan = New System.TimeSpan(0, 5, 0)
+                End If
+            End SyncLock
 
             Return mobjPasswordResetCache
         End Get

@@ -13,10 +13,12 @@ Namespace Utilities
         ''' </summary>
         Public Shared ReadOnly Property UniqueKeysCache As MMSExpirationCache
             Get
-                If mobjUniqueKeysCache Is Nothing Then
-                    mobjUniqueKeysCache = New MMSExpirationCache()
-                    mobjUniqueKeysCache.ExpirationTimeSpan = New TimeSpan(0, 0, 10)
-                End If
+                SyncLock mobjSyncLock
+                    If mobjUniqueKeysCache Is Nothing Then
+                        mobjUniqueKeysCache = New MMSExpirationCache()
+                        mobjUniqueKeysCache.ExpirationTimeSpan = New TimeSpan(0, 0, 10)
+                    End If
+                End SyncLock
 
                 Return mobjUniqueKeysCache
             End Get
