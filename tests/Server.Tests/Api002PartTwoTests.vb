@@ -204,14 +204,19 @@ Public Class Api002PartTwoTests
             Obj("MMSProgram", "PRG_1", "CF_ConfigurationTop", "<IMMSProgram MMSProgramProdRevUID=""REV-1""/><ISPFFileComposition/>"),
             Obj("MMSFile", "FIL_Old", "CF_ConfigurationTop"), Obj("MMSFile", "FIL_Other", "CF_ConfigurationTop"),
             Rel("SPFFileComposition", "FIL_Old", "PRG_1").Replace("/><IRel", " TerminationDate=""2024/03/05-10:00:00:000""/><IRel"),
-            Rel("SPFFileComposition", "FIL_Other", "PRG_1").Replace("/><IRel", " TerminationDate=""2024/03/05-10:00:00:000""/><IRel"))
+            Rel("SPFFileComposition", "FIL_Other", "PRG_1").Replace("/><IRel", " TerminationDate=""2024/03/05-10:00:00:000""/><IRel"),
+            Obj("MMSProgram", "PRG_2", "CF_ConfigurationTop", "<IMMSProgram MMSProgramProdRevUID=""REV-1""/><ISPFFileComposition/>"),
+            Rel("SPFFileComposition", "FIL_Old", "PRG_2").Replace("/><IRel", " TerminationDate=""2024/03/05-10:00:00:000""/><IRel"))
         Dim strRequest As String = WriteRequest("MMSRoutineRestoreFiles", "<RoutineUID>PRG_1</RoutineUID><FileUID>FIL_Old</FileUID>")
         Dim strFiles As String = WriteRequest("MMSRoutineGetAllFiles", "<RoutineUID>PRG_1</RoutineUID>")
+        Dim strOtherFiles As String = WriteRequest("MMSRoutineGetAllFiles", "<RoutineUID>PRG_2</RoutineUID>")
 
-        Dim objFiles As XmlElement = ReplyOf(RunStart(0, strData, strRequest, strFiles), strFiles)
+        Dim strOutput As String = RunStart(0, strData, strRequest, strFiles, strOtherFiles)
 
-        Assert.Equal({"FIL_Old"}, UIDs(objFiles, "Container[1]/*/IObject"))
+        Assert.Equal({"FIL_Old"}, UIDs(ReplyOf(strOutput, strFiles), "Container[1]/*/IObject"))
         Assert.Equal({"FIL_Old>PRG_1"}, RelsInStore("SPFFileComposition"))
+        ' The file's terminated link to another routine stays.
+        Assert.Equal({"FIL_Old"}, UIDs(ReplyOf(strOutput, strOtherFiles), "Container[2]/*/IObject"))
     End Sub
 
     ''' <summary>Machine MCH_1 of plant PL_A (IP 192.0.2.7) with the open linked-in LI_1 (client IP 192.0.2.7) and its open login record LR_1.</summary>
@@ -353,10 +358,13 @@ Public Class Api002PartTwoTests
             String.Format(strFile, "FIL_1", "REP_1", 1), String.Format(strFile, "FIL_2", "REP_2", 2), String.Format(strFile, "FIL_3", "REP_3", 3),
             String.Format(strFile, "FIL_4", "REP_Other", 4))
         Dim strRequest As String = WriteRequest("MMSWebGetReportDataCount", "<QueryCount>2</QueryCount>", "PL_Count")
+        Dim strAscending As String = WriteRequest("MMSWebGetReportDataCount", "<QueryCount>2</QueryCount><SortOrder>ASC</SortOrder>", "PL_Count")
 
-        Dim objReply As XmlElement = ReplyOf(RunStart(0, strData, strRequest), strRequest)
+        Dim strOutput As String = RunStart(0, strData, strRequest, strAscending)
 
-        Assert.Equal({"REP_2", "REP_3"}, UIDs(objReply))
+        Assert.Equal({"REP_2", "REP_3"}, UIDs(ReplyOf(strOutput, strRequest)))
+        ' The second request is answered from the cache the first one filled, in its own order.
+        Assert.Equal({"REP_2", "REP_3"}, ReplyOf(strOutput, strAscending).SelectNodes("Container/*/IObject").Cast(Of XmlElement)().Select(Function(o) o.GetAttribute("UID")).ToArray())
     End Sub
 
     <Fact>
@@ -503,7 +511,7 @@ Public Class Api002PartTwoTests
             objContent.Load(Path.Combine(strFactoryFolder, "MCH_1", "content.xml"))
             Assert.Equal({"PRG_1"}, objContent.SelectNodes("PartPrograms/PartProgram/@Name").Cast(Of XmlNode)().Select(Function(n) n.Value).ToArray())
             Assert.Equal(strPlant, DirectCast(objContent.SelectSingleNode("PartPrograms/Machine"), XmlElement).GetAttribute("FactoryName"))
-            Assert.Equal("program 1", File.ReadAllText(Path.Combine(strFactoryFolder, "MCH_1", "PRG_1", "p1.prg")))
+            Assert.Equal(File.ReadAllBytes(Path.Combine(strVault, "v1.prg")), File.ReadAllBytes(Path.Combine(strFactoryFolder, "MCH_1", "PRG_1", "p1.prg")))
         Finally
             Directory.Delete(strFactoryFolder, True)
         End Try

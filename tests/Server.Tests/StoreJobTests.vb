@@ -110,6 +110,26 @@ Public Class StoreJobTests
         Assert.Equal("20240305", colUtilizations(0).Interfaces("IMMSUtilization").Properties("MMSUtilizationDateID").ToDisplayValue())
         Assert.Equal(5400.0, colUtilizations(0).Interfaces("IMMSUtilization").Properties("TotalExecutionTime").Value)
         Assert.True(New MMSDBQueryUtilities().MMSGetEnd2UIDs(objMachine.UID, "MMSMachineUtilization", "MMSCore").ContainsKey(colUtilizations(0).UID))
+
+        ' A later update of the ended record ends nothing again.
+        objRecord.BeginUpdate()
+        objRecord.Interfaces("IObject").Properties("Description").SetValue("checked")
+        objRecord.FinishUpdate()
+        Assert.Equal("5400", New MMSDBQueryUtilities().GetPropertyValue(colUtilizations(0).OBID, "TotalExecutionTime"))
+    End Sub
+
+    <Fact>
+    Public Sub ARecordOverSeveralDaysCreditsTheLastDayWhatRemains()
+        Dim objMachine As IObject = Create("MMSMachine", "CMM-1")
+
+        EndExecute(StartExecute(objMachine, "2024/03/05-22:00:00:000"), "2024/03/07-04:00:00:000")
+
+        Dim colUtilizations As IObjectDictionary = objMachine.GetEnd1Relationships().GetRels("MMSMachineUtilization").GetEnd2s()
+        Dim colSeconds = colUtilizations.Cast(Of IObject)().ToDictionary(
+            Function(o) o.Interfaces("IMMSUtilization").Properties("MMSUtilizationDateID").ToDisplayValue(),
+            Function(o) Math.Round(Double.Parse(New MMSDBQueryUtilities().GetPropertyValue(o.OBID, "TotalExecutionTime"), Globalization.CultureInfo.InvariantCulture)))
+        Assert.Equal({"20240305", "20240306", "20240307"}, colSeconds.Keys.OrderBy(Function(k) k).ToArray())
+        Assert.Equal({7200.0, 86400.0, 14400.0}, {colSeconds("20240305"), colSeconds("20240306"), colSeconds("20240307")})
     End Sub
 
     <Fact>
