@@ -6,7 +6,7 @@ Imports SPF.Server.Utilities
 Imports Xunit
 
 ''' <summary>
-''' The machines' records (issue 13) run through the server stand-in's start as the server runs them:
+''' The machines' records run through the server stand-in's start as the server runs them:
 ''' the pulses a machine sends to the file service's MMSWebService (its stand-in, run by the start),
 ''' every record kind of the machine data loading (MMSAssetDataLoader) and of the asset management
 ''' (MMSAssetManagement) with what they leave in the store, and the tasks of the MMS scheduler's poll.

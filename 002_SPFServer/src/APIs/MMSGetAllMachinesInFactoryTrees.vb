@@ -70,7 +70,7 @@ Public Class MMSGetAllMachinesInFactoryTrees
             ' =============================================================================================================
             ' Use SQL queries directly to speed up the process
             ' =============================================================================================================
-            If String.Equals(mstrResultFormat, "Flat", StringComparison.InvariantCultureIgnoreCase) Then 'SPF-7656
+            If String.Equals(mstrResultFormat, "Flat", StringComparison.InvariantCultureIgnoreCase) Then
                 ' The flat path passes only the UID keys. With no UIDs the list is empty, and
                 ' there is no fallback to the user's accessible factories as on the tree path.
                 Dim mcolFactoryIDs As New StringCollection
@@ -127,7 +127,6 @@ Public Class MMSGetAllMachinesInFactoryTrees
         ' The writer must match the branch taken in OnHandlerBody. Flat results use the plain
         ' writer, and structured results use the expand-graph writer.
         If String.Equals(mstrResultFormat, "Flat", StringComparison.InvariantCultureIgnoreCase) Then
-            'SPF-7656
             nodResultsRoot = SPFRequestContext.Instance.Serializer.Serialize(mobjMachinesFlatResults, New EFXmlSerializationWriter)
 
         Else

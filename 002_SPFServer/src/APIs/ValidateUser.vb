@@ -88,7 +88,6 @@ Namespace APIs
 
             Try
 
-                'KER-2262
                 If Me.CalledFrom <> "MMSWeb" Then
                     Dim objExistingSession As MMSSession = MMSSessionManager.FindLoginSession(Me.CalledFrom, Me.UserName)
                     If Not objExistingSession Is Nothing Then
@@ -128,7 +127,6 @@ Namespace APIs
                 Else
                     Tracing.Info(TracingTypes.General, "Identity.AuthenticationType: " & authType.ToString() & ", Identity.Name: " & identName.ToString() & ", Identity.IsAuthenticated: " & bAuthenticated.ToString())
 
-                    ' To Update Authntication request for PDL-1914
                     If Not bAuthenticated OrElse authType = "" Then
                         OnCheckMMSUser()
                     End If
@@ -291,10 +289,8 @@ Namespace APIs
             objSPFViewURLNode.InnerText = "http://test"
             objTypeParentNode.AppendChild(objSPFViewURLNode)
 
-            'KER-1003
             If Not mobjUser Is Nothing Then
 
-                'KER-2429, KER-2368
                 Dim objDomainEnum As IObjectEnumerator = SPFApplicationContext.Instance.Domains.GetEnumerator
                 While objDomainEnum.MoveNext
                     SPFRequestContext.Instance.QueryRequest.AddOverrideDomain(objDomainEnum.Value.UID)

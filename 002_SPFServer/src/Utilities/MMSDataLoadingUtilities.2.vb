@@ -317,7 +317,7 @@ Partial Public Class MMSDataLoadingUtilities
         Dim strStartTime As String = SPF.SPFDate.CreateServer(pstrLogInTime).ToServerString()
         objLoginRecord.Interfaces("IMMSLoginKindRecord").Properties("MMSLoginKindRecordStartTime").SetValue(strStartTime)
         '2. MMSLoginKindRecordEndTime
-        ' end time, that is, the login end time is a session end time, TFS1069 setting it to empty for now. no specific end time is available.
+        ' end time, that is, the login end time is a session end time, setting it to empty for now. no specific end time is available.
         Dim strEndTime As String = SPF.SPFDate.CreateServer("").ToServerString()
         objLoginRecord.Interfaces("IMMSLoginKindRecord").Properties("MMSLoginKindRecordEndTime").SetValue(strEndTime)
 
@@ -402,7 +402,7 @@ Partial Public Class MMSDataLoadingUtilities
         'if a linked-in is identified
         '  remove the linked-in
         If Not objLinkedIn Is Nothing Then
-            'SR 2.7.1 No need to decide the creation user as both internal and custom User are allowed to make this change.
+            'No need to decide the creation user as both internal and custom User are allowed to make this change.
 
             Dim strSessionID As String = SPF.Server.Context.SPFRequestContext.Instance.SessionID
             If Not objLinkedIn.Interfaces("IMMSLinkedIn").Properties("MMSLinkedInSessionID") Is Nothing Then

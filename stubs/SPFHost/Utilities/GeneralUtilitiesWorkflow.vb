@@ -1,5 +1,5 @@
 ' Stand-in for the engineering-data server: objects made from XML in a request (a copy of a workflow
-' template, issue 11) are known to the request by UID until they are created or dropped, so a
+' template) are known to the request by UID until they are created or dropped, so a
 ' relationship made from XML between them joins them in memory, as one made between two objects does.
 Imports System.Runtime.CompilerServices
 Imports System.Xml

@@ -36,18 +36,17 @@ Namespace Schema.Interface.Default
         Public Overrides Sub OnCreated(ByVal e As SuppressibleEventArgs)
             MyBase.OnCreated(e)
 
-            ' MMS-1558 Send email notification for new username and password
+            ' Send email notification for new username and password
             Dim objEmailUtility As New MMSEmailUtilities
             ' The email is sent only after the base created processing has finished.
             objEmailUtility.MMSSendNotificationForUserCreation(Me, mstrPassword)
         End Sub
 
-        ' MMS-1078 check user uniqueness when it is created
+        ' check user uniqueness when it is created
 
         ''' <summary>
         '''   Prevent user containing same loginName to be created
         '''   in Create.  Only do this check for createEvent
-        '''   MMS-1930
         ''' </summary>
         Public Overrides Sub OnCreatingValidation(ByVal e As CancelEventArgs)
             ' If base validation already cancelled the create, the duplicate query is skipped.

@@ -23,7 +23,7 @@ Namespace Schema.Interface.Default
         Public Overrides Sub OnUpdate(ByVal e As UpdateEventArgs)
             Dim blnDoNotRevault As Boolean = False
 
-            'set SPFDoNotRevault flag if file is linked to prod document until task is ready to implement MMS-1174 
+            'set SPFDoNotRevault flag if file is linked to prod document
             If (Me.Interfaces.Contains("IMMSInspectionPlan") OrElse Me.Interfaces.Contains("IMMSProgram")) OrElse Me.Interfaces.Contains("IMMSProdDocument") Then
                 blnDoNotRevault = True
             ElseIf Me.Interfaces.Contains("ISPFDesignDocVersion") AndAlso Me.Interfaces.Contains("ISPFDocumentVersion") Then

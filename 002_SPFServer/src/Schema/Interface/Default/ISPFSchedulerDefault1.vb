@@ -67,7 +67,6 @@ Namespace Schema.Interface.Default
         ' to override What Type of tasks to poll for each Scheduler object
         '</summary>
         Public Overrides Function GetScheduledTasks(ByVal pintNumberOfTasksToPull As Integer) As IObjectDictionary
-            'MMS-710
             Dim objTaskList As IObjectDictionary = Nothing
 
             ' For these two schedulers, pintNumberOfTasksToPull is ignored, and every task

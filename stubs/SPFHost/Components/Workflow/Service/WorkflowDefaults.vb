@@ -1,5 +1,5 @@
 ' Stand-in for the engineering-data server: the layers of workflows, their steps and the objects
-' workflows are attached to (issue 11); what they do is WorkflowEngine's.
+' workflows are attached to; what they do is WorkflowEngine's.
 Imports SPF.Server.Classes.Workflow
 Imports SPF.Server.Schema.Collections
 Imports SPF.Server.Schema.Interface.Generated

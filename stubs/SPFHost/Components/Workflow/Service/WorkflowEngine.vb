@@ -1,4 +1,4 @@
-' Stand-in for the engineering-data server: the workflow service over the store (issue 11).
+' Stand-in for the engineering-data server: the workflow service over the store.
 ' A template is an SPFWorkflow with ISPFWorkflowTemplate; its steps (SPFWorkflowWorkflowStep) run in
 ' order from SPFWorkflowFirstStep along SPFWorkflowStepSuccessStep; each step names its recipients
 ' (SPFWorkflowStepStepRecipient, whose recipient is a user, SPFRecipientUser, or a role,

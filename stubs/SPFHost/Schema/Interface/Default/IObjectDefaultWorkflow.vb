@@ -1,5 +1,5 @@
 ' Stand-in for the engineering-data server: what the IObject core adds for relationships made from
-' XML between objects not yet created (a copy of a workflow template, issue 11).
+' XML between objects not yet created (a copy of a workflow template).
 Imports SPF.Server.Schema.Interface.Generated
 
 Namespace SPF.Server.Schema.Interface.Default
