@@ -96,8 +96,7 @@ Namespace APIs
                         ' Without an object collection, a single /Object may have been sent.
                         Dim lcolFound As IObjectDictionary = SPFRequestContext.Instance.QueryRequest.RunByUID(ObjectItem.GetObject.UID)
                         If lcolFound IsNot Nothing AndAlso lcolFound.Count > 0 Then
-                            Dim lobjObject As IObject = lcolFound(0)
-                            lcolResults.Add(lobjObject)
+                            lcolResults.Add(lcolFound(0))
                         End If
                     End If
 
