@@ -174,11 +174,11 @@ Public Class UpgradeMMS : Inherits SPFServerManager.SvrMgrAPI
 
         ' STEP 3: Copy dll to bin
         If strPhysicalPathSite <> "" Then
-        If IO.File.Exists(IO.Path.Combine(SPFInstallDir, "Server", "Bin", "MMSServerModule.dll")) Then IO.File.Copy(IO.Path.Combine(SPFInstallDir, "Server", "Bin", "MMSServerModule.dll"), IO.Path.Combine(strPhysicalPathSite, "Bin", "MMSServerModule.dll"), True)
-        If IO.File.Exists(IO.Path.Combine(SPFInstallDir, "Server", "Bin", "TCIntServerModule.dll")) Then IO.File.Copy(IO.Path.Combine(SPFInstallDir, "Server", "Bin", "TCIntServerModule.dll"), IO.Path.Combine(strPhysicalPathSite, "Bin", "TCIntServerModule.dll"), True)
-        If IO.File.Exists(IO.Path.Combine(SPFInstallDir, "Server", "Bin", "ClmSPFServer.dll")) Then IO.File.Copy(IO.Path.Combine(SPFInstallDir, "Server", "Bin", "ClmSPFServer.dll"), IO.Path.Combine(strPhysicalPathSite, "Bin", "ClmSPFServer.dll"), True)
+            If IO.File.Exists(IO.Path.Combine(SPFInstallDir, "Server", "Bin", "MMSServerModule.dll")) Then IO.File.Copy(IO.Path.Combine(SPFInstallDir, "Server", "Bin", "MMSServerModule.dll"), IO.Path.Combine(strPhysicalPathSite, "Bin", "MMSServerModule.dll"), True)
+            If IO.File.Exists(IO.Path.Combine(SPFInstallDir, "Server", "Bin", "TCIntServerModule.dll")) Then IO.File.Copy(IO.Path.Combine(SPFInstallDir, "Server", "Bin", "TCIntServerModule.dll"), IO.Path.Combine(strPhysicalPathSite, "Bin", "TCIntServerModule.dll"), True)
+            If IO.File.Exists(IO.Path.Combine(SPFInstallDir, "Server", "Bin", "ClmSPFServer.dll")) Then IO.File.Copy(IO.Path.Combine(SPFInstallDir, "Server", "Bin", "ClmSPFServer.dll"), IO.Path.Combine(strPhysicalPathSite, "Bin", "ClmSPFServer.dll"), True)
 
-        Tracing.Info(TracingTypes.TRACE_INFO, "Copied server binaries to site path\bin " & strPhysicalPathSite)
+            Tracing.Info(TracingTypes.TRACE_INFO, "Copied server binaries to site path\bin " & strPhysicalPathSite)
         End If
 
         ' STEP 4: BACKUP AND UPDATE SETTINGS.XML OF THE SPF SITE

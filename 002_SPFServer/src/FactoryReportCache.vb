@@ -17,10 +17,10 @@ Public Class FactoryReportCache
             ' Created on first access with a one-hour sliding expiration, so an entry stays while
             ' it is read at least hourly.
             SyncLock mobjSyncLock
-            If (mobjFactoryReportsCache Is Nothing) Then
-                mobjFactoryReportsCache = New MMSExpirationCache
-                mobjFactoryReportsCache.ExpirationTimeSpan = New TimeSpan(1, 0, 0)
-            End If
+                If (mobjFactoryReportsCache Is Nothing) Then
+                    mobjFactoryReportsCache = New MMSExpirationCache
+                    mobjFactoryReportsCache.ExpirationTimeSpan = New TimeSpan(1, 0, 0)
+                End If
             End SyncLock
             Return mobjFactoryReportsCache
         End Get
@@ -50,18 +50,18 @@ Public Class FactoryReportCache
             ' Reports come back only when the cache holds at least the requested count, oldest
             ' first. With a count of zero or less, every cached report is returned.
             SyncLock lobjReports
-            If (lobjReports.Count >= pintQueryCount) Then
-                lobjReturnReports = New ObjectDictionary
-                For Each lobjReport In lobjReports
-                    lobjReturnReports.Add(lobjReport)
-                    If (lobjReturnReports.Count = pintQueryCount) Then
-                        Exit For
-                    End If
-                Next
+                If (lobjReports.Count >= pintQueryCount) Then
+                    lobjReturnReports = New ObjectDictionary
+                    For Each lobjReport In lobjReports
+                        lobjReturnReports.Add(lobjReport)
+                        If (lobjReturnReports.Count = pintQueryCount) Then
+                            Exit For
+                        End If
+                    Next
 
-            Else
-                lobjReturnReports = Nothing
-            End If
+                Else
+                    lobjReturnReports = Nothing
+                End If
             End SyncLock
 
         End If
@@ -78,10 +78,10 @@ Public Class FactoryReportCache
                 lobjReports = CType(lobjCacheList, Queue(Of IObject))
                 ' Caps the queue at ten by discarding the oldest reports before adding the newest.
                 SyncLock lobjReports
-                While lobjReports.Count >= 10
-                    lobjReports.Dequeue()
-                End While
-                lobjReports.Enqueue(pobjReport)
+                    While lobjReports.Count >= 10
+                        lobjReports.Dequeue()
+                    End While
+                    lobjReports.Enqueue(pobjReport)
                 End SyncLock
             End If
 

@@ -38,15 +38,15 @@ Public Class MMSGetManagePageData
             Dim bOriginalValue As Boolean = SPFRequestContext.Instance.IgnoreConfiguration
             SPFRequestContext.Instance.IgnoreConfiguration = True
             Try
-            Dim objFactory As IObject = SPFRequestContext.Instance.QueryRequest.GetObjectByUIDAndDomain(mstrFactoryUID, "SPFREFERENCE")
-            If objFactory IsNot Nothing Then
-                Dim objCol As New StructuredObjectCollection()
-                objCol.Add(objFactory)
-                SPFRequestContext.Instance.QueryRequest.AddObjectsToExpand(objCol)
-                mcolMachineStatusResult = SPFRequestContext.Instance.QueryRequest.RunByExpandGraphDefNew(mstrGraphDefUIDForData, False)
-                objTimer.Stop()
-                Tracing.Info(TracingTypes.Application, "Time elapsed for Server API mstrGraphDefUIDForData: " & objTimer.ToString)
-            End If
+                Dim objFactory As IObject = SPFRequestContext.Instance.QueryRequest.GetObjectByUIDAndDomain(mstrFactoryUID, "SPFREFERENCE")
+                If objFactory IsNot Nothing Then
+                    Dim objCol As New StructuredObjectCollection()
+                    objCol.Add(objFactory)
+                    SPFRequestContext.Instance.QueryRequest.AddObjectsToExpand(objCol)
+                    mcolMachineStatusResult = SPFRequestContext.Instance.QueryRequest.RunByExpandGraphDefNew(mstrGraphDefUIDForData, False)
+                    objTimer.Stop()
+                    Tracing.Info(TracingTypes.Application, "Time elapsed for Server API mstrGraphDefUIDForData: " & objTimer.ToString)
+                End If
             Finally
                 SPFRequestContext.Instance.IgnoreConfiguration = bOriginalValue
             End Try
