@@ -88,7 +88,7 @@ Public Class MMSGetFileInfo
                                     strFileSize = infoFile.Length.ToString()
                                     'update
                                     objFileItr.Value.BeginUpdate()
-                                    objFileItr.Value.Interfaces("ISPFFile").Properties("SPFFileSizeInByte").SetValue(strFileSize)
+                                    objFileItr.Value.Interfaces("ISPFFile").Properties("SPFFileSizeInByte", True).SetValue(strFileSize)
                                     objFileItr.Value.FinishUpdate()
                                 Finally
                                     ' The temporary copy is deleted once the update has finished,

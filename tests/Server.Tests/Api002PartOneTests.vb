@@ -376,11 +376,11 @@ Public Class Api002PartOneTests
     End Function
 
     <Fact>
-    Public Sub RolesForUserInFactoriesTimesTheRolesOfEachFactory()
+    Public Sub RolesForUserInFactoriesAreTheUsersRolesInAnyOfThem()
         Dim strRequest As String = WriteRequest("MMSGetRolesForUserInFactories", "<UserUID>USR_ben</UserUID><Objects><SPFPlant><IObject UID=""PL_A""/></SPFPlant><SPFPlant><IObject UID=""PL_B""/></SPFPlant></Objects>")
         Dim lngTraced As Long = If(File.Exists(SPF.Diagnostics.Tracing.TraceFile), New FileInfo(SPF.Diagnostics.Tracing.TraceFile).Length, 0)
 
-        Assert.Equal("<Reply />", Reply(WriteRoles(), strRequest).OuterXml)
+        Assert.Equal({"ROLE_MMS", "ROLE_Other", "ROLE_Plain"}, UIDs(Reply(WriteRoles(), strRequest)))
 
         Using objTrace As New FileStream(SPF.Diagnostics.Tracing.TraceFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             objTrace.Seek(lngTraced, SeekOrigin.Begin)

@@ -153,6 +153,19 @@ Public Class Api002PartTwoTests
     End Sub
 
     <Fact>
+    Public Sub PulseSendDataKeepsEachReadingOnTheMachinesPulseData()
+        Dim strData As String = WriteData(Obj("MMSMachine", "MCH_1", "PL_A"), Rel("MMSFactoryMachines", "PL_A", "MCH_1", "PL_A"))
+        Dim strTemperature As String = WriteRequest("MMSPulseSendData", "<MachineUID>MCH_1</MachineUID><DataType>Temperature</DataType><SensorValue>21.5</SensorValue>", "PL_A")
+        Dim strHumidity As String = WriteRequest("MMSPulseSendData", "<MachineUID>MCH_1</MachineUID><DataType>humidity</DataType><SensorValue>40</SensorValue>", "PL_A")
+
+        RunStart(0, strData, strTemperature, strHumidity)
+
+        Dim strPulseData As String = Assert.Single(RelsInStore("MMSMachinePulseData")).Split(">"c)(1)
+        Dim objPulseData As XmlElement = ObjectInStore(strPulseData, "MMSCore")
+        Assert.Equal({"21.5", "40"}, {"MMSPulseT0", "MMSPulseH0"}.Select(Function(p) DirectCast(objPulseData.SelectSingleNode("I" & p), XmlElement).GetAttribute(p)).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub MoveMachineTakesTheMachineAndItsRecordsToTheNewFactory()
         Dim strData As String = WriteData(
             Obj("SPFPlant", "PL_B", "CF_ConfigurationTop"), Obj("MMSMachine", "MCH_1", "PL_A"), Obj("MMSExecuteRecord", "EXE_1", "PL_A"),

@@ -187,7 +187,7 @@ Partial Public Class Api003ProductTests
         Dim strLines As String() = {"PCDIP/Bracket,2,UID(PLAN-9);", "UNITS/MM;", "FEAT/POINT,P1,1,2,3,0,0,1,UID(F-1);",
             "FEAT/CIRCLE,C1,4,5,6,0,0,1,10,INNER,C(cad1),UID(F-2);", "DATUM/C1,DAT(A),UID(D-1);",
             "SCAN/FREEFORM,S1,SCANPOINTS(PNT(1,2,3,0,0,1),PNT(4,5,6,0,1,0)),UID(F-3);",
-            "SCAN/3D,S2,0.5,0,0,1,BOUND(PNT(7,8,9),PNT(10,11,12)),UID(F-4);", "ENDIP;"}
+            "SCAN/3D,S2,0.5,0,0,1,BOUND(PNT(7,8,9),PNT(10,11,12)),UID(F-4);", "LOCATION/DS5_10,UID(B);", "ENDIP;"}
         File.WriteAllLines(strFile, strLines)
 
         Dim objPlan As RENVATEC.InspectionPlan.MMSPlannerContainer = New RENVATEC.InspectionPlan.MMSPlannerIPParser(strFile).MMSPlannerReadFile()
@@ -201,6 +201,8 @@ Partial Public Class Api003ProductTests
         Assert.Equal("1,2,3,0,0,1;4,5,6,0,1,0", objPlan.Features(2).SCAN.ScanPointsString())
         Assert.Equal("7,8,9/10,11,12", String.Join(",", objPlan.Features(3).Point1.X, objPlan.Features(3).Point1.Y, objPlan.Features(3).Point1.Z) & "/" &
             String.Join(",", objPlan.Features(3).Point2.X, objPlan.Features(3).Point2.Y, objPlan.Features(3).Point2.Z))
+        ' A location written with its label and UID alone is read.
+        Assert.Equal("DS5_10", Assert.Single(objPlan.Dimensions).Label)
 
         File.WriteAllLines(strFile, strLines.Take(3))
         Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Function() New RENVATEC.InspectionPlan.MMSPlannerIPParser(strFile).MMSPlannerReadFile())

@@ -26,6 +26,7 @@ Public Class InspectionPlanParserTests
             "<vector i=""0"" j=""0"" k=""1""/><diameter value=""12.5""/></feature>" &
             "<feature type=""freeformscan"" id=""SCN1""><point x=""4"" y=""5"" z=""6""/><vector i=""1"" j=""0"" k=""0""/>" &
             "<point x=""7"" y=""8"" z=""9""/><vector i=""0"" j=""1"" k=""0""/></feature>" &
+            "<feature type=""sphere"" id=""SPH1""><diameter value=""20""/><Angle type=""start"" value=""10""/><Angle type=""end"" value=""80""/></feature>" &
             "<datum name=""A"" featureId=""CIR1""><guid value=""D-1""/></datum>" &
             "<dimension type=""position"" id=""POS1""><guid value=""T-1""/><featureId value=""CIR1""/>" &
             "<PTol value=""0.05""/><MTol value=""0""/><datumReference name=""A""/><datumReference name=""B""/>" &
@@ -45,6 +46,8 @@ Public Class InspectionPlanParserTests
         Assert.Equal("3", objCircle.Point1.Z)
         Assert.Equal("12.5", objCircle.CIRCLE.Diameter)
         Assert.Equal("4,5,6,1,0,0;7,8,9,0,1,0", objPlan.Features(1).SCAN.ScanPointsString())
+        ' Angles spelt with a capital are read as well.
+        Assert.Equal("10/80", objPlan.Features(2).SPHERE.AngleStart & "/" & objPlan.Features(2).SPHERE.AngleEnd)
 
         Assert.Equal("A", objPlan.Datums(0).Name)
         Assert.Equal("CIR1", objPlan.Datums(0).FeatureLabel)
@@ -60,12 +63,12 @@ Public Class InspectionPlanParserTests
     End Sub
 
     <Fact>
-    Public Sub PointWithoutCoordinatesIsRefused()
-        Dim strFile As String = WritePlan("<feature type=""surfacePoint"" id=""P1""><point a=""1""/></feature>")
+    Public Sub PointWithoutACoordinateLeavesItEmpty()
+        Dim strFile As String = WritePlan("<feature type=""surfacePoint"" id=""P1""><point x=""1"" Y=""2""/></feature>")
 
-        Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Function() New MMSPlannerXMLParser(strFile).MMSPlannerReadFile())
+        Dim objPoint As MMSFeaturePoint = New MMSPlannerXMLParser(strFile).MMSPlannerReadFile().Features(0).Point1
 
-        Assert.Equal("Failed to parse node: <point a=""1"" />", ex.Message)
+        Assert.Equal("1/2/", objPoint.X & "/" & objPoint.Y & "/" & objPoint.Z)
     End Sub
 
 End Class

@@ -56,4 +56,13 @@ Public Class SPFServerJobTests
         Assert.False(MMSCommonUtilities.RecordHasEndingTime(NewRecord(pstrClassDefUID, pstrInterfaceDefUID)))
     End Sub
 
+    ''' <summary>The CAD and compression jobs run their tools so; a tool filling its error pipe still ends.</summary>
+    <Fact>
+    Public Sub ExecuteCommandGivesTheExitCodeOfAToolWritingMuchOutput()
+        Dim objRun As Task(Of Integer) = Task.Run(Function() MMSCommonUtilities.ExecuteCommand("/bin/sh", IO.Path.GetTempPath(), "-c ""head -c 200000 /dev/zero >&2; exit 3"""))
+
+        Assert.True(objRun.Wait(60000), "The command did not end.")
+        Assert.Equal(3, objRun.Result)
+    End Sub
+
 End Class

@@ -38,9 +38,11 @@ Namespace APIs
 
                 Dim lobjStopWatch As New System.Diagnostics.Stopwatch()
                 lobjStopWatch.Start()
+                BaseDictionary = New ObjectDictionary
                 For Each lobjObj As IObject In ObjectCollection.GetObjects()
                     Dim lobjConfigItem As ISPFConfigurationItem = DirectCast(lobjObj.Interfaces.Item("ISPFConfigurationItem"), ISPFConfigurationItem)
                     Dim lcolRoles As IObjectDictionary = DirectCast(lobjUserObj.Interfaces.Item("ISPFUser"), ISPFUser).GetValidRolesForConfig(lobjConfigItem)
+                    BaseDictionary.AddRange(lcolRoles)
                 Next
                 lobjStopWatch.Stop()
                 Diagnostics.Tracing.Info(Diagnostics.TracingTypes.MMS, "Time to run MMSGetRolesForUserInFactories: " + lobjStopWatch.Elapsed.ToString)
@@ -52,6 +54,8 @@ Namespace APIs
 
         Protected Overrides Sub OnSerialize()
             Dim lnodeReply As Xml.XmlNode = SPFRequestContext.Instance.Response.AppendChild(SPFRequestContext.Instance.Response.CreateElement("Reply"))
+            Dim lnodeData As System.Xml.XmlElement = SPFRequestContext.Instance.Serializer.Serialize(BaseDictionary, New EFXmlSerializationWriter())
+            lnodeReply.AppendChild(SPFRequestContext.Instance.Response.ImportNode(lnodeData, True))
 
         End Sub
 #End Region

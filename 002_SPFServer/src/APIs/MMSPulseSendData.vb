@@ -16,8 +16,14 @@ Public Class MMSPulseSendData
     Inherits ServerAPI
 
     Private mstrDataType As String = String.Empty
+    Private mstrMachineUID As String = String.Empty
+    Private mstrSensorValue As String = String.Empty
 
     Protected Overrides Sub OnDeSerialize()
+        Dim objXMLHelper As New XMLRequestHelper
+        mstrMachineUID = objXMLHelper.XMLSelectSingleNodeValue("MachineUID")
+        mstrDataType = objXMLHelper.XMLSelectSingleNodeValue("DataType")
+        mstrSensorValue = objXMLHelper.XMLSelectSingleNodeValue("SensorValue")
     End Sub
 
     ''' <summary>
@@ -26,8 +32,8 @@ Public Class MMSPulseSendData
     ''' </summary>
     Protected Overrides Sub OnHandlerBody()
         Try
-            Dim pobjMachine As IObject = Nothing
-            Dim pstrSensorValue As String = String.Empty
+            Dim pobjMachine As IObject = SPFRequestContext.Instance.QueryRequest.GetObjectByUIDAndDomain(mstrMachineUID, "MMSCore")
+            Dim pstrSensorValue As String = mstrSensorValue
             If pobjMachine Is Nothing Then
                 Throw New Exception("Unable to find a Machine for the Pulse data")
             End If
@@ -80,12 +86,12 @@ Public Class MMSPulseSendData
         If pdicMMSPulseDatas.Count > 0 Then
             pobjPulseData = pdicMMSPulseDatas.Item(0)
             pobjPulseData.BeginUpdate()
-            pobjPulseData.Interfaces(pstrSensorInterface).Properties(pstrSensorProperty).SetValue(pstrSensorValue)
+            pobjPulseData.Interfaces(pstrSensorInterface, True).Properties(pstrSensorProperty).SetValue(pstrSensorValue)
             pobjPulseData.FinishUpdate()
         Else
             'Create Machine Pulse Data
             pobjPulseData = pdicContainer.CreateObject("MMSPulseData", pobjMachine.Name, "", "", "")
-            pobjPulseData.Interfaces(pstrSensorInterface).Properties(pstrSensorProperty).SetValue(pstrSensorValue)
+            pobjPulseData.Interfaces(pstrSensorInterface, True).Properties(pstrSensorProperty).SetValue(pstrSensorValue)
             pobjPulseData.GetClassDefinition.FinishCreate(pobjPulseData)
             Tracing.Info(TracingTypes.MMS, "Created Machine pulse data object for Machine: " & pobjMachine.Name)
             Dim pobjMMSMachinePulseData As IObject = pdicContainer.CreateRelation("MMSMachinePulseData", pobjMachine, pobjPulseData)

@@ -184,7 +184,7 @@ Namespace Utilities
                 objSPFSQL.AppendLine(" r.TERMINATIONDATE > '" & EscapeSQLValue(pstrActivityStartDate) & "' AND r.TERMINATIONDATE < '" & EscapeSQLValue(pstrActivityEndDate) & "'")
                 objSPFSQL.AppendLine(" AND r.UID1 = o.OBJUID AND r.UID2 = o2.OBJUID ")
                 If Not String.IsNullOrEmpty(pstrUserName) Then
-                    objSPFSQL.AppendLine(" AND " & GetUserCriteria("r", "CREATIONUSER", pstrUserName))
+                    objSPFSQL.AppendLine(" AND " & GetUserCriteria("r", "TERMINATIONUSER", pstrUserName))
                 End If
                 objSPFSQL.AppendLine(" AND r.DEFUID IN (" & ConvertListStringToStringList(GetRelDefUIDList("MACHINE_END2", False)) & ") ")
                 If Not String.IsNullOrEmpty(pstrMachineUID) Then
@@ -630,6 +630,8 @@ Namespace Utilities
                 OnGetNotification(objAllActivities, pstrFactoryUID, pstrNotificationStartDate, pstrNotificationEndDate)
 
                 mobjAllActivities = MMSActivitiesSort(objAllActivities)
+            Else
+                mobjAllActivities = objAllActivities
             End If
         End Sub
         ''' <summary>

@@ -2334,9 +2334,9 @@ Public Class MMSCommonUtilities
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function ExecuteCommand(ByVal pstrExecutableName As String, ByVal pstrWorkingDir As String, ByVal pstrArguments As String) As Integer
-        ' Waits up to 120000 ms, which is 2 minutes, for the process. On timeout, standard error
-        ' is traced and the process is asked to close its window when it still responds, or killed
-        ' when it does not.
+        ' Waits up to 120000 ms, which is 2 minutes, for the process. On timeout, the process is
+        ' asked to close its window when it still responds, or killed when it does not or has no
+        ' window, and standard error is traced once it has ended.
         Dim lintTimeout As Integer = 2 * 60 * 1000  '2 mins waiting
         Dim lobjStartInfo As New System.Diagnostics.ProcessStartInfo(pstrExecutableName, pstrArguments)
         lobjStartInfo.WindowStyle = ProcessWindowStyle.Hidden
@@ -2348,20 +2348,27 @@ Public Class MMSCommonUtilities
         lobjStartInfo.WorkingDirectory = pstrWorkingDir
 
         Dim lobjProcess As System.Diagnostics.Process = System.Diagnostics.Process.Start(lobjStartInfo)
+        ' Both streams are read while the process runs, so a tool that writes much output does not
+        ' stop on a full pipe.
+        Dim lobjOutputTask As System.Threading.Tasks.Task(Of String) = lobjProcess.StandardOutput.ReadToEndAsync
+        Dim lobjErrorTask As System.Threading.Tasks.Task(Of String) = lobjProcess.StandardError.ReadToEndAsync
         lobjProcess.WaitForExit(lintTimeout)
-        Dim lstrOutput As String = lobjProcess.StandardOutput.ReadToEnd
-        Tracing.Info(SPF.Diagnostics.TracingTypes.General, "Standard output from executing command: " + lstrOutput)
+        Dim lstrOutput As String
         If Not lobjProcess.HasExited Then
             Tracing.Warning(SPF.Diagnostics.TracingTypes.General, "Timeout for command: " + pstrExecutableName)
-            lstrOutput = lobjProcess.StandardError.ReadToEnd
-            Tracing.Warning(SPF.Diagnostics.TracingTypes.General, "Standard error from executing command: " + lstrOutput)
             If lobjProcess.Responding Then
-                lobjProcess.CloseMainWindow()
+                ' A hidden process has no window to close; it is killed then.
+                If Not lobjProcess.CloseMainWindow() Then lobjProcess.Kill()
             Else
                 lobjProcess.Kill()
                 Tracing.Warning(SPF.Diagnostics.TracingTypes.General, "Process is not responding; forced the process to close: " + pstrExecutableName)
             End If
+            lobjProcess.WaitForExit()
+            lstrOutput = lobjErrorTask.Result
+            Tracing.Warning(SPF.Diagnostics.TracingTypes.General, "Standard error from executing command: " + lstrOutput)
         End If
+        lstrOutput = lobjOutputTask.Result
+        Tracing.Info(SPF.Diagnostics.TracingTypes.General, "Standard output from executing command: " + lstrOutput)
         Return lobjProcess.ExitCode
     End Function
 

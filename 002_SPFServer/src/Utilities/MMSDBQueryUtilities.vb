@@ -1360,13 +1360,12 @@ Public Class MMSDBQueryUtilities
     ''' <returns>FileVault Path</returns>
     Public Function GetFileVaultPath(ByVal pstrFileUID As String) As String
         Dim strSqlCommand As New SPF.Common.DataAccessLayer.DataRetrieval.SPFSQL
-        ' The property rows are not filtered by PROPERTYDEFUID, so the first non-null live
-        ' property value of the vault object is returned.
-        strSqlCommand.AppendLine("SELECT p.STRVALUE FROM DATAOBJPR p WHERE p.TERMINATIONDATE='9999/12/31-23:59:59:999'")
+        ' The vault's live SPFLocalPath value is returned.
+        strSqlCommand.AppendLine("SELECT p.STRVALUE FROM DATAOBJPR p WHERE p.TERMINATIONDATE='9999/12/31-23:59:59:999' AND p.PROPERTYDEFUID = 'SPFLocalPath'")
         ' Each nested subquery is compared with "=", so each level must produce at most one row.
         strSqlCommand.AppendLine(" AND p.OBJOBID = (")
         strSqlCommand.Append(" SELECT o.OBID FROM DATAOBJ o WHERE o.TERMINATIONDATE='9999/12/31-23:59:59:999'")
-        strSqlCommand.AppendLine(" AND o.UID = (")
+        strSqlCommand.AppendLine(" AND o.OBJUID = (")
 
 
         strSqlCommand.AppendLine(" SELECT r.UID2 FROM DATAREL r WHERE r.DEFUID = 'SPFFileVault'")
@@ -1527,9 +1526,10 @@ Public Class MMSDBQueryUtilities
             If Not dt Is Nothing And dt.Rows.Count > 0 Then
                 For Each rowThisRow As DataRow In dt.Rows
                     If (Not TypeOf (rowThisRow.Item(0)) Is DBNull) Then
-                        ' SortedList.Add throws ArgumentException when two end1s share an end2,
-                        ' because that UID is returned twice.
-                        schObjectUIDs.Add(rowThisRow.Item(0).ToString, pstrEnd2DomainUID)
+                        ' An end2 shared by two end1s is returned twice and taken once.
+                        If Not schObjectUIDs.ContainsKey(rowThisRow.Item(0).ToString) Then
+                            schObjectUIDs.Add(rowThisRow.Item(0).ToString, pstrEnd2DomainUID)
+                        End If
                     End If
                 Next
             End If
@@ -1681,8 +1681,9 @@ Public Class MMSDBQueryUtilities
     ''' Get all the workflowsteps in a Factory at a given step status 
     ''' </summary>
     ''' <param name="pstrFactoryUID">The Factory UID</param>    
+    ''' <param name="pstrStepStatus">The step status</param>
     ''' <returns>ObjectDictionary of WorkFlowSteps</returns>
-    Public Function GetWFStepsInFactoryAtStatus(ByVal pobjValidRolesForConfig As IObjectDictionary, ByVal pstrLoginUserUID As String, ByVal pstrFactoryUID As String, pobjContainer As IContainer) As IObjectDictionary
+    Public Function GetWFStepsInFactoryAtStatus(ByVal pobjValidRolesForConfig As IObjectDictionary, ByVal pstrLoginUserUID As String, ByVal pstrFactoryUID As String, pobjContainer As IContainer, ByVal pstrStepStatus As String) As IObjectDictionary
 
         ' make sure we are getting an Object from the current domain group
       
@@ -1763,9 +1764,11 @@ Public Class MMSDBQueryUtilities
             ' With a case-insensitive Oracle setup the stored status is upper-cased before
             ' comparing. Otherwise the comparison is exact.
             If bIsCaseInsensitiveOracle Then
-                strSqlCommand.Append(" AND UPPER(STRVALUE) = 'RS' ")
+                strSqlCommand.Append(" AND UPPER(STRVALUE) = ")
+                mobjDBProvider.AppendBindVariable(strSqlCommand, "STEPSTATUS", pstrStepStatus.ToUpper)
             Else
-                strSqlCommand.Append(" AND STRVALUE = 'RS' ")
+                strSqlCommand.Append(" AND STRVALUE = ")
+                mobjDBProvider.AppendBindVariable(strSqlCommand, "STEPSTATUS", pstrStepStatus)
             End If
 
             strSqlCommand.Append(" AND TERMINATIONDATE = '9999/12/31-23:59:59:999') ")

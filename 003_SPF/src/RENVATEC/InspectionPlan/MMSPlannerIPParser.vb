@@ -1033,7 +1033,7 @@ Public Class MMSPlannerIPParser
             objLOCATION.LOCATION = New MMSDimension_LOCATION
             objLOCATION.FeatureId1 = contents(1)
             'issue in PC Dmis file, in some instance they only write one field, such as: DS5_10,UID(B), for contents(1)="UID(B)"
-            If contents.Length > 1 Then
+            If contents.Length > 2 Then
                 If contents(2).StartsWith("UID(") = False Then
                     objLOCATION.LOCATION.location_type = contents(2)
                     objLOCATION.plus_tol = contents(3)

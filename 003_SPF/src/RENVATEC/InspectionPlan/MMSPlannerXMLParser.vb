@@ -84,7 +84,7 @@ Public Class MMSPlannerXMLParser : Implements IMMSPlannerParser
          Else
             ' The second attribute name is consulted only when the first attribute is absent, not
             ' when it is present but empty.
-            If Not String.IsNullOrEmpty(pstrAttribute2) Then
+            If Not String.IsNullOrEmpty(pstrAttribute2) AndAlso pobjNode.Attributes.GetNamedItem(pstrAttribute2) IsNot Nothing Then
                result = pobjNode.Attributes.GetNamedItem(pstrAttribute2).Value
                result = result.Trim()
             End If
@@ -812,7 +812,7 @@ Public Class MMSPlannerXMLParser : Implements IMMSPlannerParser
             Dim objNode As XmlNode = pobjNode.SelectSingleNode("diameter")
             result.Diameter = MMSPlannerGetNodeAttribute(objNode, "value")
 
-            objNode = MMSPlannerGetFeatureNode(pobjNode, "angle", "angle", 0)
+            objNode = MMSPlannerGetFeatureNode(pobjNode, "angle", "Angle", 0)
             Dim strType As String = MMSPlannerGetNodeAttribute(objNode, "type")
             ' Start and end angles are routed by type as for the cylinder; an untyped angle is
             ' ignored.

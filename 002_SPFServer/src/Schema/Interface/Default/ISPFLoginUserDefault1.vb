@@ -53,7 +53,7 @@ Namespace Schema.Interface.Default
             Dim objMMSDBQueryUtilities1 As New MMSDBQueryUtilities
             ' Steps are selected by the user's valid roles, this user's UID and the current
             ' configuration UID.
-            Dim objAllWorkflowSteps As IObjectDictionary = objMMSDBQueryUtilities1.GetWFStepsInFactoryAtStatus(objAllUserRolesUID, Me.UID, objCurrentConfig.UID, objResultsContainerDictionary)
+            Dim objAllWorkflowSteps As IObjectDictionary = objMMSDBQueryUtilities1.GetWFStepsInFactoryAtStatus(objAllUserRolesUID, Me.UID, objCurrentConfig.UID, objResultsContainerDictionary, pstrStepStatus)
             Dim objWorkflowSteps As IObjectDictionary = objAllWorkflowSteps.GetEnd2Relationships.GetRels("SPFWorkflowWorkflowStep").GetEnd1s
             Dim objWorkflows As IObjectDictionary = objWorkflowSteps.GetEnd2Relationships.GetRels("SPFItemWorkflow").GetEnd1s
 

@@ -206,7 +206,7 @@ Namespace SPF.Server.Schema.Interface.Default
                         intVer = objEnd1.GetEnd1Relationships().GetRels("MMSInspectionPlanVersionsPlan").Count
                         SPFRequestContext.Instance.Transaction.Begin()
                         objEnd1.BeginUpdate()
-                        objEnd1.Interfaces("IMMSInspectionPlanVersions").Properties("MMSIPVersionsLastVersion").SetValue(intVer.ToString())
+                        objEnd1.Interfaces("IMMSInspectionPlanVersions").Properties("MMSIPVersionsLastVersion", True).SetValue(intVer.ToString())
                         objEnd1.FinishUpdate()
                         SPFRequestContext.Instance.Transaction.Commit()
                     End If
